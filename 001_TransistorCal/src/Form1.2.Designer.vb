@@ -1,0 +1,61 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents PictureStandard As System.Windows.Forms.PictureBox
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents FileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NewToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SaveToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveAsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HelpToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContentsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents AboutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents FolderBrowserDialog1 As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents PictureTrans_Embed As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureTrans As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureEmbed As System.Windows.Forms.PictureBox
+    Friend WithEvents ComboBoxEmbedNetwork As System.Windows.Forms.ComboBox
+    Friend WithEvents ComboBoxTotal As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelEmbed_SP1 As System.Windows.Forms.Label
+    Friend WithEvents PictureEmbedGo As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureEmbedStop As System.Windows.Forms.PictureBox
+    Friend WithEvents ButtonEmbedBrowse As System.Windows.Forms.Button
+    Friend WithEvents LabelEmbed_SP2 As System.Windows.Forms.Label
+    Friend WithEvents LabelEmbed_SolVect As System.Windows.Forms.Label
+    Friend WithEvents LabelEmbed_CovMat As System.Windows.Forms.Label
+    Friend WithEvents LabelEmbed_CircuitSim As System.Windows.Forms.Label
+    Friend WithEvents TextBoxEmbed_CircuitSimPert As System.Windows.Forms.TextBox
+    Friend WithEvents LabelEmbed_Gardaren2PortDir As System.Windows.Forms.Label
+    Friend WithEvents ButtonTotalBrowse As System.Windows.Forms.Button
+    Friend WithEvents PictureBox_TotalGo As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox_TotalStop As System.Windows.Forms.PictureBox
+    Friend WithEvents LabelTotal_Gardaren2PortDir As System.Windows.Forms.Label
+    Friend WithEvents LabelEmbed_GardarenIsolationOutside As System.Windows.Forms.Label
+    Friend WithEvents LabelEmbed_GardarenIsolationInside As System.Windows.Forms.Label
+    Friend WithEvents LabelTotal_CovMatDUT As System.Windows.Forms.Label
+    Friend WithEvents LabelTotal_SolVectDUT As System.Windows.Forms.Label
+    Friend WithEvents LabelTotal_S As System.Windows.Forms.Label
+    Friend WithEvents LabelTotal_JSigmaBDMat As System.Windows.Forms.Label
+    Friend WithEvents LabelTotal_JSigmaMatrix As System.Windows.Forms.Label
+    Friend WithEvents LabelTotal_TotalS As System.Windows.Forms.Label
+    Friend WithEvents ButtonCalculate As System.Windows.Forms.Button
+    Friend WithEvents ResultsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ViewToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TransistorSParametersToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TransistorGainToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TransistorSParametersToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TransistorGainToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SolutionVectorToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripStatusLabel1 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStripProgressBar1 As System.Windows.Forms.ToolStripProgressBar
+
+End Class

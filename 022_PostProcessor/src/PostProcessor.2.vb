@@ -1,0 +1,4 @@
+Partial Public Class PostProcessor
+    Inherits System.Windows.Forms.Form
+
+End Class

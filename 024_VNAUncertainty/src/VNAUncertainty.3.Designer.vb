@@ -1,0 +1,66 @@
+Partial Class VNAUncertainty
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents GroupBox13 As System.Windows.Forms.GroupBox
+    Friend WithEvents AfterPanelHPR As System.Windows.Forms.Panel
+    Friend WithEvents GroupBox14 As System.Windows.Forms.GroupBox
+    Friend WithEvents AfterPanelPM As System.Windows.Forms.Panel
+    Friend WithEvents GroupBox15 As System.Windows.Forms.GroupBox
+    Friend WithEvents AfterPanelHPRMismatch As System.Windows.Forms.Panel
+    Friend WithEvents GroupBox16 As System.Windows.Forms.GroupBox
+    Friend WithEvents AfterPanelPMMismatch As System.Windows.Forms.Panel
+    Friend WithEvents GroupBox17 As System.Windows.Forms.GroupBox
+    Friend WithEvents AfterPanelHPRAdapter As System.Windows.Forms.Panel
+    Friend WithEvents AfterPMAdaptBox As System.Windows.Forms.GroupBox
+    Friend WithEvents AfterPanelPMAdapter As System.Windows.Forms.Panel
+    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents GroupBoxPort3 As System.Windows.Forms.GroupBox
+    Friend WithEvents PanelTP3 As System.Windows.Forms.Panel
+    Friend WithEvents GroupBoxPort4 As System.Windows.Forms.GroupBox
+    Friend WithEvents PanelTP4 As System.Windows.Forms.Panel
+    Friend WithEvents GroupBoxPort5 As System.Windows.Forms.GroupBox
+    Friend WithEvents PanelTP5 As System.Windows.Forms.Panel
+    Friend WithEvents GroupBoxPort6 As System.Windows.Forms.GroupBox
+    Friend WithEvents PanelTP6 As System.Windows.Forms.Panel
+    Friend WithEvents GroupBoxPort7 As System.Windows.Forms.GroupBox
+    Friend WithEvents PanelTP7 As System.Windows.Forms.Panel
+    Friend WithEvents GroupBoxDUT3 As System.Windows.Forms.GroupBox
+    Friend WithEvents PanelDUT3 As System.Windows.Forms.Panel
+    Friend WithEvents GroupBoxDUT4 As System.Windows.Forms.GroupBox
+    Friend WithEvents PanelDUT4 As System.Windows.Forms.Panel
+    Friend WithEvents GroupBoxDUT5 As System.Windows.Forms.GroupBox
+    Friend WithEvents PanelDUT5 As System.Windows.Forms.Panel
+    Friend WithEvents GroupBoxDUT6 As System.Windows.Forms.GroupBox
+    Friend WithEvents PanelDUT6 As System.Windows.Forms.Panel
+    Friend WithEvents GroupBoxDUT7 As System.Windows.Forms.GroupBox
+    Friend WithEvents PanelDUT7 As System.Windows.Forms.Panel
+    Friend WithEvents GroupBoxDUT8 As System.Windows.Forms.GroupBox
+    Friend WithEvents PanelDUT8 As System.Windows.Forms.Panel
+    Friend WithEvents GroupBoxPort8 As System.Windows.Forms.GroupBox
+    Friend WithEvents PanelTP8 As System.Windows.Forms.Panel
+    Friend WithEvents ComboBoxPort As System.Windows.Forms.ComboBox
+    Friend WithEvents LSNA_Before_After As System.Windows.Forms.ComboBox
+    Friend WithEvents SavemeasFilesInSubdirectories As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveDUTmeasFilesInResultsDirectory As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LoadOneportSOLExampleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LoadTwoportSOLTExampleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LoadTwoportTSMExampleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LoadTwoportExampleUsingTheStatistiCALEngineToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Binary As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HelpProvider1 As System.Windows.Forms.HelpProvider
+    Friend WithEvents AddDCTermsToWaveFilesIfDcviFileIsPresentToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HPR_Port As System.Windows.Forms.ComboBox
+    Friend WithEvents PM_Port As System.Windows.Forms.ComboBox
+    Friend WithEvents HPR_Port_Label As System.Windows.Forms.Label
+    Friend WithEvents PM_Port_Label As System.Windows.Forms.Label
+    Friend WithEvents InterpolationMethodToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MagnitudePhaseInterpolationMethod As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents CalculatesnpFilesFromwnp As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveIQErrorsWithDUTs As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents ADSExampleFilesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SetPhaseOfFundamental As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NormFreq As System.Windows.Forms.ToolStripTextBox
+
+End Class
