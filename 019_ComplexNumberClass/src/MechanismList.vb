@@ -85,9 +85,9 @@ Imports System.Array
         myPreSolution_Cashed.Vector(1) = myFrequencyList
         myPreSolution_Cashed.InitializeAsSParams()
         mySwitchTerms_Cashed = New RealMatrix(myFrequencyList.NRows, 9, ".switch")
-        mySwitchTerms.Vector(1) = myFrequencyList
+        mySwitchTerms_Cashed.Vector(1) = myFrequencyList
         myIsolationTerms_Cashed = New RealMatrix(myFrequencyList.NRows, 9, ".iso")
-        myIsolationTerms.Vector(1) = myFrequencyList
+        myIsolationTerms_Cashed.Vector(1) = myFrequencyList
         myRefPlaneTranslation = RefPlaneTranslation
         myEpsEffR = EpsEffR
         myEpsEffI = EpsEffI

@@ -180,6 +180,15 @@ Public Class Plot
     ''' <summary>
     ''' Keeps a 10-pixel margin on every side, so a 695 by 496 client gives a 675 by 476 chart.
     ''' </summary>
+    ''' <summary>
+    ''' The tooltip shown for the point under the mouse: the curve's label and the point's X and Y.
+    ''' </summary>
+    Private Function MyPointValueEvent(ByVal sender As ZedGraph.ZedGraphControl, ByVal pane As ZedGraph.GraphPane,
+                                       ByVal curve As ZedGraph.CurveItem, ByVal iPt As Integer) As String
+        Dim pt As ZedGraph.PointPair = curve(iPt)
+        Return curve.Label.Text & ": " & pt.X.ToString("g6") & ", " & pt.Y.ToString("g6")
+    End Function
+
     Private Sub SetSize()
         Dim LeftPoint As New Point(10, 10)
         Dim NewSize As New Size(ClientRectangle.Width - 20,

@@ -1007,7 +1007,7 @@ Imports System.IO
                         Retur(1, 2) = -C(1, 2) / det
                         Retur(2, 1) = -C(2, 1) / det
                     Else
-                        Dim ComplexCopy As New ComplexMatrix(C.NRows, 1)
+                        Dim ComplexCopy As New RealMatrix(C.NRows, 1)
                         Dim indx(0 To C.NRows) As Integer
                         DummyMatrix.Fill(C)
                         ' The matrix is LU-decomposed once, then solved for each unit vector to
@@ -1278,7 +1278,7 @@ Imports System.IO
         End If
     End Sub
 
-    Private Function ExtractS(ByVal SE As ComplexMatrix, ByVal SRaw As ComplexMatrix) As ComplexMatrix
+    Public Shared Function ExtractS(ByVal SE As ComplexMatrix, ByVal SRaw As ComplexMatrix) As ComplexMatrix
         Dim SE11 As New ComplexMatrix(2, 2)
         Dim SE21 As New ComplexMatrix(2, 2)
         Dim SE12 As New ComplexMatrix(2, 2)
@@ -1288,7 +1288,7 @@ Imports System.IO
         Return ExtractNonInvertable(SE11, SE21, SE12, SE22, SRaw)
     End Function
 
-    Private Function ExtractNonInvertable(ByVal SE11 As ComplexMatrix, ByVal SE21 As ComplexMatrix, ByVal SE12 As ComplexMatrix, ByVal SE22 As ComplexMatrix, ByVal SRaw As ComplexMatrix) As ComplexMatrix
+    Private Shared Function ExtractNonInvertable(ByVal SE11 As ComplexMatrix, ByVal SE21 As ComplexMatrix, ByVal SE12 As ComplexMatrix, ByVal SE22 As ComplexMatrix, ByVal SRaw As ComplexMatrix) As ComplexMatrix
         Dim NPorts As Integer = SE11.NRows
         Dim Invert As New ComplexMatrix(NPorts, NPorts)
         Dim Retur As New ComplexMatrix(NPorts, NPorts)
@@ -1501,7 +1501,7 @@ Imports System.IO
         End If
     End Function
 
-    Private Function ExtractSInt(ByVal SE As ComplexMatrix, ByVal SRaw As ComplexMatrix) As ComplexMatrix
+    Public Shared Function ExtractSInt(ByVal SE As ComplexMatrix, ByVal SRaw As ComplexMatrix) As ComplexMatrix
         Dim CalCoef11 As New ComplexMatrix(2, 2)
         Dim CalCoef21 As New ComplexMatrix(2, 2)
         Dim CalCoef12 As New ComplexMatrix(2, 2)

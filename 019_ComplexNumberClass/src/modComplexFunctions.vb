@@ -20,7 +20,7 @@ Public Module modComplexFunctions
     ''' <summary>
     ''' The constant pi (3.14159...)
     ''' </summary>
-    Public Pi = New Complex(Math.PI, 0)
+    Public Pi As Double = Math.PI
     ''' <summary>
     ''' The constant e (2.71828...)
     ''' </summary>
@@ -4227,7 +4227,7 @@ Public Module modComplexFunctions
         If Abs(Eigen(2, 1)) > MaxEigen Then
             MaxEigen = Abs(Eigen(2, 1))
         End If
-        Return MaxEigen
+        Return Math.Sqrt(MaxEigen)
 
     End Function
 
