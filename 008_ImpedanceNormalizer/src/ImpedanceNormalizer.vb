@@ -103,7 +103,7 @@ Public Class ImpedanceNormalizer
                 SpRenorm90.Element(2, 1) = SpRenorm90.Element(1, 2) 'lower left diagonal
 
                 dummy93.Element(1, 1) = -z0oldcmplx
-                dummy93.Element(2, 2) = -z0oldcmplx
+                dummy93.Element(2, 2) = z0oldcmplx
                 dummy93.Element(1, 2) = Sqrt(1 - z0oldcmplx * z0oldcmplx)
                 dummy93.Element(2, 1) = dummy93.Element(1, 2)
 
