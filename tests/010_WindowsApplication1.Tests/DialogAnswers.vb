@@ -29,12 +29,12 @@ Friend Module DialogAnswers
         Assert.Equal(0, q.Count)
     End Sub
 
-    ''' <summary>Shows the form, clicks the named button and closes every window it opened.</summary>
+    ''' <summary>Shows the form, clicks the named button and closes the other windows it opened.</summary>
     Sub Click(form As Form, button As String, paths As String())
         form.Show()
         Answer(paths, Sub() CType(form.Controls(button), Button).PerformClick())
         For Each f In Application.OpenForms.Cast(Of Form).ToArray()
-            f.Close()
+            If f IsNot form Then f.Close()
         Next
     End Sub
 End Module
