@@ -770,6 +770,9 @@ Public Class TBC
         Dim NumberOfRowsInt As Integer = NumberOfRows
         tbdseq(TBDTimesArr, ScopeTimesArr, ScopeIArr, ScopeQArr, Aux1IArr, Aux2IArr, Aux1QArr, Aux2QArr, VoltageToJitterRatio, AuxFreq1, AuxFreq2, MeasFreq, NumberOfRowsInt, NumberPointsPerBlock1, NumberOfHarmonics1, IntFile)
         NumberOfRows = NumberOfRowsInt
+        For K As Integer = 1 To TBDTimes.NRows
+            TBDTimes.Element(K, 1) = TBDTimesArr(K - 1)
+        Next K
     End Sub
 
     Private Function CallJacksTBC2(ByRef TBDTimes As Complex_Number_Class.RealMatrix, ByRef ScopeVoltages As Complex_Number_Class.RealMatrix, ByRef ScopeTimes As Complex_Number_Class.RealMatrix, ByRef ScopeI As Complex_Number_Class.RealMatrix, ByRef ScopeQ As Complex_Number_Class.RealMatrix, ByVal VoltageToJitterRatio As Double, ByVal MeasFreq As Double, ByVal NumberOfHarmonics1 As Integer, ByVal StartTime As Double, ByVal TimeStep As Double, ByVal NumberOfTimes As Integer, ByVal NumberPointsPerBlock1 As Integer, ByVal NumberDriftCorrectionIterations1 As Integer, ByVal TempPath As String) As Complex_Number_Class.RealMatrix
@@ -790,7 +793,7 @@ Public Class TBC
         Dim ScopeVoltagesInter(NumberOfRows - 1) As Double
         Dim NumberOfRowsInt As Integer = NumberOfRows
 
-        tbcseq(TBDTimesArr, ScopeVArr, ScopeTimesArr, ScopeIArr, ScopeQArr, VoltageToJitterRatio, MeasFreq, NumberOfRowsInt, NumberPointsPerBlock1, NumberOfHarmonics1, StartTime, TimeStep, NumberOfTimes, ScopeVoltagesInter, NewTimeBase)
+        tbcseq(TBDTimesArr, ScopeVArr, ScopeTimesArr, ScopeIArr, ScopeQArr, VoltageToJitterRatio, MeasFreq, NumberOfRowsInt, NumberPointsPerBlock1, NumberOfHarmonics1, StartTime, TimeStep, NumberOfTimes, NewTimeBase, ScopeVoltagesInter)
         NumberOfRows = NumberOfRowsInt
         ' Column 1 is the grid time StartTime + (K-1)*TimeStep. For example, with start 2 and step
         ' 0.05, row 3 holds 2.1.
