@@ -14,7 +14,7 @@ Public Class CombineSolution
     Dim Freq As New RealMatrix
     Private Sub AddToList_Click(sender As Object, e As EventArgs) Handles AddToList.Click
         If FolderBrowserDialog1.ShowDialog <> Windows.Forms.DialogResult.Cancel Then
-            If My.Computer.FileSystem.FileExists(FolderBrowserDialog1.SelectedPath + "\Solution.txt") And My.Computer.FileSystem.FileExists(FolderBrowserDialog1.SelectedPath + "\JSigma.txt") And My.Computer.FileSystem.FileExists(FolderBrowserDialog1.SelectedPath + "\JSigmaBD.txt") Then
+            If My.Computer.FileSystem.FileExists(FolderBrowserDialog1.SelectedPath + "\Solution.txt") And My.Computer.FileSystem.FileExists(FolderBrowserDialog1.SelectedPath + "\Jsigma.txt") And My.Computer.FileSystem.FileExists(FolderBrowserDialog1.SelectedPath + "\JsigmaBD.txt") Then
                 SupplementarySolutions.Text = SupplementarySolutions.Text + FolderBrowserDialog1.SelectedPath + vbCrLf
                 ' Each path is followed by vbCrLf, so Lines always ends with one empty entry.
                 ' Count > 2 means at least two folders.
@@ -36,7 +36,7 @@ Public Class CombineSolution
         ' Make sure we have files to work with.
         For i As Int32 = 0 To NumberToAverage - 1
             ' Checked again because the paths may have been typed or edited since they were added.
-            If Not (My.Computer.FileSystem.FileExists(SupplementarySolutions.Lines(i) + "\Solution.txt") And My.Computer.FileSystem.FileExists(SupplementarySolutions.Lines(i) + "\JSigma.txt") And My.Computer.FileSystem.FileExists(SupplementarySolutions.Lines(i) + "\JSigmaBD.txt")) Then
+            If Not (My.Computer.FileSystem.FileExists(SupplementarySolutions.Lines(i) + "\Solution.txt") And My.Computer.FileSystem.FileExists(SupplementarySolutions.Lines(i) + "\Jsigma.txt") And My.Computer.FileSystem.FileExists(SupplementarySolutions.Lines(i) + "\JsigmaBD.txt")) Then
                 MsgBox("No solution at " + SupplementarySolutions.Lines(i), vbOKOnly + MsgBoxStyle.Exclamation, "Combine Solutions")
                 Exit Sub
             End If
@@ -110,8 +110,8 @@ Public Class CombineSolution
         For j As Int32 = 0 To NumberToAverage - 1
             ToolStripStatusLabel1.Text = "Processing the within covariance matrix for solution " + j.ToString
             My.Application.DoEvents()
-            Read(JSigma, SupplementarySolutions.Lines(j) + "\JSigma.txt")
-            Read(JSigmaBD, SupplementarySolutions.Lines(j) + "\JSigmaBD.txt")
+            Read(JSigma, SupplementarySolutions.Lines(j) + "\Jsigma.txt")
+            Read(JSigmaBD, SupplementarySolutions.Lines(j) + "\JsigmaBD.txt")
             ' The first matrix seeds the running matrix. Later matrices are appended as extra
             ' columns, so each column count grows by the size of every added matrix.
             If j = 0 Then
@@ -231,6 +231,12 @@ Public Class CombineSolution
         Write(Solutions, SupplementarySolutions.Lines(0) + "\Combined\Solution.txt")
         Write(JSigmaAvg, SupplementarySolutions.Lines(0) + "\Combined\JSigmaAvg.txt")
         Write(JSigmaBDAvg, SupplementarySolutions.Lines(0) + "\Combined\JSigmaBDAvg.txt")
+        ' The uncertainty plots of Form1 read the binary forms, with the "Avg" qualifier.
+        WriteBinary(JSigmaAvg, SupplementarySolutions.Lines(0) + "\Combined\JsigmaAvg.bin")
+        WriteBinary(JSigmaBDAvg, SupplementarySolutions.Lines(0) + "\Combined\JsigmaBDAvg.bin")
+        ' Form1's plots run over Form1's frequencies, which must be the combined solutions' ones.
+        Form1.NFreq = NFreq
+        Form1.Freq = Freq
         ' With ShowGraph True, PlotS and PlotGains write only images, not S.s2p or Gains.txt.
         PlotS(1, True, SupplementarySolutions.Lines(0) + "\Combined")
         Form1.PlotSij(1, "S11", True, SupplementarySolutions.Lines(0) + "\Combined", "Avg")
@@ -408,7 +414,7 @@ Public Class CombineSolution
         Dim Unc As New RealMatrix(NFreq, 1)
         For i As Int32 = 1 To NFreq
             For j As Int32 = 3 To 6
-                Unc.Element(i, 1) += Form1.GetStdUnc(JSigma, JSigmaBD, j)
+                Unc.Element(i, 1) += GetVariance(JSigma, JSigmaBD, j).Element(i, 1)
             Next
             ' The root of the mean of four terms. For example, terms 4, 4, 1 and 1 give sqrt(10 /
             ' 4), about 1.58.
@@ -421,22 +427,38 @@ Public Class CombineSolution
     ''' </summary>
     Function GetReflectionUnc(ByRef JSigma As RealMatrix, ByRef JSigmaBD As RealMatrix)
         Dim Unc As New RealMatrix(NFreq, 1)
-        Unc = Unc + Form1.GetStdUnc(JSigma, JSigmaBD, 1) + Form1.GetStdUnc(JSigma, JSigmaBD, 2) + Form1.GetStdUnc(JSigma, JSigmaBD, 7) + Form1.GetStdUnc(JSigma, JSigmaBD, 8)
+        Unc = Unc + GetVariance(JSigma, JSigmaBD, 1) + GetVariance(JSigma, JSigmaBD, 2) + GetVariance(JSigma, JSigmaBD, 7) + GetVariance(JSigma, JSigmaBD, 8)
         For i As Int32 = 1 To NFreq
             Unc.Element(i, 1) = Math.Sqrt(Unc.Element(i, 1) / 4)
         Next
         Return Unc
     End Function
     ''' <summary>
-    ''' Takes the element-wise square root of what GetStdUnc returns for a single index, 9 to 12.
+    ''' Takes the element-wise square root of what GetVariance returns for a single index, 9 to 12.
     ''' </summary>
     Function GetGainUnc(ByRef JSigma As RealMatrix, ByRef JSigmaBD As RealMatrix, index As Int32)
         Dim Unc As New RealMatrix(NFreq, 1)
-        Unc = Form1.GetStdUnc(JSigma, JSigmaBD, index)
+        Unc = GetVariance(JSigma, JSigmaBD, index)
         For i As Int32 = 1 To NFreq
             Unc.Element(i, 1) = Math.Sqrt(Unc.Element(i, 1))
         Next
         Return Unc
+    End Function
+    ''' <summary>
+    ''' Sum of squares of one row over every sensitivity column, both kinds pooled: the variance of
+    ''' that quantity at each of this form's frequencies.
+    ''' </summary>
+    Function GetVariance(ByRef JSigma As RealMatrix, ByRef JSigmaBD As RealMatrix, Index As Int32) As RealMatrix
+        Dim Var As New RealMatrix(NFreq, 1)
+        For i As Int32 = 1 To NFreq
+            For j As Int32 = 1 To JSigmaBD.NCols
+                Var.Element(i, 1) += JSigmaBD.Element(12 * (i - 1) + Index, j) ^ 2
+            Next
+            For j As Int32 = 1 To JSigma.NCols
+                Var.Element(i, 1) += JSigma.Element(12 * (i - 1) + Index, j) ^ 2
+            Next
+        Next
+        Return Var
     End Function
     ''' <summary>
     ''' Picks one quantity at every frequency from the 12-per-frequency column. For example, Index 5

@@ -112,9 +112,9 @@ Partial Public Class Form1
                 myMechanism.FileS = Me.DUTName
             Case 1
                 myMechanism.FileS = TextTotal_TotalS.Text
-            Case 2
-                myMechanism.FileS = TextTotal_SolVectDUT.Text
             Case 3
+                myMechanism.FileS = TextTotal_SolVectDUT.Text
+            Case 2
                 Dim idx As Integer = InStrRev(TextTotal_Gardaren2PortDir.Text, "\")
                 ' The sample prefix is the last path segment with its final 11 characters dropped,
                 ' so a 15-character folder name gives a 4-character prefix. A segment shorter than

@@ -107,9 +107,11 @@ Partial Public Class Form1
             If Freq.Element(1, 1) < 10 Then XMAx = Freq.Element(NFreq, 1)
             If XMAx = 110 Then XStep = 10
 
+            myMechanismRepository = New MechanismRepository
             BuildMechanisms(IsSpecialMech)
             ' Processing stops here for this DUT without computing any solutions.
             If IsSpecialMech Then
+                Me.Enabled = True
                 PictureCalculate = False
                 ChangePicture()
                 Return

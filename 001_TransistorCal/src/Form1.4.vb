@@ -39,9 +39,14 @@ Partial Public Class Form1
                 ' Prepare space
                 Dim SP1 As RealMatrix = New RealMatrix(NFreq, 9)
                 Dim SP2 As RealMatrix = New RealMatrix(NFreq, 9)
-                ' read
-                Read(SP1, myMechanism.FileSP1)
-                Read(SP2, myMechanism.FileSP2)
+                ' read; a perturbed pair of error boxes from the Gardaren directory replaces SA and SB
+                If myMechanism.MechanismGroup = "EmbedGardaren" Then
+                    Read(SP1, myMechanism.FileEmbed)
+                    Read(SP2, myMechanism.FileEmbedAux)
+                Else
+                    Read(SP1, myMechanism.FileSP1)
+                    Read(SP2, myMechanism.FileSP2)
+                End If
                 For n = 1 To NFreq
                     Se(n).Element(1, 1) = toComplex(SP1.Element(n, 2), SP1.Element(n, 3))
                     Se(n).Element(1, 3) = toComplex(SP1.Element(n, 6), SP1.Element(n, 7))
@@ -228,13 +233,21 @@ Partial Public Class Form1
 
         End Select
         Dim m As Integer
+        ' A perturbed DUT measurement (PertDUT, or a solution of the index-file mode) replaces
+        ' STotal for its mechanism.
+        Dim SPerturbed As New RealMatrix(NFreq, 9)
+        Dim IsPerturbedDUT As Boolean = ComboBoxTotal.SelectedIndex <> 1 And myMechanism.MechanismGroup = "Total"
+        If IsPerturbedDUT Then
+            Read(SPerturbed, myMechanism.FileS)
+        End If
         For m = 1 To NFreq
             Dim S3(1, 1) As ComplexMatrix
             S3(1, 1) = New ComplexMatrix(2, 2)
             ' Load S-matrix for unknown
             ' Note: JSigma is stored as a residual from the mean
             S3(1, 1).Fill(STotal(m))
-            ' Only index 1 adds a deviate. Indices 0 and 2 use STotal(m) as measured.
+            ' Only index 1 adds a deviate. Indices 0 and 2 use STotal(m) as measured, or the
+            ' perturbed measurement of a Total mechanism.
             Select Case ComboBoxTotal.SelectedIndex
                 Case 1
                     ' First case is unimportant.  We will not use the total Jsigma in calculating the corrected solution.
@@ -262,7 +275,7 @@ Partial Public Class Form1
                         S3(1, 1).Element(2, 2) = S3(1, 1).Element(2, 2) + toComplex(JSigmaBD_Total.Element(12 * (m - 1) + 7, myMechanism.JsigmaIndex), JSigmaBD_Total.Element(12 * (m - 1) + 8, myMechanism.JsigmaIndex))
                     End If
                 Case 0, 2
-
+                    If IsPerturbedDUT Then S3(1, 1).Fill(SPerturbed.SMatrix(m))
             End Select
             Dim SFinal As ComplexMatrix = New ComplexMatrix(4, 4)
             ' ExtractSInt is used only for the StatistiCAL model with the interior box checked.

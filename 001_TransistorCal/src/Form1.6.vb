@@ -108,10 +108,10 @@ Partial Public Class Form1
     End Sub
     'Saves Jsigma-matrices for shared use by other applications
     Private Sub JsigmaMatricesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles JsigmaMatricesToolStripMenuItem.Click
-        SaveDataFile("S-parameter Jsigma matrix (binary)", "JSigma.bin", "")
-        SaveDataFile("S-parameter Jsigma matrix (text)", "JSigma.txt", "")
-        SaveDataFile("S-parameter block-diagonal Jsigma matrix (binary)", "JSigmaBD.bin", "")
-        SaveDataFile("S-parameter block-diagonal Jsigma matrix (text)", "JSigmaBD.txt", "")
+        SaveDataFile("S-parameter Jsigma matrix (binary)", "Jsigma.bin", "")
+        SaveDataFile("S-parameter Jsigma matrix (text)", "Jsigma.txt", "")
+        SaveDataFile("S-parameter block-diagonal Jsigma matrix (binary)", "JsigmaBD.bin", "")
+        SaveDataFile("S-parameter block-diagonal Jsigma matrix (text)", "JsigmaBD.txt", "")
     End Sub
 
     'Saves covariance matrices for shared use by other applications in text form
@@ -156,7 +156,7 @@ Partial Public Class Form1
         'to the current directory.  To fix this, the file is rewritten so that
         'the path points to the correct directory.  
         Dim InFilestr As New StreamReader(OldPath & "\MUF\" & "Spar.meas")
-        Dim OutFileStr As New StreamWriter(NewPath & "\MUF\" & "SPar.meas")
+        Dim OutFileStr As New StreamWriter(NewPath & "\MUF\" & "Spar.meas")
         Dim L As String
         While Not InFilestr.EndOfStream
             L = InFilestr.ReadLine()

@@ -17,7 +17,7 @@ Partial Public Class Form1
     ''' </summary>
     Dim DUTName As String
     ''' <summary>
-    ''' One MechanismRepository is created with each Form1 and lives as long as the form.
+    ''' A new MechanismRepository is made for each DUT that Calculate runs.
     ''' </summary>
     Dim myMechanismRepository As New MechanismRepository
     ''' <summary>
