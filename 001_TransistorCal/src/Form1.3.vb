@@ -143,7 +143,7 @@ Partial Public Class Form1
             fileColl = My.Computer.FileSystem.GetFiles(CalibratorTempFolder, _
              Microsoft.VisualBasic.FileIO.SearchOption.SearchAllSubDirectories, "*.*")
             For Each fileFound As String In fileColl
-                My.Computer.FileSystem.DeleteFile(fileFound, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin)
+                My.Computer.FileSystem.DeleteFile(fileFound)
             Next
 
             Dim k As Integer, IsBD As Boolean

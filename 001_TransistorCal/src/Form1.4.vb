@@ -62,7 +62,7 @@ Partial Public Class Form1
                 ' Isolation terms from an embedding file
                 If myMechanism.MechanismGroup = "Embed" And InStr(myMechanism.MechanismName, "IsolationOutsideReal") > 0 Then
                     PreturbedSolutionIsBlockDiagonal = True
-                    Dim SIsolation As RealMatrix = New RealMatrix(NFreq, 9)
+                    Dim SIsolation As RealMatrix = New RealMatrix(NFreq, 9, ".s2p")
                     Dim SIsolation2x2 As ComplexMatrix = New ComplexMatrix(2, 2)
                     Read(SIsolation, myMechanism.FileEmbed)
                     For n = 1 To NFreq
@@ -73,7 +73,7 @@ Partial Public Class Form1
                 End If
                 If myMechanism.MechanismGroup = "Embed" And InStr(myMechanism.MechanismName, "IsolationOutsideImag") > 0 Then
                     PreturbedSolutionIsBlockDiagonal = True
-                    Dim SIsolation As RealMatrix = New RealMatrix(NFreq, 9)
+                    Dim SIsolation As RealMatrix = New RealMatrix(NFreq, 9, ".s2p")
                     Dim SIsolation2x2 As ComplexMatrix = New ComplexMatrix(2, 2)
                     Read(SIsolation, myMechanism.FileEmbed)
                     For n = 1 To NFreq
@@ -85,7 +85,7 @@ Partial Public Class Form1
                 ' The Inside tags place the same values between ports 3 and 4 instead of 1 and 2.
                 If myMechanism.MechanismGroup = "Embed" And InStr(myMechanism.MechanismName, "IsolationInsideReal") > 0 Then
                     PreturbedSolutionIsBlockDiagonal = True
-                    Dim SIsolation As RealMatrix = New RealMatrix(NFreq, 9)
+                    Dim SIsolation As RealMatrix = New RealMatrix(NFreq, 9, ".s2p")
                     Dim SIsolation2x2 As ComplexMatrix = New ComplexMatrix(2, 2)
                     Read(SIsolation, myMechanism.FileEmbed)
                     For n = 1 To NFreq
@@ -96,7 +96,7 @@ Partial Public Class Form1
                 End If
                 If myMechanism.MechanismGroup = "Embed" And InStr(myMechanism.MechanismName, "IsolationInsideImag") > 0 Then
                     PreturbedSolutionIsBlockDiagonal = True
-                    Dim SIsolation As RealMatrix = New RealMatrix(NFreq, 9)
+                    Dim SIsolation As RealMatrix = New RealMatrix(NFreq, 9, ".s2p")
                     Dim SIsolation2x2 As ComplexMatrix = New ComplexMatrix(2, 2)
                     Read(SIsolation, myMechanism.FileEmbed)
                     For n = 1 To NFreq
@@ -188,7 +188,7 @@ Partial Public Class Form1
             ' yields S11 = S22 = -1/3, S13 = S24 = 2/3, and zero crossing terms.
             Case 4 ' Turn a 500 Ohm 2-port into 4-port single-ended network with isolators.
                 PreturbedSolutionIsBlockDiagonal = False
-                Dim SE2 As RealMatrix = New RealMatrix(NFreq, 9)
+                Dim SE2 As RealMatrix = New RealMatrix(NFreq, 9, ".s2p")
                 Dim SF As ComplexMatrix = New ComplexMatrix(2, 2)
                 Dim S0 As ComplexMatrix = New ComplexMatrix(2, 2)
                 Dim TDirect As ComplexMatrix = New ComplexMatrix(2, 2)
@@ -235,7 +235,7 @@ Partial Public Class Form1
         Dim m As Integer
         ' A perturbed DUT measurement (PertDUT, or a solution of the index-file mode) replaces
         ' STotal for its mechanism.
-        Dim SPerturbed As New RealMatrix(NFreq, 9)
+        Dim SPerturbed As New RealMatrix(NFreq, 9, ".s2p")
         Dim IsPerturbedDUT As Boolean = ComboBoxTotal.SelectedIndex <> 1 And myMechanism.MechanismGroup = "Total"
         If IsPerturbedDUT Then
             Read(SPerturbed, myMechanism.FileS)
