@@ -154,7 +154,7 @@ Public Class ConditionSupport
             Return ReturnNameList
         End Get
     End Property
-    Public ReadOnly Property IsRealMatrix(ByVal Name As String) As Boolean
+    Default Public ReadOnly Property IsRealMatrix(ByVal Name As String) As Boolean
         Get
             Dim index As Integer = IndexFromName(Name)
             If index < 0 Then

@@ -226,7 +226,7 @@ Public Class Evaluate
                     s = False
             End Select
             ' Only the keyword operators get their own token; other names stay "id".
-            If s Then e_tok = LCase(e_spelling)
+            If Not s Then e_tok = LCase(e_spelling)
         ElseIf lc = "<" Or lc = ">" Then
             e_tok = c
             c = Left(e_input, 1)

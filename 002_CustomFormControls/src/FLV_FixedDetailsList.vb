@@ -775,11 +775,13 @@ Public Class FLV_FixedDetailsList : Inherits ListView
 
         ' Retries until Load succeeds, for example while another process still holds the file.
         ' Between tries it spins 100 square roots and pumps messages so the window keeps
-        ' responding. A file that never loads keeps this loop running.
+        ' responding. A file that is not XML gives no values.
         Do
             Try
                 xmlDoc.Load(FileName)
                 Exit Do
+            Catch ex As Xml.XmlException
+                Return ""
             Catch ex As Exception
                 Dim x As Double = 1.1
                 For i = 1 To 100

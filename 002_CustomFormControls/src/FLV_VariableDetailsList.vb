@@ -1028,10 +1028,12 @@ Public Class FLV_VariableDetailsList
         Dim doc As New System.Xml.XmlDocument
 
 ' The load is retried until it succeeds. Between attempts, 100 Application.DoEvents calls let the
-' window process messages.
+' window process messages. A file that is not XML gives no values.
 Tryagain:
         Try
             doc.Load(FileName)
+        Catch ex As System.Xml.XmlException
+            Return ""
         Catch ex As System.Exception 'probably an IO failure where the log file is, so try again
             Dim s As Double = 1.1
             For i = 1 To 100

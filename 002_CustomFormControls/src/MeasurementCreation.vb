@@ -566,13 +566,13 @@ Public Class MeasurementCreation
             Return MeasurementDocumentation
         End Get
         Set(ByVal value As String)
-            'convert "&" to "&amp"
+            'convert "&" to "&amp;"
             'convert "<" to "^lt"
             'convert ">" to "^gt"
             'convert (char)34 to "^quot"
             'convert "'" to "^apos"
             'convert cr/lf etc to ""&#13;&#10;" etc.
-            Dim tValue As String = value.Replace("&", "&amp")
+            Dim tValue As String = value.Replace("&", "&amp;")
             tValue = tValue.Replace("<", "^lt")
             tValue = tValue.Replace(">", "^gt")
             tValue = tValue.Replace(Chr(34), "^quot")

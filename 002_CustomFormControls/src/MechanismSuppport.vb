@@ -321,10 +321,10 @@ Imports System.IO
         Dim i As Integer = -1
         i = MechanismList1.Index(TrialName)
         If i >= 0 Then
-            ' The generator is built only during initialization. Uniform-radius reuses code 1 (the
+            ' The generator is built during initialization (or on first use). Uniform-radius reuses code 1 (the
             ' rectangular code) and Gaussian-radius reuses code 4 (the Gaussian code), so each
             ' radius below is built from two such draws.
-            If MechanismList1.InitializeFlag Then
+            If MechanismList1.InitializeFlag OrElse myRandom Is Nothing Then
                 Dim DistributionType As Integer
                 DistributionType = DistributionTypeSelectedIndex + 1
                 If DistributionTypeSelectedIndex = 4 Then
@@ -336,9 +336,10 @@ Imports System.IO
                 Dim MechanismDOF As Double
                 MechanismDOF = MechanismList1.dof(i)
                 myRandom = New RandomNumbers.RndSet(TrialName, DistributionType, MechanismDOF)
-            Else
-                ' Reseeded on every call from the name plus Pointer. This requires an earlier
-                ' initializing call, or myRandom is Nothing.
+            End If
+            If Not MechanismList1.InitializeFlag Then
+                ' Reseeded on every call from the name plus Pointer. A support that saw no
+                ' initializing call gets its generator made just above.
                 myRandom.ResetSeed(TrialName + MechanismList1.Pointer.ToString)
             End If
         End If

@@ -43,6 +43,14 @@ Public Class RandomNumbers
             mySeed = NewSeed
         End Sub
 
+        ''' <summary>
+        ''' The next draw, without Gaussian truncation (callers apply their own limits). NewDistribution
+        ''' of 0 or below uses the distribution given to the constructor.
+        ''' </summary>
+        Public Function Out(ByVal NewDistribution As Integer) As Double
+            Return NewRandomNumber(NewDistribution, 0.0, 0.0)
+        End Function
+
         Private Function OldRndFromHash(Hash As String) As Double
             Dim RndNumber As Double
             Dim ModRndNumber As Double
