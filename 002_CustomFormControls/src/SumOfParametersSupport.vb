@@ -39,11 +39,11 @@ Public Class SumOfParametersSupport
                 For Each MechanismElement As System.Xml.XmlElement In MechanismList.ChildNodes
                     ' Each mechanism is stored at its own Index attribute. All slots from 0 to
                     ' Count-1 must be filled, because MechanismValue visits every one of them.
-                    Dim index As Integer = CInt(Val(MechanismElement.Attributes.Item("Index").Value))
+                    Dim index As Integer = CInt(Val(MechanismElement.Attributes("Index").Value))
                     For Each MechanismObjectElement As System.Xml.XmlElement In MechanismElement.ChildNodes
                         ' Only the child object with Index 1 is loaded. Its first child becomes
                         ' the root of a new document for MechanismSuppport.
-                        If CInt(MechanismObjectElement.Attributes.Item("Index").Value) = 1 Then
+                        If CInt(MechanismObjectElement.Attributes("Index").Value) = 1 Then
                             Dim MechanismObjectValues As System.Xml.XmlElement = MechanismObjectElement.FirstChild
                             Dim newDoc As System.Xml.XmlDocument = New System.Xml.XmlDocument
                             Dim dec As System.Xml.XmlDeclaration = newDoc.CreateXmlDeclaration("1.0", Nothing, Nothing)
@@ -51,7 +51,7 @@ Public Class SumOfParametersSupport
                             Dim ImportedNode As System.Xml.XmlNode = newDoc.ImportNode(MechanismObjectValues, True)
                             newDoc.AppendChild(ImportedNode)
                             myMechanisms(index) = New MechanismSuppport(newDoc)
-                            myNames(index) = MechanismElement.Attributes.Item("Text").Value
+                            myNames(index) = MechanismElement.Attributes("Text").Value
                         End If
                     Next
                 Next
