@@ -345,7 +345,12 @@ Public Module MenuModule
     ''' </summary>
     Public Sub ExpandXMLMenu(ByRef Doc As XmlDocument, Optional ByVal Archive As Boolean = False)
         If Doc Is Nothing OrElse Doc.DocumentElement Is Nothing Then Return
+        ' The rows are listed before any element is added under them.
+        Dim SubItems As New List(Of XmlElement)
         For Each SubElem As XmlElement In Doc.DocumentElement.SelectNodes("//Item/SubItem")
+            SubItems.Add(SubElem)
+        Next
+        For Each SubElem As XmlElement In SubItems
             If TypeOf SubElem.FirstChild Is XmlElement Then Continue For
             Dim FileName As String = SubElem.GetAttribute("Text")
             If FileName = "" OrElse Not File.Exists(FileName) Then Continue For
