@@ -43,4 +43,32 @@ Public Class SupportTests
         ' Sensitivity step: value plus the rectangular limit over sqrt(3).
         Assert.Equal(0.0025 + 0.0001 / Math.Sqrt(3), New MechanismSuppport(Doc).MechanismValue(ML), 12)
     End Sub
+    <Fact>
+    Public Sub PCAKeepsTheCovarianceOfTheDeviationsInFewerVectors()
+        ' Nominal plus three perturbed results whose deviations span only two directions.
+        Dim Results(3) As RealMatrix
+        For k = 0 To 3
+            Results(k) = New RealMatrix(2, 3, ".s1p")
+            For i = 1 To 2
+                Results(k)(i, 1) = i
+                Results(k)(i, 2) = 0.5 + If(k = 1 Or k = 3, 0.01 * i, 0.0)
+                Results(k)(i, 3) = -0.2 + If(k = 2 Or k = 3, 0.02, 0.0)
+            Next
+        Next
+        Dim Components = AnalysisModule.PCA(Results, 1, True, True)
+        Assert.Equal(3, Components.Length)
+        Assert.Equal(1.0, Components(1)(1, 1), 12)
+        For a = 0 To 5
+            For b = 0 To 5
+                Dim Expected As Double = 0, Actual As Double = 0
+                For k = 1 To 3
+                    Expected += (Results(k)(a \ 3 + 1, a Mod 3 + 1) - Results(0)(a \ 3 + 1, a Mod 3 + 1)) * (Results(k)(b \ 3 + 1, b Mod 3 + 1) - Results(0)(b \ 3 + 1, b Mod 3 + 1))
+                Next
+                For k = 1 To 2
+                    Actual += (Components(k)(a \ 3 + 1, a Mod 3 + 1) - Results(0)(a \ 3 + 1, a Mod 3 + 1)) * (Components(k)(b \ 3 + 1, b Mod 3 + 1) - Results(0)(b \ 3 + 1, b Mod 3 + 1))
+                Next
+                Assert.Equal(Expected, Actual, 12)
+            Next
+        Next
+    End Sub
 End Class
