@@ -4,7 +4,6 @@ Imports System.Drawing
 Imports Agilent.SA.Vsa
 Imports System.IO
 Imports System.Runtime.Serialization.Formatters.Binary
-Imports alglib
 Partial Public Module ModelModule
 #Region " Sequence Operators (1 to 99)"
     ''' <summary>
