@@ -20,7 +20,31 @@ Public Class CascadeSupport
     <NonSerialized()> Private myElements() As Object
     Private ElementCount As Integer = 0
 
+    ''' <summary>
+    ''' The menu and its arguments, kept so that a copy made by serialization (as part of a
+    ''' ConditionSupport, say) builds its elements again.
+    ''' </summary>
+    Private myXml As String
+    Private myDLLPath As String
+    Private myMultipleModelInputIndex As Integer
+
     Public Sub New(ByVal Doc As XmlDocument, ByVal DLLPath As String, Optional ByVal MultipleModelInputIndex As Integer = -1)
+        myXml = Doc.OuterXml
+        myDLLPath = DLLPath
+        myMultipleModelInputIndex = MultipleModelInputIndex
+        Build(Doc)
+    End Sub
+
+    <System.Runtime.Serialization.OnDeserialized()>
+    Private Sub Rebuild(ByVal context As System.Runtime.Serialization.StreamingContext)
+        Dim Doc As New XmlDocument
+        Doc.LoadXml(myXml)
+        Build(Doc)
+    End Sub
+
+    Private Sub Build(ByVal Doc As XmlDocument)
+        Dim DLLPath As String = myDLLPath
+        Dim MultipleModelInputIndex As Integer = myMultipleModelInputIndex
         Dim Root As XmlElement = Doc.DocumentElement
         Dim List As XmlElement = CType(Root.SelectSingleNode("Controls/CascadeElements"), XmlElement)
         If List Is Nothing Then Throw New ApplicationException("CascadeSupport: the menu has no cascade elements.")
