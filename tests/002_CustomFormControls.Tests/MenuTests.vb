@@ -154,4 +154,24 @@ Public Class MenuTests
             Next
         Next
     End Sub
+    Public Class StartFrequencyForm
+        Inherits Form
+        Public StartFrequency As New TextBox With {.Name = "StartFrequency", .Tag = "MenuItem", .Text = "1.0"}
+        Public Files As New ListView With {.Name = "Files", .Tag = "MenuItemNew"}
+        Public Sub New()
+            Text = "Cascade"
+            Controls.AddRange({StartFrequency, Files})
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub NewMenuRestoresTheDesignValuesAndEmptiesTheLists()
+        Using F As New StartFrequencyForm
+            F.StartFrequency.Text = "7"
+            F.Files.Items.Add(New ListViewItem({"a", "C:\a.s2p"}))
+            MenuModule.NewMenu(F, Nothing, True, "MenuItem")
+            Assert.Equal("1.0", F.StartFrequency.Text)
+            Assert.Equal(0, F.Files.Items.Count)
+        End Using
+    End Sub
 End Class
