@@ -78,7 +78,7 @@ Partial Public Module ModelModule
                 Sej.Element(2, 2) = Sej.Element(1, 1)
                 ' The matched delay has zero reflection and transmission Exp(-Z0 * Mu_r) in both
                 ' directions.
-                Sej.Element(2, 1) = Exp(-Z0 * Mu_r)
+                Sej.Element(2, 1) = modComplexFunctions.Exp(-Z0 * Mu_r)
                 Sej.Element(1, 2) = Sej.Element(2, 1)
                 Dim Seg1g2 As ComplexMatrix = CascadeSParams(CascadeSParams(Scen, Sej), Smid)
 
@@ -88,7 +88,7 @@ Partial Public Module ModelModule
                 Smid.Element(2, 2) = Scen.Element(1, 1)
                 Sej.Element(1, 1) = toComplex(0, 0)
                 Sej.Element(2, 2) = Sej.Element(1, 1)
-                Sej.Element(2, 1) = Exp(-Z01 * Mu_r)
+                Sej.Element(2, 1) = modComplexFunctions.Exp(-Z01 * Mu_r)
                 Sej.Element(1, 2) = Sej.Element(2, 1)
                 DisplacedShort = CascadeSParams(CascadeSParams(Scen, Sej), Smid)
                 ' The first displaced section is cascaded with the second.
@@ -534,7 +534,7 @@ Partial Public Module ModelModule
                 ParaSm.Element(2, 2) = Scen.Element(1, 1)
                 Sej.Element(1, 1) = toComplex(0, 0)
                 Sej.Element(2, 2) = Sej.Element(1, 1)
-                Sej.Element(2, 1) = Exp(-Z0 * L_g)
+                Sej.Element(2, 1) = modComplexFunctions.Exp(-Z0 * L_g)
                 Sej.Element(1, 2) = Sej.Element(2, 1)
                 ' Seg1 is the pin-depth gap. It has inner diameter D_g and length L_g.
                 Dim Seg1 As ComplexMatrix = CascadeSParams(CascadeSParams(Scen, Sej), ParaSm)
@@ -549,7 +549,7 @@ Partial Public Module ModelModule
                 Sej.Element(2, 2) = Sej.Element(1, 1)
                 ' The remaining length is W_g - L_g with the full inner diameter D1. W_g below L_g
                 ' gives a negative length.
-                Sej.Element(2, 1) = Exp(-Z0 * (W_g - L_g))
+                Sej.Element(2, 1) = modComplexFunctions.Exp(-Z0 * (W_g - L_g))
                 Sej.Element(1, 2) = Sej.Element(2, 1)
                 Sej = CascadeSParams(CascadeSParams(Scen, Sej), ParaSm)
                 Dim Seg2 As ComplexMatrix = CascadeSParams(Seg1, Sej)

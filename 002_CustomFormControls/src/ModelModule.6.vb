@@ -50,8 +50,8 @@ Partial Public Module ModelModule
                 ' rad/s.
                 Temp2 = 6.2831853071794 * MechanismList1.FrequencyList.Element(iFreq, 1) * 1.0E+09
                 ' Calculate the S-parameters for the transmission line.
-                Dim Zref As Complex = Sqrt(toComplex(ZL, Temp2 * VPH) / toComplex(ZLO, Temp2 * VPHO))
-                GAMMACPW = Sqrt(toComplex(ZL, Temp2 * VPH) * toComplex(ZLO, Temp2 * VPHO))
+                Dim Zref As Complex = modComplexFunctions.Sqrt(toComplex(ZL, Temp2 * VPH) / toComplex(ZLO, Temp2 * VPHO))
+                GAMMACPW = modComplexFunctions.Sqrt(toComplex(ZL, Temp2 * VPH) * toComplex(ZLO, Temp2 * VPHO))
                 ' The square root has two signs. Keeping the imaginary part non-negative fixes the
                 ' phase direction of Exp(-GAMMACPW * LCPW) at every frequency point.
                 If GAMMACPW.Im < 0 Then GAMMACPW = -GAMMACPW
@@ -70,7 +70,7 @@ Partial Public Module ModelModule
                 TempCMatS12.Element(2, 2) = TempCMatS12.Element(1, 1)
                 ' GAMMACPW * LCPW must be dimensionless, so LCPW has to be in the length unit
                 ' behind the per-length values from CPWPAR1.
-                TempCMatS12.Element(2, 1) = Exp(-GAMMACPW * LCPW)
+                TempCMatS12.Element(2, 1) = modComplexFunctions.Exp(-GAMMACPW * LCPW)
                 TempCMatS12.Element(1, 2) = TempCMatS12.Element(2, 1)
                 TempCMatS11 = CascadeSParams(CascadeSParams(TempCMatS11, TempCMatS12), TempCMatS22)
                 Spout.SMatrix(iFreq) = TempCMatS11
@@ -202,8 +202,8 @@ Partial Public Module ModelModule
                 If ErrorNumber > 0 Then CPWPAR1_Error(ErrorNumber, MechanismList1)
                 Temp2 = 6.2831853071794 * MechanismList1.FrequencyList.Element(iFreq, 1) * 1.0E+09
                 ' Calculate the S-parameters for the transmission line.
-                Dim Zref As Complex = Sqrt(toComplex(ZL, Temp2 * VPH) / toComplex(ZLO, Temp2 * VPHO))
-                GAMMACPW = Sqrt(toComplex(ZL, Temp2 * VPH) * toComplex(ZLO, Temp2 * VPHO))
+                Dim Zref As Complex = modComplexFunctions.Sqrt(toComplex(ZL, Temp2 * VPH) / toComplex(ZLO, Temp2 * VPHO))
+                GAMMACPW = modComplexFunctions.Sqrt(toComplex(ZL, Temp2 * VPH) * toComplex(ZLO, Temp2 * VPHO))
                 ' Same sign rule as the other line model: the imaginary part is kept non-negative
                 ' before it enters Exp.
                 If GAMMACPW.Im < 0 Then GAMMACPW = -GAMMACPW
@@ -213,7 +213,7 @@ Partial Public Module ModelModule
                 TempCMatS22.Element(2, 2) = TempCMatS11.Element(1, 1)
                 TempCMatS12.Element(1, 1) = toComplex(0.0#, 0.0#)
                 TempCMatS12.Element(2, 2) = TempCMatS12.Element(1, 1)
-                TempCMatS12.Element(2, 1) = Exp(-GAMMACPW * LCPW)
+                TempCMatS12.Element(2, 1) = modComplexFunctions.Exp(-GAMMACPW * LCPW)
                 TempCMatS12.Element(1, 2) = TempCMatS12.Element(2, 1)
                 TempCMatS11 = CascadeSParams(CascadeSParams(TempCMatS11, TempCMatS12), TempCMatS22)
                 Spout.SMatrix(iFreq) = TempCMatS11
@@ -750,7 +750,7 @@ Partial Public Module ModelModule
                 ' Abs lets Temp go negative when b is larger than b_Ideal. The divisor 1 - Temp
                 ' equals KSQUARED, so b = 0 divides by zero. With Temp = 0.5 the bracket is 2 *
                 ' Log(4) / 0.5 + 1, about 6.545, plus the small guide-wavelength term.
-                B_Y0_effective = B_Y0_effective * (2 * Log(2 / Abs(Temp)) / (1 - Temp) _
+                B_Y0_effective = B_Y0_effective * (2 * Math.Log(2 / Math.Abs(Temp)) / (1 - Temp) _
                 + 1 + 1.0625 * (b_Ideal / LambdaG_Meters(a_Ideal, FGHz)) ^ 2)
             End If
         End Sub ' Height change

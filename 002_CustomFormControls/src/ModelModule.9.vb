@@ -42,7 +42,7 @@ Partial Public Module ModelModule
                 ' Zero reflection at both ports makes the element matched.
                 myS2P.Element(1, 1) = toComplex(0, 0)
                 myS2P.Element(2, 2) = myS2P.Element(1, 1)
-                myS2P.Element(2, 1) = A * Exp(toComplex(0, theta0))
+                myS2P.Element(2, 1) = A * modComplexFunctions.Exp(toComplex(0, theta0))
                 ' S12 is set equal to S21, so the element is reciprocal.
                 myS2P.Element(1, 2) = myS2P.Element(2, 1)
                 SParams.SMatrix(i) = myS2P
@@ -169,7 +169,7 @@ Partial Public Module ModelModule
                 myS2P.Element(1, 1) = toComplex(0, 0)
                 myS2P.Element(2, 2) = myS2P.Element(1, 1)
                 ' Unit magnitude, so the thru adds phase but no loss.
-                myS2P.Element(2, 1) = Exp(toComplex(0, theta0))
+                myS2P.Element(2, 1) = modComplexFunctions.Exp(toComplex(0, theta0))
                 myS2P.Element(1, 2) = myS2P.Element(2, 1)
                 SParams.SMatrix(i) = myS2P
             Next i
@@ -407,7 +407,7 @@ Partial Public Module ModelModule
                 ' about 6.283E+9 rad/s.
                 Dim Omega0 As Double = 2.0 * PI * MechanismList1.FrequencyList.Element(i, 1) * 1.0E+9
                 Dim C0 As Double = 299792458.0
-                gamma = Omega0 / C0 * Sqrt(-toComplex(EpsEff.Element(i, 2), EpsEff.Element(i, 3)))
+                gamma = Omega0 / C0 * modComplexFunctions.Sqrt(-toComplex(EpsEff.Element(i, 2), EpsEff.Element(i, 3)))
                 If (gamma.Im < 0.0) Then gamma = -gamma
                 ' The gamma used for S21 is taken per row from Z0GammaEff columns 4 and 5.
                 gamma = toComplex(Z0GammaEff.Element(i, 4), Z0GammaEff.Element(i, 5))
@@ -417,7 +417,7 @@ Partial Public Module ModelModule
                 ' Loss comes from the real part of gamma and phase from the imaginary part. For
                 ' example, gamma = 0.1 + j*pi and length 0.5 give |S21| = exp(-0.05) = 0.951 with
                 ' a phase of -pi/2. Length must be in the inverse of gamma's length unit.
-                myS2P.Element(2, 1) = Exp(-gamma * length)
+                myS2P.Element(2, 1) = modComplexFunctions.Exp(-gamma * length)
                 myS2P.Element(1, 2) = myS2P.Element(2, 1)
 
                 ' With zero or negative capacitance the impedance steps are skipped and the line
