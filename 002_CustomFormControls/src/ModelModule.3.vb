@@ -197,7 +197,7 @@ Partial Public Module ModelModule
 
 #End Region
 
-    <Serializable()> Public Class Dummy
+    <Serializable()> Partial Public Class Dummy
         Implements System.ICloneable
         ''' <summary>
         ''' This is a deep copy by binary serialization round-trip. Every field must be serializable
