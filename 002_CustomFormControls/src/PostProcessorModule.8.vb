@@ -16,6 +16,130 @@ Partial Public Module PostProcessorModule
     Partial Public Class Post_AdjustCouplingCoef
         Implements System.ICloneable
         Private myPullDownSelection1 As Integer
+        Private myPullDownSelection2 As Integer = -1
+        Private myPullDownSelection3 As Integer = -1
+        Private myTextBoxContents As String = ""
+
+        Public Function Clone() As Object Implements System.ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
+        Public ReadOnly Property getAllMultipleMeasurementsAtOnce() As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+        Public ReadOnly Property setFrequencyList() As Integer
+            Get
+                Return 0
+            End Get
+        End Property
+        Public ReadOnly Property setTimeList() As Integer
+            Get
+                Return -1
+            End Get
+        End Property
+        Public ReadOnly Property getMultipleMeasurements() As String
+            Get
+                Return ""
+            End Get
+        End Property
+        Public ReadOnly Property getTextBoxDescription() As String
+            Get
+                Return ""
+            End Get
+        End Property
+        Public WriteOnly Property setTextBoxContents() As String
+            Set(ByVal value As String)
+                myTextBoxContents = value
+            End Set
+        End Property
+        Public ReadOnly Property getResetOnPullDownSelect() As Boolean()
+            Get
+                Return {False, False, False}
+            End Get
+        End Property
+        Public ReadOnly Property getNameList() As String()
+            Get
+                Return {"Calibration coefficients (.s4p ... .s16p, or StatistiCAL solution vector)", _
+                        "Line length (m, .parameter)", _
+                        "Substrate thickness (m, .parameter)", _
+                        "Substrate relative dielectric constant (.parameter)", _
+                        "Spacer thickness (m, .parameter)", _
+                        "Spacer relative dielectric constant (.parameter)"}
+            End Get
+        End Property
+        Public ReadOnly Property SetFileExtensions() As String()
+            Get
+                Return {".meas", ".s4p", ".s6p", ".s8p", ".s10p", ".s12p", ".s14p", ".s16p", ".parameter"}
+            End Get
+        End Property
+        Public ReadOnly Property getPullDownList1() As String()
+            Get
+                Return {"4x4 calibration coefficients", _
+                        "6x6 calibration coefficients", _
+                        "8x8 calibration coefficients", _
+                        "10x10 calibration coefficients", _
+                        "12x12 calibration coefficients", _
+                        "14x14 calibration coefficients", _
+                        "16x16 calibration coefficients", _
+                        "StatistiCAL solution vector file"}
+            End Get
+        End Property
+        Public ReadOnly Property getPullDownList2() As String()
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public ReadOnly Property getPullDownList3() As String()
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public WriteOnly Property setPullDownSelections() As Integer()
+            Set(ByVal value As Integer())
+                myPullDownSelection1 = value(0)
+                myPullDownSelection2 = value(1)
+                myPullDownSelection3 = value(2)
+            End Set
+        End Property
+        Public ReadOnly Property getDescription() As String()
+            Get
+                Return {"This post processor multiplies the cross-talk (coupling) terms of calibration coefficients by the phase delay of a line of the given length over a substrate and spacer.", _
+                        Nothing, _
+                        "Diagonal terms and the terms coupling port n to port n+N/2 are left unchanged. For a StatistiCAL solution vector the last four complex terms are adjusted.", _
+                        Nothing, _
+                        "With both a substrate and a spacer the effective dielectric constant of the two layers is used."}
+            End Get
+        End Property
+        Public ReadOnly Property getResultExtension() As String
+            Get
+                Select Case myPullDownSelection1
+                    Case 1 : Return ".s6p"
+                    Case 2 : Return ".s8p"
+                    Case 3 : Return ".s10p"
+                    Case 4 : Return ".s12p"
+                    Case 5 : Return ".s14p"
+                    Case 6 : Return ".s16p"
+                    Case 7 : Return ".meas"
+                    Case Else : Return ".s4p"
+                End Select
+            End Get
+        End Property
+        Public ReadOnly Property getTitle() As String
+            Get
+                Return "Adjust phase of calibration cross-talk terms"
+            End Get
+        End Property
+        Public ReadOnly Property setConditionLocations() As Integer()
+            Get
+                Return {-1}
+            End Get
+        End Property
+        Public ReadOnly Property setConditionNameList() As String()
+            Get
+                Return {""}
+            End Get
+        End Property
 
 #Region "Classes for Post Processing"
         ''' <summary>
@@ -30,8 +154,7 @@ Partial Public Module PostProcessorModule
             Dim SubRelDielConst As Double = MechValues(3).MechanismValue(MechanismList1) 'Relative dielectric constant of substrate
             Dim SpacerThick As Double = MechValues(4).MechanismValue(MechanismList1)
             Dim SpacerRelDielConst As Double = MechValues(5).MechanismValue(MechanismList1)
-            ' For the 4x4, 6x6 and 8x8 choices this equals the matrix dimension; zero selects the
-            ' solution-vector path below.
+            ' This equals the matrix dimension; zero selects the solution-vector path below.
             Dim RefImpedance As Integer
 
             RefImpedance = 4
@@ -66,28 +189,28 @@ Partial Public Module PostProcessorModule
                         MechanismList1.ErrorReport = "The calibration file was not a 10x10 scattering-parameter matrix"
                         Return myMeas.ToArray
                     Else
-                        RefImpedance = 8
+                        RefImpedance = 10
                     End If
                 Case 4 '12x12
                     If Not myMeas.NCols = 289 Then
                         MechanismList1.ErrorReport = "The calibration file was not a 12x12 scattering-parameter matrix"
                         Return myMeas.ToArray
                     Else
-                        RefImpedance = 8
+                        RefImpedance = 12
                     End If
                 Case 5 '14x14
                     If Not myMeas.NCols = 393 Then
                         MechanismList1.ErrorReport = "The calibration file was not a 14x14 scattering-parameter matrix"
                         Return myMeas.ToArray
                     Else
-                        RefImpedance = 8
+                        RefImpedance = 14
                     End If
                 Case 6 '16x16
                     If Not myMeas.NCols = 513 Then
                         MechanismList1.ErrorReport = "The calibration file was not a 16x16 scattering-parameter matrix"
                         Return myMeas.ToArray
                     Else
-                        RefImpedance = 8
+                        RefImpedance = 16
                     End If
                 Case 7 'StatistiCAL Solution Vector File
                     If Not myMeas.NCols = 41 Then
