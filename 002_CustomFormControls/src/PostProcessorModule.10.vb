@@ -10,7 +10,7 @@ Imports Complex_Number_Class.modComplexFunctions
 Imports CustomFormControls.modRealFunctions
 Imports CustomFormControls.CalFileObject
 Imports CustomFormControls.MenuModule
-Imports CustomFormControls.XAlglib
+Imports XAlglib
 Imports CustomFormControls.PostProcessorModule
 
 
@@ -125,7 +125,7 @@ Partial Public Module PostProcessorModule
                         ' 1. For example, start 50 with limit 10 gives scale 60, and the solver
                         ' sees 50/60 ≈ 0.83. This matters because the 0.001 differentiation step
                         ' below is applied in scaled units.
-                        myScales(counter4) = Abs(myDistributionLimits(counter)) + Abs(myNewValues(counter))
+                        myScales(counter4) = Math.Abs(myDistributionLimits(counter)) + Math.Abs(myNewValues(counter))
                         ' A zero scale would divide by zero when x is scaled.
                         If myScales(counter4) = 0 Then myScales(counter4) = 1
                     End If

@@ -39,10 +39,10 @@ Partial Public Module PostProcessorModule
             Next i
 
 
-            mySE12.set_Element(1, 1, toComplex(1, 0))
-            mySE12.set_Element(2, 2, toComplex(1, 0))
-            mySE21.set_Element(1, 1, toComplex(1, 0))
-            mySE21.set_Element(2, 2, toComplex(1, 0))
+            mySE12.Element(1, 1) = toComplex(1, 0)
+            mySE12.Element(2, 2) = toComplex(1, 0)
+            mySE21.Element(1, 1) = toComplex(1, 0)
+            mySE21.Element(2, 2) = toComplex(1, 0)
             'S11, S21, S22
             Dim number_unknowns_per_coupling As Integer = 8
             If (myPullDownSelection2 = 1) Then number_unknowns_per_coupling -= 2 'eliminate S12 in
@@ -68,15 +68,15 @@ Partial Public Module PostProcessorModule
                 For j As Integer = 0 To myNumberCouplingMeasurements - 1
                     mySraw(j).Fill(mySPmeas(j).SMatrix(i))
                     mySdut(j).Fill(mySraw(j))
-                    mySdut(j).set_Element(1, 2, toComplex(0, 0))
-                    mySdut(j).set_Element(2, 1, toComplex(0, 0))
+                    mySdut(j).Element(1, 2) = toComplex(0, 0)
+                    mySdut(j).Element(2, 1) = toComplex(0, 0)
                     If Not MechanismList1.InitializeFlag Then
                         If Not IsNothing(ResidualYs) Then
                             ' No sqrt_dof or weight is used here, so the target is parameter
                             ' times Sqrt(dof_factor) times residual. For example, dof_factor
                             ' 2.5 scales by about 1.58.
-                            mySdut(j).set_Element(1, 2, myParameterValues(j) * Sqrt(dof_factor) * ResidualYs(j).get_Element(i, 1))
-                            mySdut(j).set_Element(2, 1, mySdut(j).get_Element(1, 2))
+                            mySdut(j).Element(1, 2) = myParameterValues(j) * Sqrt(dof_factor) * ResidualYs(j).Element(i, 1)
+                            mySdut(j).Element(2, 1) = mySdut(j).Element(1, 2)
                         End If
                     End If
                 Next j
@@ -131,7 +131,7 @@ Partial Public Module PostProcessorModule
                 ResidualYs(j) = New ComplexMatrix(mySolution.NRows, 1)
 
                 For i As Integer = 1 To MechanismList1.FrequencyList.NRows
-                    ResidualYs(j).set_Element(i, 1, 0.5 * (toComplex(CalKitResiduals.get_Element(i, 4), CalKitResiduals.get_Element(i, 5)) + toComplex(CalKitResiduals.get_Element(i, 6), CalKitResiduals.get_Element(i, 7))))
+                    ResidualYs(j).Element(i, 1) = 0.5 * (toComplex(CalKitResiduals.Element(i, 4), CalKitResiduals.Element(i, 5)) + toComplex(CalKitResiduals.Element(i, 6), CalKitResiduals.Element(i, 7)))
                 Next i
             Next j
         End Sub
@@ -142,20 +142,20 @@ Partial Public Module PostProcessorModule
         ''' </summary>
         Public Sub function2_fvec(ByVal Beta As Double(), ByVal DeltaS As Double(), ByVal obj As Object)
 
-            mySE11.set_Element(1, 2, toComplex(Beta(0), Beta(1)))
-            mySE11.set_Element(2, 1, toComplex(Beta(0), Beta(1)))
-            mySE21.set_Element(1, 2, toComplex(Beta(2), Beta(3)))
-            mySE12.set_Element(2, 1, toComplex(Beta(2), Beta(3)))
+            mySE11.Element(1, 2) = toComplex(Beta(0), Beta(1))
+            mySE11.Element(2, 1) = toComplex(Beta(0), Beta(1))
+            mySE21.Element(1, 2) = toComplex(Beta(2), Beta(3))
+            mySE12.Element(2, 1) = toComplex(Beta(2), Beta(3))
             If myPullDownSelection2 <= 0 Then
-                mySE12.set_Element(1, 2, toComplex(Beta(6), Beta(7)))
-                mySE21.set_Element(2, 1, toComplex(Beta(6), Beta(7)))
+                mySE12.Element(1, 2) = toComplex(Beta(6), Beta(7))
+                mySE21.Element(2, 1) = toComplex(Beta(6), Beta(7))
             Else
-                mySE12.set_Element(1, 2, toComplex(Beta(2), Beta(3)))
-                mySE21.set_Element(2, 1, toComplex(Beta(2), Beta(3)))
+                mySE12.Element(1, 2) = toComplex(Beta(2), Beta(3))
+                mySE21.Element(2, 1) = toComplex(Beta(2), Beta(3))
             End If
 
-            mySE22.set_Element(1, 2, toComplex(Beta(4), Beta(5)))
-            mySE22.set_Element(2, 1, toComplex(Beta(4), Beta(5)))
+            mySE22.Element(1, 2) = toComplex(Beta(4), Beta(5))
+            mySE22.Element(2, 1) = toComplex(Beta(4), Beta(5))
 
             Dim SparContinuedCoupled As New ComplexMatrix(2, 2)
 
@@ -165,8 +165,8 @@ Partial Public Module PostProcessorModule
 
                 SparContinuedCoupled = ((mySE21 * SparContinuedCoupled * mySE12 + mySE22) ^ -1) - mySdut(i)
 
-                DeltaS(i * 2) = (SparContinuedCoupled.get_Element(1, 2).Re + SparContinuedCoupled.get_Element(2, 1).Re) / 2
-                DeltaS(i * 2 + 1) = (SparContinuedCoupled.get_Element(1, 2).Im + SparContinuedCoupled.get_Element(2, 1).Im) / 2
+                DeltaS(i * 2) = (SparContinuedCoupled.Element(1, 2).Re + SparContinuedCoupled.Element(2, 1).Re) / 2
+                DeltaS(i * 2 + 1) = (SparContinuedCoupled.Element(1, 2).Im + SparContinuedCoupled.Element(2, 1).Im) / 2
             Next i
         End Sub
 
@@ -474,10 +474,10 @@ Partial Public Module PostProcessorModule
 
             ' The unity diagonals of SE12 and SE21 are set once here, and function2_fvec
             ' writes only off-diagonals, so this must precede the fit.
-            mySE12.set_Element(1, 1, toComplex(1, 0))
-            mySE12.set_Element(2, 2, toComplex(1, 0))
-            mySE21.set_Element(1, 1, toComplex(1, 0))
-            mySE21.set_Element(2, 2, toComplex(1, 0))
+            mySE12.Element(1, 1) = toComplex(1, 0)
+            mySE12.Element(2, 2) = toComplex(1, 0)
+            mySE21.Element(1, 1) = toComplex(1, 0)
+            mySE21.Element(2, 2) = toComplex(1, 0)
             'S11, S21, S22
             Dim number_unknowns_per_coupling As Integer = 8
             If (myPullDownSelection2 = 1 Or myPullDownSelection2 = 3 Or myPullDownSelection2 = 5) Then number_unknowns_per_coupling -= 2 'eliminate S12 in
@@ -524,8 +524,8 @@ Partial Public Module PostProcessorModule
                     ' The fit target keeps the measured reflections with zero transmission,
                     ' unless a DUT pass below replaces the transmissions.
                     mySdut(j).Fill(mySraw(j))
-                    mySdut(j).set_Element(1, 2, toComplex(0, 0))
-                    mySdut(j).set_Element(2, 1, toComplex(0, 0))
+                    mySdut(j).Element(1, 2) = toComplex(0, 0)
+                    mySdut(j).Element(2, 1) = toComplex(0, 0)
                     If Not MechanismList1.InitializeFlag And CalibrateForDUT Then
                         If MechanismList1.IsMonteCarloSimulation Then
                             If save_pointer < 0 Then 'case that we have not figured out the pointer
@@ -535,17 +535,17 @@ Partial Public Module PostProcessorModule
                                 ' model: Sqrt(7) ≈ 2.65 times Sqrt(3) ≈ 1.73 multiplies the
                                 ' residual by about 4.58 before parameter and weight. Both
                                 ' off-diagonals get the same value.
-                                mySdut(j).set_Element(1, 2, sqrt_dof * myParameterValues(j) * Sqrt(dof_factor) * myWeights(j) * ResidualYs(j).get_Element(i, 1))
-                                mySdut(j).set_Element(2, 1, mySdut(j).get_Element(1, 2))
+                                mySdut(j).Element(1, 2) = sqrt_dof * myParameterValues(j) * Sqrt(dof_factor) * myWeights(j) * ResidualYs(j).Element(i, 1)
+                                mySdut(j).Element(2, 1) = mySdut(j).Element(1, 2)
                             ElseIf (save_pointer - 1) Mod myNumberCouplingMeasurements = j Then
-                                mySdut(j).set_Element(1, 2, myNumberCouplingMeasurements * sqrt_dof * myParameterValues(j) * Sqrt(dof_factor) * myWeights(j) * ResidualYs(j).get_Element(i, 1))
-                                mySdut(j).set_Element(2, 1, mySdut(j).get_Element(1, 2))
+                                mySdut(j).Element(1, 2) = myNumberCouplingMeasurements * sqrt_dof * myParameterValues(j) * Sqrt(dof_factor) * myWeights(j) * ResidualYs(j).Element(i, 1)
+                                mySdut(j).Element(2, 1) = mySdut(j).Element(1, 2)
                             End If
                         Else
                             ' Outside Monte Carlo the weight is not applied, only the other
                             ' three factors.
-                            mySdut(j).set_Element(1, 2, sqrt_dof * myParameterValues(j) * Sqrt(dof_factor) * ResidualYs(j).get_Element(i, 1))
-                            mySdut(j).set_Element(2, 1, mySdut(j).get_Element(1, 2))
+                            mySdut(j).Element(1, 2) = sqrt_dof * myParameterValues(j) * Sqrt(dof_factor) * ResidualYs(j).Element(i, 1)
+                            mySdut(j).Element(2, 1) = mySdut(j).Element(1, 2)
                         End If
                     End If
                 Next j
@@ -561,33 +561,33 @@ Partial Public Module PostProcessorModule
 
                 ' Each fitted term goes to two column pairs, mirroring the symmetric filling
                 ' of SE11, SE21 and SE22 in function2_fvec.
-                Current1.set_Element(i, 4, Beta(0))
-                Current1.set_Element(i, 5, Beta(1))
-                Current1.set_Element(i, 10, Beta(0))
-                Current1.set_Element(i, 11, Beta(1))
-                Current1.set_Element(i, 14, Beta(2))
-                Current1.set_Element(i, 15, Beta(3))
-                Current1.set_Element(i, 20, Beta(2))
-                Current1.set_Element(i, 21, Beta(3))
+                Current1.Element(i, 4) = Beta(0)
+                Current1.Element(i, 5) = Beta(1)
+                Current1.Element(i, 10) = Beta(0)
+                Current1.Element(i, 11) = Beta(1)
+                Current1.Element(i, 14) = Beta(2)
+                Current1.Element(i, 15) = Beta(3)
+                Current1.Element(i, 20) = Beta(2)
+                Current1.Element(i, 21) = Beta(3)
 
                 ' Symmetric models reuse Beta(2..3) here, which is why 6 unknowns suffice; the
                 ' full model uses Beta(6..7).
                 If myPullDownSelection2 <= 0 Then
-                    Current1.set_Element(i, 8, Beta(6))
-                    Current1.set_Element(i, 9, Beta(7))
-                    Current1.set_Element(i, 26, Beta(6))
-                    Current1.set_Element(i, 27, Beta(7))
+                    Current1.Element(i, 8) = Beta(6)
+                    Current1.Element(i, 9) = Beta(7)
+                    Current1.Element(i, 26) = Beta(6)
+                    Current1.Element(i, 27) = Beta(7)
                 Else
-                    Current1.set_Element(i, 8, Beta(2))
-                    Current1.set_Element(i, 9, Beta(3))
-                    Current1.set_Element(i, 26, Beta(2))
-                    Current1.set_Element(i, 27, Beta(3))
+                    Current1.Element(i, 8) = Beta(2)
+                    Current1.Element(i, 9) = Beta(3)
+                    Current1.Element(i, 26) = Beta(2)
+                    Current1.Element(i, 27) = Beta(3)
                 End If
 
-                Current1.set_Element(i, 24, Beta(4))
-                Current1.set_Element(i, 25, Beta(5))
-                Current1.set_Element(i, 30, Beta(4))
-                Current1.set_Element(i, 31, Beta(5))
+                Current1.Element(i, 24) = Beta(4)
+                Current1.Element(i, 25) = Beta(5)
+                Current1.Element(i, 30) = Beta(4)
+                Current1.Element(i, 31) = Beta(5)
             Next i
 
             'now all that we need is the residuals
@@ -605,8 +605,8 @@ Partial Public Module PostProcessorModule
                         ' The residual is the mean of the two transmission entries (columns
                         ' 4-5 and 6-7 of the .s2p layout) after the standard is calibrated
                         ' with the fitted four-port as pre-solution.
-                        ResidualYs(j).set_Element(i, 1, 0.5 * (toComplex(CalKitResiduals.get_Element(i, 4), CalKitResiduals.get_Element(i, 5)) + toComplex(CalKitResiduals.get_Element(i, 6), CalKitResiduals.get_Element(i, 7))))
-                        Dim residual As Complex = ResidualYs(j).get_Element(i, 1)
+                        ResidualYs(j).Element(i, 1) = 0.5 * (toComplex(CalKitResiduals.Element(i, 4), CalKitResiduals.Element(i, 5)) + toComplex(CalKitResiduals.Element(i, 6), CalKitResiduals.Element(i, 7)))
+                        Dim residual As Complex_Number_Class.Complex = ResidualYs(j).Element(i, 1)
                         RSS_residuals += residual.Re * residual.Re + residual.Im * residual.Im
                     Next i
                 Next j
@@ -619,7 +619,7 @@ Partial Public Module PostProcessorModule
                 For j As Integer = 0 To myNumberCouplingMeasurements - 1
                     Dim diag_hat As Double = 0
                     For i As Integer = 1 To MechanismList1.FrequencyList.NRows
-                        Dim residual As Complex = ResidualYs(j).get_Element(i, 1)
+                        Dim residual As Complex_Number_Class.Complex = ResidualYs(j).Element(i, 1)
                         diag_hat += residual.Re * residual.Re + residual.Im * residual.Im
                     Next i
                     ' A standard with exactly zero residuals would divide by zero, so it gets
@@ -659,20 +659,20 @@ Partial Public Module PostProcessorModule
         ''' </summary>
         Public Sub function2_fvec(ByVal Beta As Double(), ByVal DeltaS As Double(), ByVal obj As Object)
 
-            mySE11.set_Element(1, 2, toComplex(Beta(0), Beta(1)))
-            mySE11.set_Element(2, 1, toComplex(Beta(0), Beta(1)))
-            mySE21.set_Element(1, 2, toComplex(Beta(2), Beta(3)))
-            mySE21.set_Element(2, 1, toComplex(Beta(2), Beta(3)))
+            mySE11.Element(1, 2) = toComplex(Beta(0), Beta(1))
+            mySE11.Element(2, 1) = toComplex(Beta(0), Beta(1))
+            mySE21.Element(1, 2) = toComplex(Beta(2), Beta(3))
+            mySE21.Element(2, 1) = toComplex(Beta(2), Beta(3))
             If myPullDownSelection2 <= 0 Then
-                mySE12.set_Element(1, 2, toComplex(Beta(4), Beta(5)))
-                mySE12.set_Element(2, 1, toComplex(Beta(6), Beta(7)))
+                mySE12.Element(1, 2) = toComplex(Beta(4), Beta(5))
+                mySE12.Element(2, 1) = toComplex(Beta(6), Beta(7))
             Else
-                mySE12.set_Element(1, 2, toComplex(Beta(2), Beta(3)))
-                mySE12.set_Element(2, 1, toComplex(Beta(2), Beta(3)))
+                mySE12.Element(1, 2) = toComplex(Beta(2), Beta(3))
+                mySE12.Element(2, 1) = toComplex(Beta(2), Beta(3))
             End If
 
-            mySE22.set_Element(1, 2, toComplex(Beta(4), Beta(5)))
-            mySE22.set_Element(2, 1, toComplex(Beta(4), Beta(5)))
+            mySE22.Element(1, 2) = toComplex(Beta(4), Beta(5))
+            mySE22.Element(2, 1) = toComplex(Beta(4), Beta(5))
 
             Dim SparContinuedCoupled As New ComplexMatrix(2, 2)
 
@@ -687,8 +687,8 @@ Partial Public Module PostProcessorModule
                 ' Only the averaged off-diagonal mismatch enters the fit, real part to
                 ' DeltaS(2i) and imaginary part to DeltaS(2i+1). So DeltaS has length 2N,
                 ' matching number_functions, and diagonal mismatch is ignored.
-                DeltaS(i * 2) = (SparContinuedCoupled.get_Element(1, 2).Re + SparContinuedCoupled.get_Element(2, 1).Re) / 2
-                DeltaS(i * 2 + 1) = (SparContinuedCoupled.get_Element(1, 2).Im + SparContinuedCoupled.get_Element(2, 1).Im) / 2
+                DeltaS(i * 2) = (SparContinuedCoupled.Element(1, 2).Re + SparContinuedCoupled.Element(2, 1).Re) / 2
+                DeltaS(i * 2 + 1) = (SparContinuedCoupled.Element(1, 2).Im + SparContinuedCoupled.Element(2, 1).Im) / 2
             Next i
         End Sub
 

@@ -203,28 +203,28 @@ Partial Public Module PostProcessorModule
         ''' used.
         ''' </summary>
         Public Sub function2_fvec(ByVal Beta() As Double, ByVal DeltaS() As Double, ByVal obj As Object)
-            mySE11.set_Element(1, 2, toComplex(Beta(0), Beta(1)))
-            mySE11.set_Element(2, 1, toComplex(Beta(0), Beta(1)))
-            mySE21.set_Element(1, 2, toComplex(Beta(2), Beta(3)))
-            mySE21.set_Element(2, 1, toComplex(Beta(2), Beta(3)))
+            mySE11.Element(1, 2) = toComplex(Beta(0), Beta(1))
+            mySE11.Element(2, 1) = toComplex(Beta(0), Beta(1))
+            mySE21.Element(1, 2) = toComplex(Beta(2), Beta(3))
+            mySE21.Element(2, 1) = toComplex(Beta(2), Beta(3))
             ' Any selection above 0, not only the symmetric ones, ties SE12 to SE21's terms. -1
             ' means no selection and follows the 0 path.
             If myPullDownSelection2 <= 0 Then
-                mySE12.set_Element(1, 2, toComplex(Beta(4), Beta(5)))
-                mySE12.set_Element(2, 1, toComplex(Beta(6), Beta(7)))
+                mySE12.Element(1, 2) = toComplex(Beta(4), Beta(5))
+                mySE12.Element(2, 1) = toComplex(Beta(6), Beta(7))
             Else
-                mySE12.set_Element(1, 2, toComplex(Beta(2), Beta(3)))
-                mySE12.set_Element(2, 1, toComplex(Beta(2), Beta(3)))
+                mySE12.Element(1, 2) = toComplex(Beta(2), Beta(3))
+                mySE12.Element(2, 1) = toComplex(Beta(2), Beta(3))
             End If
-            mySE22.set_Element(1, 2, toComplex(Beta(4), Beta(5)))
-            mySE22.set_Element(2, 1, toComplex(Beta(4), Beta(5)))
+            mySE22.Element(1, 2) = toComplex(Beta(4), Beta(5))
+            mySE22.Element(2, 1) = toComplex(Beta(4), Beta(5))
             Dim mySdut2corP As New ComplexMatrix(2, 2)
             Dim Interm12 As New ComplexMatrix(2, 2)
             For J As Integer = 0 To myNumberCouplingMeasurements - 1
                 Interm12 = (mySraw(J) - mySE11) ^ (-1)
                 mySdut2corP = ((mySE21 * Interm12 * mySE12 + mySE22) ^ (-1)) - mySdut(J)
-                DeltaS(J * 2) = (mySdut2corP.get_Element(1, 2).Re + mySdut2corP.get_Element(2, 1).Re) / 2
-                DeltaS(J * 2 + 1) = (mySdut2corP.get_Element(1, 2).Im + mySdut2corP.get_Element(2, 1).Im) / 2
+                DeltaS(J * 2) = (mySdut2corP.Element(1, 2).Re + mySdut2corP.Element(2, 1).Re) / 2
+                DeltaS(J * 2 + 1) = (mySdut2corP.Element(1, 2).Im + mySdut2corP.Element(2, 1).Im) / 2
             Next
 
         End Sub
@@ -275,14 +275,14 @@ Partial Public Module PostProcessorModule
             ' term below goes into two places, matching the way function2_fvec puts one beta into
             ' both off-diagonal positions.
             Dim ReturnRealMatrix As New RealMatrix(MechanismList1.FrequencyList.NRows, 33, ".s4p")
-            ReturnRealMatrix.set_Vector(1, MechanismList1.FrequencyList)
+            ReturnRealMatrix.Vector(1) = MechanismList1.FrequencyList
             For F As Integer = 1 To (MechanismList1.FrequencyList.NRows)
                 ' None of these four columns is written by the fit loop, so these unit values
                 ' survive it.
-                ReturnRealMatrix.set_Element(F, 6, 1)
-                ReturnRealMatrix.set_Element(F, 18, 1)
-                ReturnRealMatrix.set_Element(F, 16, 1)
-                ReturnRealMatrix.set_Element(F, 28, 1)
+                ReturnRealMatrix.Element(F, 6) = 1
+                ReturnRealMatrix.Element(F, 18) = 1
+                ReturnRealMatrix.Element(F, 16) = 1
+                ReturnRealMatrix.Element(F, 28) = 1
             Next
 
             myNumberCouplingMeasurements = MultipleModelInput.Length
@@ -326,10 +326,10 @@ Partial Public Module PostProcessorModule
 
             ' The fit only sets off-diagonals, so these unit diagonals are set once here before
             ' any call to function2_fvec. Being fields, they persist across calls.
-            mySE12.set_Element(1, 1, toComplex(1, 0))
-            mySE12.set_Element(2, 2, toComplex(1, 0))
-            mySE21.set_Element(1, 1, toComplex(1, 0))
-            mySE21.set_Element(2, 2, toComplex(1, 0))
+            mySE12.Element(1, 1) = toComplex(1, 0)
+            mySE12.Element(2, 2) = toComplex(1, 0)
+            mySE21.Element(1, 1) = toComplex(1, 0)
+            mySE21.Element(2, 2) = toComplex(1, 0)
 
             Dim NumberOfBeta As Integer = 8
             ' Odd selections are the symmetric models. They drop one complex unknown, because
@@ -366,12 +366,12 @@ Partial Public Module PostProcessorModule
                 For gI As Integer = 0 To myNumberCouplingMeasurements - 1
 
 
-                    mySraw(gI).Fill(ReadSParams(gI).get_SMatrix(F))
+                    mySraw(gI).Fill(ReadSParams(gI).SMatrix(F))
                     ' Diagonals are copied from the raw measurement, and the off-diagonals become
                     ' the fit target. Only the off-diagonals are compared in function2_fvec.
                     mySdut(gI).Fill(mySraw(gI))
-                    mySdut(gI).set_Element(1, 2, toComplex(0, 0))
-                    mySdut(gI).set_Element(2, 1, toComplex(0, 0))
+                    mySdut(gI).Element(1, 2) = toComplex(0, 0)
+                    mySdut(gI).Element(2, 1) = toComplex(0, 0)
 
                     ' The initialize run fits the off-diagonals to zero. Later runs move the
                     ' target to the stored residual for that standard, scaled by its parameter
@@ -383,8 +383,8 @@ Partial Public Module PostProcessorModule
 
                             ' Monte Carlo runs use the per-standard weight where the other branch
                             ' uses sqrt(SDFactor). Both also use CouplingDFFactor.
-                            mySdut(gI).set_Element(1, 2, CouplingDFFactor * myParameterValues(gI) * myWeights(gI) * ResidualYs(gI).get_Element(F, 1))
-                            mySdut(gI).set_Element(2, 1, mySdut(gI).get_Element(1, 2))
+                            mySdut(gI).Element(1, 2) = CouplingDFFactor * myParameterValues(gI) * myWeights(gI) * ResidualYs(gI).Element(F, 1)
+                            mySdut(gI).Element(2, 1) = mySdut(gI).Element(1, 2)
                         Else
                             ' Degrees-of-freedom inflation from residual count over residuals
                             ' minus unknowns. For example, 6 standards with 6 betas give 12 / 6 =
@@ -392,8 +392,8 @@ Partial Public Module PostProcessorModule
                             Dim SDFactor As Double _
                                 = (2 * myNumberCouplingMeasurements / (2 * myNumberCouplingMeasurements - NumberOfBeta))
 
-                            mySdut(gI).set_Element(1, 2, CouplingDFFactor * myParameterValues(gI) * Math.Sqrt(SDFactor) * ResidualYs(gI).get_Element(F, 1))
-                            mySdut(gI).set_Element(2, 1, mySdut(gI).get_Element(1, 2))
+                            mySdut(gI).Element(1, 2) = CouplingDFFactor * myParameterValues(gI) * Math.Sqrt(SDFactor) * ResidualYs(gI).Element(F, 1)
+                            mySdut(gI).Element(2, 1) = mySdut(gI).Element(1, 2)
                         End If
 
                     End If
@@ -406,31 +406,31 @@ Partial Public Module PostProcessorModule
                 XAlglib.minlmoptimize(OptimizationState, AddressOf function2_fvec, Nothing, Nothing)
                 XAlglib.minlmresults(OptimizationState, Beta, report)
 
-                ReturnRealMatrix.set_Element(F, 4, Beta(0))
-                ReturnRealMatrix.set_Element(F, 5, Beta(1))
-                ReturnRealMatrix.set_Element(F, 10, Beta(0))
-                ReturnRealMatrix.set_Element(F, 11, Beta(1))
+                ReturnRealMatrix.Element(F, 4) = Beta(0)
+                ReturnRealMatrix.Element(F, 5) = Beta(1)
+                ReturnRealMatrix.Element(F, 10) = Beta(0)
+                ReturnRealMatrix.Element(F, 11) = Beta(1)
 
-                ReturnRealMatrix.set_Element(F, 14, Beta(2))
-                ReturnRealMatrix.set_Element(F, 15, Beta(3))
-                ReturnRealMatrix.set_Element(F, 20, Beta(2))
-                ReturnRealMatrix.set_Element(F, 21, Beta(3))
+                ReturnRealMatrix.Element(F, 14) = Beta(2)
+                ReturnRealMatrix.Element(F, 15) = Beta(3)
+                ReturnRealMatrix.Element(F, 20) = Beta(2)
+                ReturnRealMatrix.Element(F, 21) = Beta(3)
                 If myPullDownSelection2 <= 0 Then
-                    ReturnRealMatrix.set_Element(F, 8, Beta(6))
-                    ReturnRealMatrix.set_Element(F, 9, Beta(7))
-                    ReturnRealMatrix.set_Element(F, 26, Beta(6))
-                    ReturnRealMatrix.set_Element(F, 27, Beta(7))
+                    ReturnRealMatrix.Element(F, 8) = Beta(6)
+                    ReturnRealMatrix.Element(F, 9) = Beta(7)
+                    ReturnRealMatrix.Element(F, 26) = Beta(6)
+                    ReturnRealMatrix.Element(F, 27) = Beta(7)
                 Else
-                    ReturnRealMatrix.set_Element(F, 8, Beta(2))
-                    ReturnRealMatrix.set_Element(F, 9, Beta(3))
-                    ReturnRealMatrix.set_Element(F, 26, Beta(2))
-                    ReturnRealMatrix.set_Element(F, 27, Beta(3))
+                    ReturnRealMatrix.Element(F, 8) = Beta(2)
+                    ReturnRealMatrix.Element(F, 9) = Beta(3)
+                    ReturnRealMatrix.Element(F, 26) = Beta(2)
+                    ReturnRealMatrix.Element(F, 27) = Beta(3)
                 End If
 
-                ReturnRealMatrix.set_Element(F, 24, Beta(4))
-                ReturnRealMatrix.set_Element(F, 25, Beta(5))
-                ReturnRealMatrix.set_Element(F, 30, Beta(4))
-                ReturnRealMatrix.set_Element(F, 31, Beta(5))
+                ReturnRealMatrix.Element(F, 24) = Beta(4)
+                ReturnRealMatrix.Element(F, 25) = Beta(5)
+                ReturnRealMatrix.Element(F, 30) = Beta(4)
+                ReturnRealMatrix.Element(F, 31) = Beta(5)
             Next
 
             ' After the nominal fit, each standard is corrected with the fitted terms and its
@@ -449,9 +449,9 @@ Partial Public Module PostProcessorModule
                     For F As Integer = 1 To (MechanismList1.FrequencyList.NRows)
                         ' Columns 4 to 7 are averaged as the two transmission terms, the same
                         ' average function2_fvec uses.
-                        ResidualYs(gI).set_Element(F, 1, 0.5 * (toComplex(Sdut2costant8.get_Element(F, 4), Sdut2costant8.get_Element(F, 5)) _
-                                              + toComplex(Sdut2costant8.get_Element(F, 6), Sdut2costant8.get_Element(F, 7))))
-                        Dim TemporaryComplexStroage As Complex_Number_Class.Complex = ResidualYs(gI).get_Element(F, 1)
+                        ResidualYs(gI).Element(F, 1) = 0.5 * (toComplex(Sdut2costant8.Element(F, 4), Sdut2costant8.Element(F, 5)) _
+                                              + toComplex(Sdut2costant8.Element(F, 6), Sdut2costant8.Element(F, 7)))
+                        Dim TemporaryComplexStroage As Complex_Number_Class.Complex = ResidualYs(gI).Element(F, 1)
                         RSS_residuals += TemporaryComplexStroage.Re * TemporaryComplexStroage.Re + _
                                          TemporaryComplexStroage.Im * TemporaryComplexStroage.Im
                     Next
@@ -465,7 +465,7 @@ Partial Public Module PostProcessorModule
                 For gI As Integer = 0 To myNumberCouplingMeasurements - 1
                     Dim TemporaryWeight As Double = 0
                     For F As Integer = 1 To MechanismList1.FrequencyList.NRows
-                        Dim TemporaryComplexStroage As Complex_Number_Class.Complex = ResidualYs(gI).get_Element(F, 1)
+                        Dim TemporaryComplexStroage As Complex_Number_Class.Complex = ResidualYs(gI).Element(F, 1)
                         TemporaryWeight += TemporaryComplexStroage.Re * TemporaryComplexStroage.Re + _
                                            TemporaryComplexStroage.Im * TemporaryComplexStroage.Im
                     Next

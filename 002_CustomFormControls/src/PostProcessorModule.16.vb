@@ -26,13 +26,13 @@ Partial Public Module PostProcessorModule
             ' complex terms (1 + 16 * 2 = 33). This matrix, with only frequency and the four unity
             ' columns set, is what the fatal-error exits return.
             myRealMatrix1 = New RealMatrix(MechanismList1.FrequencyList.NRows, 33, ".s4p")
-            myRealMatrix1.set_Vector(1, MechanismList1.FrequencyList)
+            myRealMatrix1.Vector(1) = MechanismList1.FrequencyList
             Dim iRow As Integer
             For iRow = 1 To MechanismList1.FrequencyList.NRows
-                myRealMatrix1.set_Element(iRow, 6, 1)
-                myRealMatrix1.set_Element(iRow, 18, 1)
-                myRealMatrix1.set_Element(iRow, 16, 1)
-                myRealMatrix1.set_Element(iRow, 28, 1)
+                myRealMatrix1.Element(iRow, 6) = 1
+                myRealMatrix1.Element(iRow, 18) = 1
+                myRealMatrix1.Element(iRow, 16) = 1
+                myRealMatrix1.Element(iRow, 28) = 1
             Next
 
             myNumberCouplingMeasurements = MultipleModelInput.Length
@@ -104,10 +104,10 @@ Partial Public Module PostProcessorModule
 
             ' Unity diagonals. function2_fvec rewrites only the off-diagonals, so these must be
             ' set before the first fit.
-            mySE12.set_Element(1, 1, toComplex(1, 0))
-            mySE12.set_Element(2, 2, toComplex(1, 0))
-            mySE21.set_Element(1, 1, toComplex(1, 0))
-            mySE21.set_Element(2, 2, toComplex(1, 0))
+            mySE12.Element(1, 1) = toComplex(1, 0)
+            mySE12.Element(2, 2) = toComplex(1, 0)
+            mySE21.Element(1, 1) = toComplex(1, 0)
+            mySE21.Element(2, 2) = toComplex(1, 0)
 
             Dim numBetas As Integer
             numBetas = 8
@@ -152,7 +152,7 @@ Partial Public Module PostProcessorModule
                 Dim DeltaS(2 * myNumberCouplingMeasurements - 1) As Double, DeltaS2(2 * myNumberCouplingMeasurements - 1) As Double
                 Dim j As Integer
                 For j = 0 To myNumberCouplingMeasurements - 1
-                    mySraw(j).Fill(myRealMatrix2(j).get_SMatrix(iRow))
+                    mySraw(j).Fill(myRealMatrix2(j).SMatrix(iRow))
                 Next j
                 ' When not initializing, MaxStandards is 0 and only the nominal fit runs. When
                 ' initializing, pass 0 is the nominal fit and pass k perturbs only standard k - 1.
@@ -165,14 +165,14 @@ Partial Public Module PostProcessorModule
                         ' coupling between ports in each corrected standard. Only off-diagonal
                         ' terms feed the residuals, so the diagonal copied from mySraw does not
                         ' steer the fit.
-                        mySdut(j).set_Element(1, 2, toComplex(0, 0))
-                        mySdut(j).set_Element(2, 1, toComplex(0, 0))
+                        mySdut(j).Element(1, 2) = toComplex(0, 0)
+                        mySdut(j).Element(2, 1) = toComplex(0, 0)
                         If k > 0 And j = k - 1 Then
                             ' The perturbed crosstalk target is the nominal residual scaled by
                             ' -NumUncertainty. The refit on this pass therefore measures how the
                             ' betas respond to this standard's lack of fit.
-                            mySdut(j).set_Element(1, 2, -NumUncertainty * toComplex(DeltaS(j), DeltaS(j + 1)))
-                            mySdut(j).set_Element(2, 1, mySdut(j).get_Element(1, 2))
+                            mySdut(j).Element(1, 2) = -NumUncertainty * toComplex(DeltaS(j), DeltaS(j + 1))
+                            mySdut(j).Element(2, 1) = mySdut(j).Element(1, 2)
                         End If
                     Next j
 
@@ -189,7 +189,7 @@ Partial Public Module PostProcessorModule
                             ReDim myWeights(MaxStandards)
                             Call function2_fvec(Betas, DeltaS, Nothing)
                             For j = 0 To numBetas - 1
-                                NominalBetas.set_Element(iRow, j + 2, Betas(j))
+                                NominalBetas.Element(iRow, j + 2) = Betas(j)
                                 RSS_residuals += DeltaS(j) ^ 2
                             Next j
                         Else
@@ -198,7 +198,7 @@ Partial Public Module PostProcessorModule
                                 ' Column j + 2 holds beta j, matching NominalBetas. Each entry is
                                 ' the shift in that beta caused by perturbing standard k - 1 at
                                 ' this frequency.
-                                ResidualBetas(k - 1).set_Element(iRow, j + 2, (Betas(j) - NominalBetas.get_Element(iRow, j + 2)))
+                                ResidualBetas(k - 1).Element(iRow, j + 2) = (Betas(j) - NominalBetas.Element(iRow, j + 2))
                                 myWeights(k - 1) += DeltaS2(j) ^ 2
                             Next j
                         End If
@@ -213,7 +213,7 @@ Partial Public Module PostProcessorModule
 
                         For i = 0 To ind
                             For j = 0 To numBetas - 1
-                                Betas(j) += myParameterValues(i) * ResidualSVDBetas(i).get_Element(iRow, j + 2)
+                                Betas(j) += myParameterValues(i) * ResidualSVDBetas(i).Element(iRow, j + 2)
                             Next j
                         Next i
                     End If
@@ -223,35 +223,35 @@ Partial Public Module PostProcessorModule
                     ' the nominal correction. In the non-initializing path, Betas already include
                     ' the principal-component offsets at this point.
                     If k = 0 Then
-                        myRealMatrix1.set_Element(iRow, 4, Betas(0))
-                        myRealMatrix1.set_Element(iRow, 5, Betas(1))
-                        myRealMatrix1.set_Element(iRow, 10, Betas(0))
-                        myRealMatrix1.set_Element(iRow, 11, Betas(1))
+                        myRealMatrix1.Element(iRow, 4) = Betas(0)
+                        myRealMatrix1.Element(iRow, 5) = Betas(1)
+                        myRealMatrix1.Element(iRow, 10) = Betas(0)
+                        myRealMatrix1.Element(iRow, 11) = Betas(1)
 
-                        myRealMatrix1.set_Element(iRow, 14, Betas(2))
-                        myRealMatrix1.set_Element(iRow, 15, Betas(3))
-                        myRealMatrix1.set_Element(iRow, 20, Betas(2))
-                        myRealMatrix1.set_Element(iRow, 21, Betas(3))
+                        myRealMatrix1.Element(iRow, 14) = Betas(2)
+                        myRealMatrix1.Element(iRow, 15) = Betas(3)
+                        myRealMatrix1.Element(iRow, 20) = Betas(2)
+                        myRealMatrix1.Element(iRow, 21) = Betas(3)
 
                         ' The full model (selection 0 or less) fills columns 8/9 and 26/27 from
                         ' Betas 6 and 7. Otherwise they repeat Betas 2 and 3, the same values
                         ' written to columns 14/15 and 20/21.
                         If myPullDownSelection2 <= 0 Then
-                            myRealMatrix1.set_Element(iRow, 8, Betas(6))
-                            myRealMatrix1.set_Element(iRow, 9, Betas(7))
-                            myRealMatrix1.set_Element(iRow, 26, Betas(6))
-                            myRealMatrix1.set_Element(iRow, 27, Betas(7))
+                            myRealMatrix1.Element(iRow, 8) = Betas(6)
+                            myRealMatrix1.Element(iRow, 9) = Betas(7)
+                            myRealMatrix1.Element(iRow, 26) = Betas(6)
+                            myRealMatrix1.Element(iRow, 27) = Betas(7)
                         Else
-                            myRealMatrix1.set_Element(iRow, 8, Betas(2))
-                            myRealMatrix1.set_Element(iRow, 9, Betas(3))
-                            myRealMatrix1.set_Element(iRow, 26, Betas(2))
-                            myRealMatrix1.set_Element(iRow, 27, Betas(3))
+                            myRealMatrix1.Element(iRow, 8) = Betas(2)
+                            myRealMatrix1.Element(iRow, 9) = Betas(3)
+                            myRealMatrix1.Element(iRow, 26) = Betas(2)
+                            myRealMatrix1.Element(iRow, 27) = Betas(3)
                         End If
 
-                        myRealMatrix1.set_Element(iRow, 24, Betas(4))
-                        myRealMatrix1.set_Element(iRow, 25, Betas(5))
-                        myRealMatrix1.set_Element(iRow, 30, Betas(4))
-                        myRealMatrix1.set_Element(iRow, 31, Betas(5))
+                        myRealMatrix1.Element(iRow, 24) = Betas(4)
+                        myRealMatrix1.Element(iRow, 25) = Betas(5)
+                        myRealMatrix1.Element(iRow, 30) = Betas(4)
+                        myRealMatrix1.Element(iRow, 31) = Betas(5)
                     End If
 
                 Next k 'loop through calculating the otherwise residuals
@@ -270,19 +270,19 @@ Partial Public Module PostProcessorModule
         ''' matrices, so two fits must not run at once on the same instance.
         ''' </summary>
         Sub function2_fvec(ByVal Beta() As Double, ByVal DeltaS() As Double, ByVal obj As Object)
-            mySE11.set_Element(1, 2, toComplex(Beta(0), Beta(1)))
-            mySE11.set_Element(2, 1, toComplex(Beta(0), Beta(1)))
-            mySE21.set_Element(1, 2, toComplex(Beta(2), Beta(3)))
-            mySE21.set_Element(2, 1, toComplex(Beta(2), Beta(3)))
+            mySE11.Element(1, 2) = toComplex(Beta(0), Beta(1))
+            mySE11.Element(2, 1) = toComplex(Beta(0), Beta(1))
+            mySE21.Element(1, 2) = toComplex(Beta(2), Beta(3))
+            mySE21.Element(2, 1) = toComplex(Beta(2), Beta(3))
             If myPullDownSelection2 <= 0 Then
-                mySE12.set_Element(1, 2, toComplex(Beta(4), Beta(5)))
-                mySE12.set_Element(2, 1, toComplex(Beta(6), Beta(7)))
+                mySE12.Element(1, 2) = toComplex(Beta(4), Beta(5))
+                mySE12.Element(2, 1) = toComplex(Beta(6), Beta(7))
             Else
-                mySE12.set_Element(1, 2, toComplex(Beta(2), Beta(3)))
-                mySE12.set_Element(2, 1, toComplex(Beta(2), Beta(3)))
+                mySE12.Element(1, 2) = toComplex(Beta(2), Beta(3))
+                mySE12.Element(2, 1) = toComplex(Beta(2), Beta(3))
             End If
-            mySE22.set_Element(1, 2, toComplex(Beta(4), Beta(5)))
-            mySE22.set_Element(2, 1, toComplex(Beta(4), Beta(5)))
+            mySE22.Element(1, 2) = toComplex(Beta(4), Beta(5))
+            mySE22.Element(2, 1) = toComplex(Beta(4), Beta(5))
 
             Dim mySAP As New ComplexMatrix(2, 2)
             Dim mySactual As New ComplexMatrix(2, 2), i As Integer
@@ -292,8 +292,8 @@ Partial Public Module PostProcessorModule
                 mySAP = (mySraw(i) - mySE11) ^ -1
                 mySactual = (mySE21 * mySAP * mySE12 + mySE22) ^ -1 - mySdut(i)
                 'use only one cross-talk measurement
-                DeltaS(i * 2) = (mySactual.get_Element(1, 2).Re + mySactual.get_Element(2, 1).Re) / 2
-                DeltaS(i * 2 + 1) = (mySactual.get_Element(1, 2).Im + mySactual.get_Element(2, 1).Im) / 2
+                DeltaS(i * 2) = (mySactual.Element(1, 2).Re + mySactual.Element(2, 1).Re) / 2
+                DeltaS(i * 2 + 1) = (mySactual.Element(1, 2).Im + mySactual.Element(2, 1).Im) / 2
             Next i
         End Sub
 

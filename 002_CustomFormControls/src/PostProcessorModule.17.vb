@@ -15,14 +15,14 @@ Partial Public Module PostProcessorModule
 
         Function getRealMatrix(ByVal MechValues() As Object, ByVal MechanismList1 As MechanismList, ByVal MultipleModelInput() As Object) As Object()
             Dim ResultMatrix As New RealMatrix(MechanismList1.FrequencyList.NRows, 33, ".s4p")
-            ResultMatrix.set_Vector(1, MechanismList1.FrequencyList)
+            ResultMatrix.Vector(1) = MechanismList1.FrequencyList
             For I = 1 To MechanismList1.FrequencyList.NRows
                 ' These four columns are set to 1 for every frequency. Every output matrix is
                 ' filled from this one, so they appear in all results unless overwritten.
-                ResultMatrix.set_Element(I, 6, 1)
-                ResultMatrix.set_Element(I, 18, 1)
-                ResultMatrix.set_Element(I, 16, 1)
-                ResultMatrix.set_Element(I, 28, 1)
+                ResultMatrix.Element(I, 6) = 1
+                ResultMatrix.Element(I, 18) = 1
+                ResultMatrix.Element(I, 16) = 1
+                ResultMatrix.Element(I, 28) = 1
             Next
 
             myNumberCouplingMeasurements = MultipleModelInput.Length
@@ -78,10 +78,10 @@ Partial Public Module PostProcessorModule
 
             'We will approximate the derivative of S22_11 with respect to the test beta's with linear expressions.
             'simple case to start with
-            mySE12.set_Element(1, 1, toComplex(1, 0))
-            mySE12.set_Element(2, 2, toComplex(1, 0))
-            mySE21.set_Element(1, 1, toComplex(1, 0))
-            mySE21.set_Element(2, 2, toComplex(1, 0))
+            mySE12.Element(1, 1) = toComplex(1, 0)
+            mySE12.Element(2, 2) = toComplex(1, 0)
+            mySE21.Element(1, 1) = toComplex(1, 0)
+            mySE21.Element(2, 2) = toComplex(1, 0)
 
             Dim TotalUnknowns As Integer = 8
             ' Selections 1, 3 and 5 fit 6 parameters. For any selection above 0, function2_fvec
@@ -121,7 +121,7 @@ Partial Public Module PostProcessorModule
                 ' another frequency.
                 Dim myDeltaS(2 * myNumberCouplingMeasurements - 1) As Double
                 For J2 = 0 To myNumberCouplingMeasurements - 1
-                    mySraw(J2).Fill(MySRawM(J2).get_SMatrix(J1))
+                    mySraw(J2).Fill(MySRawM(J2).SMatrix(J1))
                 Next
                 ' Pass J2 = 0 fits with every DUT transmission forced to zero. Pass J2 = k refits
                 ' with only measurement k - 1 given a transmission scaled by -FudgeFactor. That
@@ -129,13 +129,13 @@ Partial Public Module PostProcessorModule
                 For J2 = 0 To myNumberCouplingMeasurements
                     For J3 = 0 To myNumberCouplingMeasurements - 1
                         mySdut(J3).Fill(mySraw(J3))
-                        mySdut(J3).set_Element(1, 2, toComplex(0, 0))
-                        mySdut(J3).set_Element(2, 1, toComplex(0, 0))
+                        mySdut(J3).Element(1, 2) = toComplex(0, 0)
+                        mySdut(J3).Element(2, 1) = toComplex(0, 0)
                         ' Only one measurement is perturbed per pass; the others keep their zero
                         ' transmission from the two lines above.
                         If J2 > 0 And J3 = J2 - 1 Then
-                            mySdut(J3).set_Element(1, 2, -FudgeFactor * toComplex(myDeltaS(J3), myDeltaS(J3 + 1)))
-                            mySdut(J3).set_Element(2, 1, mySdut(J3).get_Element(1, 2))
+                            mySdut(J3).Element(1, 2) = -FudgeFactor * toComplex(myDeltaS(J3), myDeltaS(J3 + 1))
+                            mySdut(J3).Element(2, 1) = mySdut(J3).Element(1, 2)
                         End If
                     Next
 
@@ -158,7 +158,7 @@ Partial Public Module PostProcessorModule
                         Else
                             Dim myPlot As New Complex_Number_Class.Plot("Error Level deviation from linear", "Deviation from linear", "Linearity of Std" + J2.ToString + " purterbations to Beta", False, 0, 0)
                             For J3 = 0 To 5
-                                PlotbetaValues.set_Element(J3 + 1, 1, (J3 / 2))
+                                PlotbetaValues.Element(J3 + 1, 1) = (J3 / 2)
                                 If J3 = 0 Then '0,0
                                 ElseIf J3 = 2 Then 'use previously computed models otherwise
                                     For J4 = 0 To TotalUnknowns - 1 'params
@@ -167,11 +167,11 @@ Partial Public Module PostProcessorModule
                                 Else
                                     For J4 = 0 To myNumberCouplingMeasurements - 1
                                         mySdut(J4).Fill(mySraw(J4))
-                                        mySdut(J4).set_Element(1, 2, toComplex(0, 0))
-                                        mySdut(J4).set_Element(2, 1, toComplex(0, 0))
+                                        mySdut(J4).Element(1, 2) = toComplex(0, 0)
+                                        mySdut(J4).Element(2, 1) = toComplex(0, 0)
                                         If J2 > 0 And J4 = J2 - 1 Then
-                                            mySdut(J4).set_Element(1, 2, -PlotbetaValues.get_Element(J3 + 1, 1) * FudgeFactor * toComplex(myDeltaS(J4), myDeltaS(J4 + 1)))
-                                            mySdut(J4).set_Element(2, 1, mySdut(J4).get_Element(1, 2))
+                                            mySdut(J4).Element(1, 2) = -PlotbetaValues.Element(J3 + 1, 1) * FudgeFactor * toComplex(myDeltaS(J4), myDeltaS(J4 + 1))
+                                            mySdut(J4).Element(2, 1) = mySdut(J4).Element(1, 2)
                                         End If
                                     Next
                                     minlmcreatev(TotalUnknowns, LengthVector, myPlotBeta, 1 / 1000.0, myState)
@@ -186,14 +186,14 @@ Partial Public Module PostProcessorModule
 
                             'for now plot all 5 lines.
                             For J3 = 0 To TotalUnknowns - 1
-                                For J4 = 0 To 5 : DeltaBetaValues.set_Element(J4 + 1, 1, CType(myBetaM(J4, J3), Double)) : Next
+                                For J4 = 0 To 5 : DeltaBetaValues.Element(J4 + 1, 1) = CType(myBetaM(J4, J3), Double) : Next
                                 Dim myNcoldeltaBeta As New RealMatrix(DeltaBetaValues.NRows, 1, "")
                                 For J5 = 1 To 6
                                     ' Deviation of each fitted value from the straight line
                                     ' between the first and sixth points, stepping 0.2 per point.
                                     ' Example: values 0, 1, 2, 3, 4, 6 give a line value of 4.8 at
                                     ' point 5, so the deviation there is -0.8.
-                                    myNcoldeltaBeta.set_Element(J5, 1, (DeltaBetaValues.get_Element(J5, 1) - (DeltaBetaValues.get_Element(1, 1) + (0.2) * CType(J5 - 1, Double) * (DeltaBetaValues.get_Element(6, 1) - DeltaBetaValues.get_Element(1, 1)))))
+                                    myNcoldeltaBeta.Element(J5, 1) = (DeltaBetaValues.Element(J5, 1) - (DeltaBetaValues.Element(1, 1) + (0.2) * CType(J5 - 1, Double) * (DeltaBetaValues.Element(6, 1) - DeltaBetaValues.Element(1, 1))))
                                 Next
                                 myPlot.AddCurve(PlotbetaValues, myNcoldeltaBeta, "Beta" + J3.ToString, -1, -1, False, True)
                             Next
@@ -219,31 +219,31 @@ Partial Public Module PostProcessorModule
                     End If
                     ' Each complex parameter goes to two column pairs, so both mirrored entries
                     ' carry the same value, as the error boxes in function2_fvec do.
-                    MyResultMatrix(J2).set_Element(J1, 4, CDbl(myBeta1(0) - myBeta(0)))
-                    MyResultMatrix(J2).set_Element(J1, 5, CDbl(myBeta1(1) - myBeta(1)))
-                    MyResultMatrix(J2).set_Element(J1, 10, CDbl(myBeta1(0) - myBeta(0)))
-                    MyResultMatrix(J2).set_Element(J1, 11, CDbl(myBeta1(1) - myBeta(1)))
-                    MyResultMatrix(J2).set_Element(J1, 14, CDbl(myBeta1(2) - myBeta(2)))
-                    MyResultMatrix(J2).set_Element(J1, 15, CDbl(myBeta1(3) - myBeta(3)))
-                    MyResultMatrix(J2).set_Element(J1, 20, CDbl(myBeta1(2) - myBeta(2)))
-                    MyResultMatrix(J2).set_Element(J1, 21, CDbl(myBeta1(3) - myBeta(3)))
+                    MyResultMatrix(J2).Element(J1, 4) = CDbl(myBeta1(0) - myBeta(0))
+                    MyResultMatrix(J2).Element(J1, 5) = CDbl(myBeta1(1) - myBeta(1))
+                    MyResultMatrix(J2).Element(J1, 10) = CDbl(myBeta1(0) - myBeta(0))
+                    MyResultMatrix(J2).Element(J1, 11) = CDbl(myBeta1(1) - myBeta(1))
+                    MyResultMatrix(J2).Element(J1, 14) = CDbl(myBeta1(2) - myBeta(2))
+                    MyResultMatrix(J2).Element(J1, 15) = CDbl(myBeta1(3) - myBeta(3))
+                    MyResultMatrix(J2).Element(J1, 20) = CDbl(myBeta1(2) - myBeta(2))
+                    MyResultMatrix(J2).Element(J1, 21) = CDbl(myBeta1(3) - myBeta(3))
                     ' Selection 0 or less has its own SE12 parameters in Beta(6), Beta(7). Other
                     ' selections share SE21's Beta(2), Beta(3), matching function2_fvec.
                     If myPullDownSelection2 <= 0 Then
-                        MyResultMatrix(J2).set_Element(J1, 8, CDbl(myBeta1(6) - myBeta(6)))
-                        MyResultMatrix(J2).set_Element(J1, 9, CDbl(myBeta1(7) - myBeta(7)))
-                        MyResultMatrix(J2).set_Element(J1, 26, CDbl(myBeta1(6) - myBeta(6)))
-                        MyResultMatrix(J2).set_Element(J1, 27, CDbl(myBeta1(7) - myBeta(7)))
+                        MyResultMatrix(J2).Element(J1, 8) = CDbl(myBeta1(6) - myBeta(6))
+                        MyResultMatrix(J2).Element(J1, 9) = CDbl(myBeta1(7) - myBeta(7))
+                        MyResultMatrix(J2).Element(J1, 26) = CDbl(myBeta1(6) - myBeta(6))
+                        MyResultMatrix(J2).Element(J1, 27) = CDbl(myBeta1(7) - myBeta(7))
                     Else
-                        MyResultMatrix(J2).set_Element(J1, 8, CDbl(myBeta1(2) - myBeta(2)))
-                        MyResultMatrix(J2).set_Element(J1, 9, CDbl(myBeta1(3) - myBeta(3)))
-                        MyResultMatrix(J2).set_Element(J1, 26, CDbl(myBeta1(2) - myBeta(2)))
-                        MyResultMatrix(J2).set_Element(J1, 27, CDbl(myBeta1(3) - myBeta(3)))
+                        MyResultMatrix(J2).Element(J1, 8) = CDbl(myBeta1(2) - myBeta(2))
+                        MyResultMatrix(J2).Element(J1, 9) = CDbl(myBeta1(3) - myBeta(3))
+                        MyResultMatrix(J2).Element(J1, 26) = CDbl(myBeta1(2) - myBeta(2))
+                        MyResultMatrix(J2).Element(J1, 27) = CDbl(myBeta1(3) - myBeta(3))
                     End If
-                    MyResultMatrix(J2).set_Element(J1, 24, CDbl(myBeta1(4) - myBeta(4)))
-                    MyResultMatrix(J2).set_Element(J1, 25, CDbl(myBeta1(5) - myBeta(5)))
-                    MyResultMatrix(J2).set_Element(J1, 30, CDbl(myBeta1(4) - myBeta(4)))
-                    MyResultMatrix(J2).set_Element(J1, 31, CDbl(myBeta1(5) - myBeta(5)))
+                    MyResultMatrix(J2).Element(J1, 24) = CDbl(myBeta1(4) - myBeta(4))
+                    MyResultMatrix(J2).Element(J1, 25) = CDbl(myBeta1(5) - myBeta(5))
+                    MyResultMatrix(J2).Element(J1, 30) = CDbl(myBeta1(4) - myBeta(4))
+                    MyResultMatrix(J2).Element(J1, 31) = CDbl(myBeta1(5) - myBeta(5))
                 Next
             Next
 
@@ -265,19 +265,19 @@ Partial Public Module PostProcessorModule
         Sub function2_fvec(ByVal Beta() As Double, ByVal DeltaS() As Double, ByVal obj As Object)
             ' Beta sets only the off-diagonal entries, and (1,2) equals (2,1), so each error box
             ' costs two real parameters. SE12 is the exception in the selection 0 case.
-            mySE11.set_Element(1, 2, toComplex(Beta(0), Beta(1)))
-            mySE11.set_Element(2, 1, toComplex(Beta(0), Beta(1)))
-            mySE21.set_Element(1, 2, toComplex(Beta(2), Beta(3)))
-            mySE21.set_Element(2, 1, toComplex(Beta(2), Beta(3)))
+            mySE11.Element(1, 2) = toComplex(Beta(0), Beta(1))
+            mySE11.Element(2, 1) = toComplex(Beta(0), Beta(1))
+            mySE21.Element(1, 2) = toComplex(Beta(2), Beta(3))
+            mySE21.Element(2, 1) = toComplex(Beta(2), Beta(3))
             If myPullDownSelection2 <= 0 Then
-                mySE12.set_Element(1, 2, toComplex(Beta(4), Beta(5)))
-                mySE12.set_Element(2, 1, toComplex(Beta(6), Beta(7)))
+                mySE12.Element(1, 2) = toComplex(Beta(4), Beta(5))
+                mySE12.Element(2, 1) = toComplex(Beta(6), Beta(7))
             Else
-                mySE12.set_Element(1, 2, toComplex(Beta(2), Beta(3)))
-                mySE12.set_Element(2, 1, toComplex(Beta(2), Beta(3)))
+                mySE12.Element(1, 2) = toComplex(Beta(2), Beta(3))
+                mySE12.Element(2, 1) = toComplex(Beta(2), Beta(3))
             End If
-            mySE22.set_Element(1, 2, toComplex(Beta(4), Beta(5)))
-            mySE22.set_Element(2, 1, toComplex(Beta(4), Beta(5)))
+            mySE22.Element(1, 2) = toComplex(Beta(4), Beta(5))
+            mySE22.Element(2, 1) = toComplex(Beta(4), Beta(5))
             Dim SD As ComplexMatrix
             SD = New ComplexMatrix(2, 2)
             Dim SRT As ComplexMatrix
@@ -288,8 +288,8 @@ Partial Public Module PostProcessorModule
                 SD = (mySE21 * SD * mySE12 + mySE22) ^ -1 - mySdut(J0)
                 ' The residual averages the (1,2) and (2,1) entries, so opposite errors in the two
                 ' entries cancel.
-                DeltaS(J0 * 2) = (SD.get_Element(1, 2).Re + SD.get_Element(2, 1).Re) / 2 'deltas[Re] for Measurement J0
-                DeltaS(J0 * 2 + 1) = (SD.get_Element(1, 2).Im + SD.get_Element(2, 1).Im) / 2 'deltas[Im] for Measurement J0
+                DeltaS(J0 * 2) = (SD.Element(1, 2).Re + SD.Element(2, 1).Re) / 2 'deltas[Re] for Measurement J0
+                DeltaS(J0 * 2 + 1) = (SD.Element(1, 2).Im + SD.Element(2, 1).Im) / 2 'deltas[Im] for Measurement J0
             Next J0 'for each distinct Rsub
         End Sub
 
@@ -452,17 +452,17 @@ Partial Public Module PostProcessorModule
             Dim SM1, SM2 As New ComplexMatrix(2, 2)
             Dim sigmaDeltaZ, SMT1, SMT2, SMT3 As New ComplexMatrix(2, 2)
             Dim sigmaZT As New ComplexMatrix(2, 2)
-            sigmaZT.set_Element(1, 1, toComplex(1, 0))
-            sigmaZT.set_Element(2, 2, toComplex(1, 0))
+            sigmaZT.Element(1, 1) = toComplex(1, 0)
+            sigmaZT.Element(2, 2) = toComplex(1, 0)
             ' The frequency column comes from the first input only; the second is assumed to share
             ' its rows.
-            ResultMatrix.set_Vector(1, sigmaz1.get_Vector(1))
+            ResultMatrix.Vector(1) = sigmaz1.Vector(1)
             For I = 1 To sigmaz1.NRows
-                SM1 = sigmaz1.get_SMatrix(I)
-                SM2 = sigmaZ2.get_SMatrix(I)
-                ResultMatrix.set_Element(I, 2, WorstCase(SM1, SM2, 0))
-                ResultMatrix.set_Element(I, 3, WorstCase(SM1, SM2, 1))
-                ResultMatrix.set_Element(I, 4, WorstCase(SM1, SM2, 2))
+                SM1 = sigmaz1.SMatrix(I)
+                SM2 = sigmaZ2.SMatrix(I)
+                ResultMatrix.Element(I, 2) = WorstCase(SM1, SM2, 0)
+                ResultMatrix.Element(I, 3) = WorstCase(SM1, SM2, 1)
+                ResultMatrix.Element(I, 4) = WorstCase(SM1, SM2, 2)
             Next
 
             Return ToArray(ResultMatrix)
@@ -477,16 +477,16 @@ Partial Public Module PostProcessorModule
         Private Function WorstCase(ByVal M1 As ComplexMatrix, ByVal M2 As ComplexMatrix, ByVal Selection As Integer) As Double
             Dim T1, T2 As New ComplexMatrix(2, 2)
             T1 = TFromS(M1)
-            T1.set_Element(1, 1, T1.get_Element(1, 1) - 1)
-            T1.set_Element(2, 2, T1.get_Element(2, 2) - 1)
+            T1.Element(1, 1) = T1.Element(1, 1) - 1
+            T1.Element(2, 2) = T1.Element(2, 2) - 1
             T2 = TFromS(M2)
-            T2.set_Element(1, 1, T2.get_Element(1, 1) - 1)
-            T2.set_Element(2, 2, T2.get_Element(2, 2) - 1)
+            T2.Element(1, 1) = T2.Element(1, 1) - 1
+            T2.Element(2, 2) = T2.Element(2, 2) - 1
             Dim T3(4) As Double
-            T3(1) = Abs(T1.get_Element(1, 1) - T1.get_Element(2, 2)) + Abs(T1.get_Element(2, 1)) + Abs(T1.get_Element(1, 2)) + Abs(T2.get_Element(2, 1))
-            T3(2) = Abs(T2.get_Element(1, 1) - T1.get_Element(2, 2)) + Abs(T1.get_Element(2, 1)) + Abs(T2.get_Element(2, 1))
-            T3(3) = Abs(T1.get_Element(1, 1) - T2.get_Element(2, 2)) + Abs(T2.get_Element(2, 1)) + Abs(T1.get_Element(2, 1)) 'full reverse sato parameter
-            T3(4) = Abs(T2.get_Element(1, 1) - T2.get_Element(2, 2)) + Abs(T2.get_Element(2, 1)) + Abs(T2.get_Element(1, 2)) + Abs(T1.get_Element(2, 1))
+            T3(1) = Abs(T1.Element(1, 1) - T1.Element(2, 2)) + Abs(T1.Element(2, 1)) + Abs(T1.Element(1, 2)) + Abs(T2.Element(2, 1))
+            T3(2) = Abs(T2.Element(1, 1) - T1.Element(2, 2)) + Abs(T1.Element(2, 1)) + Abs(T2.Element(2, 1))
+            T3(3) = Abs(T1.Element(1, 1) - T2.Element(2, 2)) + Abs(T2.Element(2, 1)) + Abs(T1.Element(2, 1)) 'full reverse sato parameter
+            T3(4) = Abs(T2.Element(1, 1) - T2.Element(2, 2)) + Abs(T2.Element(2, 1)) + Abs(T2.Element(1, 2)) + Abs(T1.Element(2, 1))
             ' Every term is a sum of magnitudes and never negative, so starting at 0 yields the
             ' maximum.
             WorstCase = 0

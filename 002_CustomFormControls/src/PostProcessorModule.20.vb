@@ -103,7 +103,7 @@ Partial Public Module PostProcessorModule
 
             'set the RealMatrices to one
             For myrowIndex As Integer = 1 To MyOneVector.NRows Step 1
-                MyOneVector.set_Element(myrowIndex, 1, 1.0)
+                MyOneVector.Element(myrowIndex, 1) = 1.0
             Next
 
             'get the source spectrum
@@ -118,8 +118,8 @@ Partial Public Module PostProcessorModule
             ' factor below. Each row therefore ends up as spectrum times auto-correlation times
             ' gain over pulse amplitude. With gain 2 and amplitude 4, the spectrum is multiplied
             ' by 0.5 times the auto-correlation value.
-            myspecRealMatrix.set_Vector(2, myspecRealMatrix.get_Vector(2) * 10 ^ 9)
-            myspecRealMatrix.set_Vector(3, myspecRealMatrix.get_Vector(3) * 10 ^ 9)
+            myspecRealMatrix.Vector(2) = myspecRealMatrix.Vector(2) * 10 ^ 9
+            myspecRealMatrix.Vector(3) = myspecRealMatrix.Vector(3) * 10 ^ 9
 
             myTimeSign = CType(MechValues(6).MechanismValue(MechanismList1), Double)
             mytScaleMultiplier = CType(MechValues(7).MechanismValue(MechanismList1), Double)
@@ -144,17 +144,17 @@ Partial Public Module PostProcessorModule
             myAutoCorNormalizedRealMatrix = New RealMatrix(myourSpecRealMatrix.NRows, 3, ".complex")
 
             'set the first column of the auto-correlation function equal to the frequencies only for sake of filter
-            myAutoCorNormalizedRealMatrix.set_Vector(1, myourSpecRealMatrix.get_Vector(1))
+            myAutoCorNormalizedRealMatrix.Vector(1) = myourSpecRealMatrix.Vector(1)
 
             'convert the time to ns then normalize 
-            myourSpecRealMatrix.set_Vector(1, (1 / (mytScaleMultiplier)) * myourSpecRealMatrix.get_Vector(1))
+            myourSpecRealMatrix.Vector(1) = (1 / (mytScaleMultiplier)) * myourSpecRealMatrix.Vector(1)
 
             'interpolate the auto-correlation function onto the correct frequency grid for the source
-            myAutoCorNormalizedRealMatrix.set_Vector(2, Linterp(myAutoCorNormalizedRealMatrix.get_Vector(1), myourSpecRealMatrix.get_Vector(2), myourSpecRealMatrix.get_Vector(1), False))
+            myAutoCorNormalizedRealMatrix.Vector(2) = Linterp(myAutoCorNormalizedRealMatrix.Vector(1), myourSpecRealMatrix.Vector(2), myourSpecRealMatrix.Vector(1), False)
             ' Column 1 of the resampled matrix still holds the unscaled abscissa, copied before
             ' the rescale above. So both columns are resampled from the rescaled grid back onto
             ' the original one. With a multiplier of 2, a point that sat at 20 now lies at 10.
-            myAutoCorNormalizedRealMatrix.set_Vector(3, Linterp(myAutoCorNormalizedRealMatrix.get_Vector(1), myourSpecRealMatrix.get_Vector(3), myourSpecRealMatrix.get_Vector(1), False))
+            myAutoCorNormalizedRealMatrix.Vector(3) = Linterp(myAutoCorNormalizedRealMatrix.Vector(1), myourSpecRealMatrix.Vector(3), myourSpecRealMatrix.Vector(1), False)
 
             'get the things we need from the photodiode
             myLaserPulseAmplitude = CType(MechValues(8).MechanismValue(MechanismList1), Double)
@@ -173,24 +173,24 @@ Partial Public Module PostProcessorModule
             For myAutoCorIndex As Integer = 1 To myAutoCorNormalizedRealMatrix.NRows
                 ' A time sign of -1 negates the imaginary part, which takes the complex conjugate
                 ' of the auto-correlation spectrum. A sign of +1 leaves it as it is.
-                myAutoCorComplex = New Complex(myAutoCorNormalizedRealMatrix.get_Element(myAutoCorIndex, 2), myTimeSign * myAutoCorNormalizedRealMatrix.get_Element(myAutoCorIndex, 3))
+                myAutoCorComplex = New Complex(myAutoCorNormalizedRealMatrix.Element(myAutoCorIndex, 2), myTimeSign * myAutoCorNormalizedRealMatrix.Element(myAutoCorIndex, 3))
                 myAutoCorComplex = myAutoCorComplex * myGain / (myLaserPulseAmplitude * 10 ^ 9)
-                mySpecComplex = New Complex(myspecRealMatrix.get_Element(myAutoCorIndex, 2), myspecRealMatrix.get_Element(myAutoCorIndex, 3))
+                mySpecComplex = New Complex(myspecRealMatrix.Element(myAutoCorIndex, 2), myspecRealMatrix.Element(myAutoCorIndex, 3))
                 mySpecComplex *= myAutoCorComplex
-                myspecRealMatrix.set_Element(myAutoCorIndex, 2, mySpecComplex.Re)
-                myspecRealMatrix.set_Element(myAutoCorIndex, 3, mySpecComplex.Im)
+                myspecRealMatrix.Element(myAutoCorIndex, 2) = mySpecComplex.Re
+                myspecRealMatrix.Element(myAutoCorIndex, 3) = mySpecComplex.Im
             Next
 
             'get the source S-parameters
             mySrcReflectionCoefficientRealMatrix = CType(MechValues(1).getSParams(MechanismList1), RealMatrix)
 
             'put the source spectrum into the source S-parameters
-            MySrcGamma.set_Vector(1, MechanismList1.FrequencyList)
+            MySrcGamma.Vector(1) = MechanismList1.FrequencyList
             ' The source is held as a two-port. Its S21 (columns 4 and 5) carries the corrected
             ' source spectrum, and its S22 (columns 8 and 9) is the source reflection coefficient.
             ' The cascade below therefore sees the mismatch at the port facing the adapter.
-            MySrcGamma.set_Vector(4, myspecRealMatrix.get_Vector(2))
-            MySrcGamma.set_Vector(5, myspecRealMatrix.get_Vector(3))
+            MySrcGamma.Vector(4) = myspecRealMatrix.Vector(2)
+            MySrcGamma.Vector(5) = myspecRealMatrix.Vector(3)
 
             'check that the srcReflectionCoefficientRealMatrix is the correct size
             Select Case myPullDownSelection1
@@ -203,8 +203,8 @@ Partial Public Module PostProcessorModule
                         MechanismList1.FatalError = True
                         Return ToArray(myspecRealMatrix)
                     Else
-                        MySrcGamma.set_Vector(8, mySrcReflectionCoefficientRealMatrix.get_Vector(2))
-                        MySrcGamma.set_Vector(9, mySrcReflectionCoefficientRealMatrix.get_Vector(3))
+                        MySrcGamma.Vector(8) = mySrcReflectionCoefficientRealMatrix.Vector(2)
+                        MySrcGamma.Vector(9) = mySrcReflectionCoefficientRealMatrix.Vector(3)
                     End If
                 Case 1
                     If mySrcReflectionCoefficientRealMatrix.NCols <> 9 Then
@@ -212,8 +212,8 @@ Partial Public Module PostProcessorModule
                         MechanismList1.FatalError = True
                         Return ToArray(myspecRealMatrix)
                     Else
-                        MySrcGamma.set_Vector(8, mySrcReflectionCoefficientRealMatrix.get_Vector(8))
-                        MySrcGamma.set_Vector(9, mySrcReflectionCoefficientRealMatrix.get_Vector(9))
+                        MySrcGamma.Vector(8) = mySrcReflectionCoefficientRealMatrix.Vector(8)
+                        MySrcGamma.Vector(9) = mySrcReflectionCoefficientRealMatrix.Vector(9)
                     End If
                 Case 2
                     If mySrcReflectionCoefficientRealMatrix.NCols <> 3 Then
@@ -221,8 +221,8 @@ Partial Public Module PostProcessorModule
                         MechanismList1.FatalError = True
                         Return ToArray(myspecRealMatrix)
                     Else
-                        MySrcGamma.set_Vector(8, mySrcReflectionCoefficientRealMatrix.get_Vector(2))
-                        MySrcGamma.set_Vector(9, mySrcReflectionCoefficientRealMatrix.get_Vector(3))
+                        MySrcGamma.Vector(8) = mySrcReflectionCoefficientRealMatrix.Vector(2)
+                        MySrcGamma.Vector(9) = mySrcReflectionCoefficientRealMatrix.Vector(3)
                     End If
                 Case Else
                     MechanismList1.ErrorReport = "The first pull-down selection is not valid."
@@ -269,11 +269,11 @@ Partial Public Module PostProcessorModule
                 'get the receiver reflection coefficient
                 myReceiverGammaRealMatrix = CType(MechValues(4).getSParams(MechanismList1), RealMatrix)
                 'If we have an S2P then put it in correctly
-                MyScpGamma.set_Vector(1, MechanismList1.FrequencyList)
+                MyScpGamma.Vector(1) = MechanismList1.FrequencyList
                 ' The receiver is held as a two-port whose S21 has a real part of 1 and whose S11
                 ' holds the receiver gamma. The cascade thus carries the mismatch at the receiver
                 ' input, while the spectrum measured by the receiver stays in the numerator below.
-                MyScpGamma.set_Vector(4, MyOneVector)
+                MyScpGamma.Vector(4) = MyOneVector
 
                 ' The column choice matches the one for the source gamma. Here the value goes into
                 ' S11 (columns 2 and 3), because the receiver sits at the input port of its
@@ -285,8 +285,8 @@ Partial Public Module PostProcessorModule
                             MechanismList1.FatalError = True
                             Return ToArray(myScpReflectionCoefficientRealMatrix)
                         Else
-                            MyScpGamma.set_Vector(2, myReceiverGammaRealMatrix.get_Vector(2))
-                            MyScpGamma.set_Vector(3, myReceiverGammaRealMatrix.get_Vector(3))
+                            MyScpGamma.Vector(2) = myReceiverGammaRealMatrix.Vector(2)
+                            MyScpGamma.Vector(3) = myReceiverGammaRealMatrix.Vector(3)
                         End If
                     Case 1
                         If myReceiverGammaRealMatrix.NCols <> 9 Then
@@ -294,8 +294,8 @@ Partial Public Module PostProcessorModule
                             MechanismList1.FatalError = True
                             Return ToArray(myScpReflectionCoefficientRealMatrix)
                         Else
-                            MyScpGamma.set_Vector(2, myReceiverGammaRealMatrix.get_Vector(8))
-                            MyScpGamma.set_Vector(3, myReceiverGammaRealMatrix.get_Vector(9))
+                            MyScpGamma.Vector(2) = myReceiverGammaRealMatrix.Vector(8)
+                            MyScpGamma.Vector(3) = myReceiverGammaRealMatrix.Vector(9)
                         End If
                     Case 2
                         If myReceiverGammaRealMatrix.NCols <> 3 Then
@@ -303,8 +303,8 @@ Partial Public Module PostProcessorModule
                             MechanismList1.FatalError = True
                             Return ToArray(myScpReflectionCoefficientRealMatrix)
                         Else
-                            MyScpGamma.set_Vector(2, myReceiverGammaRealMatrix.get_Vector(2))
-                            MyScpGamma.set_Vector(3, myReceiverGammaRealMatrix.get_Vector(3))
+                            MyScpGamma.Vector(2) = myReceiverGammaRealMatrix.Vector(2)
+                            MyScpGamma.Vector(3) = myReceiverGammaRealMatrix.Vector(3)
                         End If
                     Case Else
                         MechanismList1.ErrorReport = "The second pull-down selection is not valid."
@@ -319,7 +319,7 @@ Partial Public Module PostProcessorModule
                 'initialize our cascaded S-Parameters RealMatrix
                 myCascadedSrcScpSparamsRealMatrix.InitializeAsSParams()
                 'set the frequencyList for our cascaded S-Parameters RealMatrix
-                myCascadedSrcScpSparamsRealMatrix.set_Vector(1, MechanismList1.FrequencyList)
+                myCascadedSrcScpSparamsRealMatrix.Vector(1) = MechanismList1.FrequencyList
                 'add the source S-parameters to the cascade RealMatrix
                 myCascadedSrcScpSparamsRealMatrix = myCascadedSrcScpSparamsRealMatrix.CascadeSParameters(MySrcGamma)
                 'add the adapter S-parameters to the cascade RealMatrix
@@ -329,20 +329,20 @@ Partial Public Module PostProcessorModule
 
                 'get the complex spectrum to start with
                 myComponentResponseRealMatrix = New RealMatrix(MechanismList1.FrequencyList.NRows, 3, ".complex")
-                myComponentResponseRealMatrix.set_Vector(1, MechanismList1.FrequencyList)
+                myComponentResponseRealMatrix.Vector(1) = MechanismList1.FrequencyList
 
                 ' Each row divides the measured receiver spectrum by S21 of the source, adapter
                 ' and receiver cascade, which leaves the receiver response. The measured spectrum
                 ' needs at least as many rows as the frequency list, and its rows must follow the
                 ' same frequencies.
                 For myIndex As Integer = 1 To MechanismList1.FrequencyList.NRows
-                    Dim myCascadedSrcScpSparamsComplex As New Complex(myCascadedSrcScpSparamsRealMatrix.get_Element(myIndex, 4), myCascadedSrcScpSparamsRealMatrix.get_Element(myIndex, 5))
+                    Dim myCascadedSrcScpSparamsComplex As New Complex(myCascadedSrcScpSparamsRealMatrix.Element(myIndex, 4), myCascadedSrcScpSparamsRealMatrix.Element(myIndex, 5))
 
-                    Dim myCompleteComplex As New Complex(myScpReflectionCoefficientRealMatrix.get_Element(myIndex, 2), myScpReflectionCoefficientRealMatrix.get_Element(myIndex, 3))
+                    Dim myCompleteComplex As New Complex(myScpReflectionCoefficientRealMatrix.Element(myIndex, 2), myScpReflectionCoefficientRealMatrix.Element(myIndex, 3))
 
                     Dim myComponentResponseComplex As New Complex(0, 0)
                     If (myCascadedSrcScpSparamsComplex.Re = 0 And myCascadedSrcScpSparamsComplex.Im = 0) Then
-                        MechanismList1.ErrorReport = "The signal from the source at " & MechanismList1.FrequencyList.get_Element(myIndex, 1).ToString & " GHz is zero."
+                        MechanismList1.ErrorReport = "The signal from the source at " & MechanismList1.FrequencyList.Element(myIndex, 1).ToString & " GHz is zero."
                         ' A zero cascade value would divide by zero, so that row gets a response
                         ' of 1 and only ErrorReport is set. FatalError stays False and the loop
                         ' goes on, so a later zero row replaces the report.
@@ -350,8 +350,8 @@ Partial Public Module PostProcessorModule
                     Else
                         myComponentResponseComplex = myCompleteComplex / myCascadedSrcScpSparamsComplex
                     End If
-                    myComponentResponseRealMatrix.set_Element(myIndex, 2, myComponentResponseComplex.Re)
-                    myComponentResponseRealMatrix.set_Element(myIndex, 3, myComponentResponseComplex.Im)
+                    myComponentResponseRealMatrix.Element(myIndex, 2) = myComponentResponseComplex.Re
+                    myComponentResponseRealMatrix.Element(myIndex, 3) = myComponentResponseComplex.Im
 
                 Next myIndex
 
@@ -363,19 +363,19 @@ Partial Public Module PostProcessorModule
                     ' match normalizes; otherwise the response is returned unscaled.
                     Dim myFNormIndex As Integer = 1
                     'find the index number corresponding to the desired t=0
-                    While myComponentResponseRealMatrix.get_Element(myFNormIndex, 1) < myTRange
+                    While myComponentResponseRealMatrix.Element(myFNormIndex, 1) < myTRange
                         myFNormIndex += 1
                     End While
                     'if you've found a frequency equal to zero then set the response to 1 at t=0
-                    If myComponentResponseRealMatrix.get_Element(myFNormIndex, 1) = myTRange Then
+                    If myComponentResponseRealMatrix.Element(myFNormIndex, 1) = myTRange Then
                         'normalize the computed repsonse to 1 at myFNormIndex
-                        Dim mymagnitude As Double = Sqrt((myComponentResponseRealMatrix.get_Element(myFNormIndex, 2)) ^ 2 + (myComponentResponseRealMatrix.get_Element(myFNormIndex, 3)) ^ 2)
+                        Dim mymagnitude As Double = Math.Sqrt((myComponentResponseRealMatrix.Element(myFNormIndex, 2)) ^ 2 + (myComponentResponseRealMatrix.Element(myFNormIndex, 3)) ^ 2)
                         ' Dividing every row by the magnitude at the matched row keeps all phases
                         ' and gives that row magnitude 1. If it held 3+4i, every row is divided by
                         ' 5 and it becomes 0.6+0.8i.
                         For myMRndex As Integer = 1 To myComponentResponseRealMatrix.NRows
-                            myComponentResponseRealMatrix.set_Element(myMRndex, 2, myComponentResponseRealMatrix.get_Element(myMRndex, 2) / mymagnitude)
-                            myComponentResponseRealMatrix.set_Element(myMRndex, 3, myComponentResponseRealMatrix.get_Element(myMRndex, 3) / mymagnitude)
+                            myComponentResponseRealMatrix.Element(myMRndex, 2) = myComponentResponseRealMatrix.Element(myMRndex, 2) / mymagnitude
+                            myComponentResponseRealMatrix.Element(myMRndex, 3) = myComponentResponseRealMatrix.Element(myMRndex, 3) / mymagnitude
                         Next
                     End If
 

@@ -83,17 +83,17 @@ Partial Public Module PostProcessorModule
             Dim M_ones As RealMatrix
             M_ones = New RealMatrix(MechanismList1.FrequencyList.NRows, 1, "")
             For i As Integer = 1 To M_ones.NRows
-                M_ones.set_Element(i, 1, 1)
+                M_ones.Element(i, 1) = 1
             Next i
 
 
             ' MechValues holds the inputs by position: 0 source gamma, 1 adapter, 2 receiver
             ' spectrum, 3 receiver gamma, 4 receiver response.
             gamma_source = DirectCast(MechValues(0).getSParams(MechanismList1), RealMatrix)
-            M_source_gamma.set_Vector(1, MechanismList1.FrequencyList)
+            M_source_gamma.Vector(1) = MechanismList1.FrequencyList
             ' A unit S21 passes the signal through unchanged. The source gamma is placed in S22,
             ' on the port that faces the adapter in the cascade.
-            M_source_gamma.set_Vector(4, M_ones)
+            M_source_gamma.Vector(4) = M_ones
 
             'Figure out what gamma to use and either return an error if the number of columns is incorrect or
             'pull the appropriate columns and then cascade
@@ -110,8 +110,8 @@ Partial Public Module PostProcessorModule
                         ' callers must check FatalError rather than the returned array.
                         Return ToArray(gamma_source)
                     Else
-                        M_source_gamma.set_Vector(8, gamma_source.get_Vector(2))
-                        M_source_gamma.set_Vector(9, gamma_source.get_Vector(3))
+                        M_source_gamma.Vector(8) = gamma_source.Vector(2)
+                        M_source_gamma.Vector(9) = gamma_source.Vector(3)
                     End If
                 Case 1 'S22
                     If gamma_source.NCols <> 9 Then
@@ -119,8 +119,8 @@ Partial Public Module PostProcessorModule
                         MechanismList1.FatalError = True
                         Return ToArray(gamma_source)
                     Else
-                        M_source_gamma.set_Vector(8, gamma_source.get_Vector(8))
-                        M_source_gamma.set_Vector(9, gamma_source.get_Vector(9))
+                        M_source_gamma.Vector(8) = gamma_source.Vector(8)
+                        M_source_gamma.Vector(9) = gamma_source.Vector(9)
                     End If
 
                 Case 2
@@ -129,8 +129,8 @@ Partial Public Module PostProcessorModule
                         MechanismList1.FatalError = True
                         Return ToArray(gamma_source)
                     Else
-                        M_source_gamma.set_Vector(8, gamma_source.get_Vector(2))
-                        M_source_gamma.set_Vector(9, gamma_source.get_Vector(3))
+                        M_source_gamma.Vector(8) = gamma_source.Vector(2)
+                        M_source_gamma.Vector(9) = gamma_source.Vector(3)
                     End If
                 Case Else
                     MechanismList1.ErrorReport = "The first pull-down selection is not valid."
@@ -188,12 +188,12 @@ Partial Public Module PostProcessorModule
             gamma_receiver = DirectCast(MechValues(3).getSParams(MechanismList1), RealMatrix)
 
             'create the M_rec gamma matrix
-            M_receiver_gamma.set_Vector(1, MechanismList1.FrequencyList)
+            M_receiver_gamma.Vector(1) = MechanismList1.FrequencyList
             ' The receiver response goes into S21 and the receiver gamma goes into S11. The block
             ' therefore presents its reflection toward the adapter and scales the signal by the
             ' response.
-            M_receiver_gamma.set_Vector(4, gamma_receiver_response.get_Vector(2))
-            M_receiver_gamma.set_Vector(5, gamma_receiver_response.get_Vector(3))
+            M_receiver_gamma.Vector(4) = gamma_receiver_response.Vector(2)
+            M_receiver_gamma.Vector(5) = gamma_receiver_response.Vector(3)
 
             Select Case CInt(myPullDownSelection2)
 
@@ -204,8 +204,8 @@ Partial Public Module PostProcessorModule
                         MechanismList1.FatalError = True
                         Return ToArray(receiver_spectrum)
                     Else
-                        M_receiver_gamma.set_Vector(2, gamma_receiver.get_Vector(2))
-                        M_receiver_gamma.set_Vector(3, gamma_receiver.get_Vector(3))
+                        M_receiver_gamma.Vector(2) = gamma_receiver.Vector(2)
+                        M_receiver_gamma.Vector(3) = gamma_receiver.Vector(3)
                     End If
 
                 Case 1  'S22
@@ -214,8 +214,8 @@ Partial Public Module PostProcessorModule
                         MechanismList1.FatalError = True
                         Return ToArray(receiver_spectrum)
                     Else
-                        M_receiver_gamma.set_Vector(2, gamma_receiver.get_Vector(8))
-                        M_receiver_gamma.set_Vector(3, gamma_receiver.get_Vector(9))
+                        M_receiver_gamma.Vector(2) = gamma_receiver.Vector(8)
+                        M_receiver_gamma.Vector(3) = gamma_receiver.Vector(9)
                     End If
 
                 Case 2
@@ -224,8 +224,8 @@ Partial Public Module PostProcessorModule
                         MechanismList1.FatalError = True
                         Return ToArray(receiver_spectrum)
                     Else
-                        M_receiver_gamma.set_Vector(2, gamma_receiver.get_Vector(2))
-                        M_receiver_gamma.set_Vector(3, gamma_receiver.get_Vector(3))
+                        M_receiver_gamma.Vector(2) = gamma_receiver.Vector(2)
+                        M_receiver_gamma.Vector(3) = gamma_receiver.Vector(3)
                     End If
                 Case Else 'The pull-down selection index was not valid.
                     MechanismList1.ErrorReport = "The second pull-down selection is not valid."
@@ -236,7 +236,7 @@ Partial Public Module PostProcessorModule
             'Create the M matrix for the receiver
             M_receiver = New RealMatrix(MechanismList1.FrequencyList.NRows, 9, ".s2p") '.s2p
             M_receiver.InitializeAsSParams()
-            M_receiver.set_Vector(1, MechanismList1.FrequencyList)
+            M_receiver.Vector(1) = MechanismList1.FrequencyList
 
             ' The cascade order is source gamma, then adapter, then receiver gamma. It must follow
             ' the signal path from source to receiver, because S-parameter cascading is not
@@ -247,7 +247,7 @@ Partial Public Module PostProcessorModule
 
             'Create the M_signal matrix using the real and imaginary components of the final column of the M matrix in "M_receiver"
             M_source_signal = New RealMatrix(MechanismList1.FrequencyList.NRows, 3, ".complex")
-            M_source_signal.set_Vector(1, MechanismList1.FrequencyList)
+            M_source_signal.Vector(1) = MechanismList1.FrequencyList
 
             ' Rows are matched by index across FrequencyList, receiver_spectrum and M_receiver, so
             ' each needs FrequencyList.NRows rows.
@@ -256,13 +256,13 @@ Partial Public Module PostProcessorModule
                 ' Columns 4 and 5 of the cascade are its S21 real and imaginary parts. In the
                 ' 9-column layout, columns 2-3 hold S11 and 8-9 hold S22, as the pull-down cases
                 ' show.
-                Dim M_complex As New Complex(M_receiver.get_Element(i, 4), M_receiver.get_Element(i, 5))
-                Dim V_complex As New Complex(receiver_spectrum.get_Element(i, 2), receiver_spectrum.get_Element(i, 3))
+                Dim M_complex As New Complex(M_receiver.Element(i, 4), M_receiver.Element(i, 5))
+                Dim V_complex As New Complex(receiver_spectrum.Element(i, 2), receiver_spectrum.Element(i, 3))
                 Dim gamma_complex As New Complex(0, 0)
 
                 'Possibly all of these if loops are unnecessary
                 If M_complex.Re = 0 And M_complex.Im = 0 Then
-                    MechanismList1.ErrorReport = "The signal from the source at " + MechanismList1.FrequencyList.get_Element(i, 1).ToString + " GHz is zero."
+                    MechanismList1.ErrorReport = "The signal from the source at " + MechanismList1.FrequencyList.Element(i, 1).ToString + " GHz is zero."
                     gamma_complex = 1
                 Else
                     ' The source signal is the measured receiver spectrum divided by the cascade
@@ -270,8 +270,8 @@ Partial Public Module PostProcessorModule
                     gamma_complex = V_complex / M_complex
                 End If
 
-                M_source_signal.set_Element(i, 2, gamma_complex.Re)
-                M_source_signal.set_Element(i, 3, gamma_complex.Im)
+                M_source_signal.Element(i, 2) = gamma_complex.Re
+                M_source_signal.Element(i, 3) = gamma_complex.Im
 
             Next
 

@@ -43,10 +43,10 @@ Partial Public Module PostProcessorModule
             End If
 
             ReceiverFrequencySweep = CType(MechValues(1).getSParams(MechanismList1), RealMatrix)
-            AverageGammaValuesS.set_Vector(1, MechanismList1.FrequencyList)
+            AverageGammaValuesS.Vector(1) = MechanismList1.FrequencyList
 
-            AverageGammaValuesS.set_Vector(4, SGammaReceiver.get_Vector(2))
-            AverageGammaValuesS.set_Vector(5, SGammaReceiver.get_Vector(3))
+            AverageGammaValuesS.Vector(4) = SGammaReceiver.Vector(2)
+            AverageGammaValuesS.Vector(5) = SGammaReceiver.Vector(3)
 
             ' -1 is the unselected default and is handled like 0. Options 0 and 1 take columns 2-3
             ' or 8-9 of a nine-column file, and option 2 takes columns 2-3 of a three-column file.
@@ -58,24 +58,24 @@ Partial Public Module PostProcessorModule
                         MechanismList1.FatalError = True
                         Return ToArray(SGammaReceiver)
                     End If
-                    AverageGammaValuesS.set_Vector(8, ReceiverFrequencySweep.get_Vector(2))
-                    AverageGammaValuesS.set_Vector(9, ReceiverFrequencySweep.get_Vector(3))
+                    AverageGammaValuesS.Vector(8) = ReceiverFrequencySweep.Vector(2)
+                    AverageGammaValuesS.Vector(9) = ReceiverFrequencySweep.Vector(3)
                 Case 1
                     If ReceiverFrequencySweep.NCols <> 9 Then
                         MechanismList1.ErrorReport = "The number of columns in the source gamma .s2p file must be 9."
                         MechanismList1.FatalError = True
                         Return ToArray(SGammaReceiver)
                     End If
-                    AverageGammaValuesS.set_Vector(8, ReceiverFrequencySweep.get_Vector(8))
-                    AverageGammaValuesS.set_Vector(9, ReceiverFrequencySweep.get_Vector(9))
+                    AverageGammaValuesS.Vector(8) = ReceiverFrequencySweep.Vector(8)
+                    AverageGammaValuesS.Vector(9) = ReceiverFrequencySweep.Vector(9)
                 Case 2
                     If ReceiverFrequencySweep.NCols <> 3 Then
                         MechanismList1.ErrorReport = "The number of columns in the source gamma .s1p file must be 3."
                         MechanismList1.FatalError = True
                         Return ToArray(SGammaReceiver)
                     End If
-                    AverageGammaValuesS.set_Vector(8, ReceiverFrequencySweep.get_Vector(2))
-                    AverageGammaValuesS.set_Vector(9, ReceiverFrequencySweep.get_Vector(3))
+                    AverageGammaValuesS.Vector(8) = ReceiverFrequencySweep.Vector(2)
+                    AverageGammaValuesS.Vector(9) = ReceiverFrequencySweep.Vector(3)
                 Case Else
                     MechanismList1.ErrorReport = "The first pull-down selection is not valid."
                     MechanismList1.FatalError = True
@@ -118,16 +118,16 @@ Partial Public Module PostProcessorModule
                 Case -1, 0
                     InputSpectrum = MechanismList1.FrequencyList
                     AverageSpectrum = New RealMatrix(InputSpectrum.NRows, 3, ".s1p")
-                    AverageSpectrum.set_Vector(1, MechanismList1.FrequencyList)
-                    AverageSpectrum.set_Vector(2, AverageGammaValuesS.get_Vector(8))
-                    AverageSpectrum.set_Vector(3, AverageGammaValuesS.get_Vector(9))
+                    AverageSpectrum.Vector(1) = MechanismList1.FrequencyList
+                    AverageSpectrum.Vector(2) = AverageGammaValuesS.Vector(8)
+                    AverageSpectrum.Vector(3) = AverageGammaValuesS.Vector(9)
                     Return ToArray(AverageSpectrum)
                 Case Else
                     InputSpectrum = MechanismList1.FrequencyList
                     AverageSpectrum = New RealMatrix(InputSpectrum.NRows, 3, ".complex")
-                    AverageSpectrum.set_Vector(1, MechanismList1.FrequencyList)
-                    AverageSpectrum.set_Vector(2, AverageGammaValuesS.get_Vector(4))
-                    AverageSpectrum.set_Vector(3, AverageGammaValuesS.get_Vector(5))
+                    AverageSpectrum.Vector(1) = MechanismList1.FrequencyList
+                    AverageSpectrum.Vector(2) = AverageGammaValuesS.Vector(4)
+                    AverageSpectrum.Vector(3) = AverageGammaValuesS.Vector(5)
                     Return ToArray(AverageSpectrum)
 
             End Select
@@ -326,7 +326,7 @@ Partial Public Module PostProcessorModule
             End If
 
             ' Builds real + j·imaginary from the chosen column pair.
-            FTemp = ftempInput.get_Vector(S11start) + modComplexFunctions.toComplex(0, 1) * ftempInput.get_Vector(S11start + 1)
+            FTemp = ftempInput.Vector(S11start) + modComplexFunctions.toComplex(0, 1) * ftempInput.Vector(S11start + 1)
 
             Dim OffSet As Double = 0
             ' Option 1 multiplies each bin by exp(-j2πf·OffSet) before the transform. A zero
@@ -357,9 +357,9 @@ Partial Public Module PostProcessorModule
             Select Case myPullDownSelection2
                 Case 2
                     OffSet = MechValues(0).MechanismValue(MechanismList1)
-                    Centroid = Me.Centroid(V) * (T.get_Element(2, 1) - T.get_Element(1, 1))
+                    Centroid = Me.Centroid(V) * (T.Element(2, 1) - T.Element(1, 1))
                     OffSet = OffSet - Centroid
-                    TranslateTime(FTemp, ftempInput, T.get_Element(1, 1) - OffSet)
+                    TranslateTime(FTemp, ftempInput, T.Element(1, 1) - OffSet)
                     Select Case myPullDownSelection3
                         Case -1, 0
                             modComplexFunctions.FrequencyToFixedTime(T, V, f, FTemp)
@@ -371,8 +371,8 @@ Partial Public Module PostProcessorModule
             Dim rows1 As Integer = T.NRows
             Dim rows2 As Integer = Waveform.NRows
             Dim rows3 As Integer = V.NRows
-            Waveform.set_Vector(1, T)
-            Waveform.set_Vector(2, V)
+            Waveform.Vector(1) = T
+            Waveform.Vector(2) = V
             Return ToArray(Waveform)
 
         End Function
@@ -389,8 +389,8 @@ Partial Public Module PostProcessorModule
             Dim SumT As Double = 0
             Dim k As Integer
             For k = 0 To N - 1
-                SumNT = SumNT + k * T.get_Element(k + 1, 1)
-                SumT = SumT + T.get_Element(k + 1, 1)
+                SumNT = SumNT + k * T.Element(k + 1, 1)
+                SumT = SumT + T.Element(k + 1, 1)
             Next k
             Centroid = SumNT / SumT
         End Function
@@ -406,8 +406,8 @@ Partial Public Module PostProcessorModule
             Dim k As Integer
             For k = 1 To NFreq
                 Dim temp As New Complex
-                temp = modComplexFunctions.Exp(modComplexFunctions.toComplex(0, 2 * Math.PI * FrequencyValuesInput.get_Element(k, 1) * TimeTranslation))
-                FrequencyValues.set_Element(k, 1, temp * FrequencyValues.get_Element(k, 1))
+                temp = modComplexFunctions.Exp(modComplexFunctions.toComplex(0, 2 * Math.PI * FrequencyValuesInput.Element(k, 1) * TimeTranslation))
+                FrequencyValues.Element(k, 1) = temp * FrequencyValues.Element(k, 1)
             Next k
         End Sub
 
@@ -575,7 +575,7 @@ Partial Public Module PostProcessorModule
 
             ' Only column 2 of the input, the sample values, is used. The time grid comes from
             ' TimeList, not from the input's own column 1.
-            FTemp = ftempInput.get_Vector(2)
+            FTemp = ftempInput.Vector(2)
 
             ' The flag is True only for option 0 (even components); both -1 (no selection) and 1
             ' pass False.
@@ -586,9 +586,9 @@ Partial Public Module PostProcessorModule
                     Dim Offset As Double = MechValues(0).MechanismValue(MechanismList1)
             End Select
 
-            Waveform.set_Vector(1, t)
-            Waveform.set_Vector(2, V.get_VectorRealPart(1))
-            Waveform.set_Vector(3, V.get_VectorImagPart(1))
+            Waveform.Vector(1) = t
+            Waveform.Vector(2) = V.VectorRealPart(1)
+            Waveform.Vector(3) = V.VectorImagPart(1)
             Return ToArray(Waveform)
 
         End Function

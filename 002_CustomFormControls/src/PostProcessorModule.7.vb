@@ -385,12 +385,12 @@ Partial Public Module PostProcessorModule
             ' Five columns: column 1 from the input, then R (ohms/m), L (H/m), G (S/m) and C
             ' (F/m).
             Dim RLGC As New RealMatrix(EpsilonEff.NRows, 5, ".complex")
-            RLGC.set_Vector(1, EpsilonEff.Vector(1))
+            RLGC.Vector(1) = EpsilonEff.Vector(1)
 
             ' Three columns: column 1 from the input, then relative phase constant and loss in
             ' dB/cm.
             Dim PropagationConst As New RealMatrix(EpsilonEff.NRows, 3, ".complex")
-            PropagationConst.set_Vector(1, EpsilonEff.Vector(1))
+            PropagationConst.Vector(1) = EpsilonEff.Vector(1)
             Output(0) = RLGC
             Output(1) = PropagationConst
 
@@ -648,9 +648,9 @@ Partial Public Module PostProcessorModule
             Dim Z0Gamma As RealMatrix = Z0GammaFromEpsEff(EpsilonEff, Capacitance)
 
             Dim Output As New RealMatrix(EpsilonEff.NRows, 3, ".complex")
-            Output.set_Vector(1, Z0Gamma.Vector(1))
-            Output.set_Vector(2, Z0Gamma.Vector(2))
-            Output.set_Vector(3, Z0Gamma.Vector(3))
+            Output.Vector(1) = Z0Gamma.Vector(1)
+            Output.Vector(2) = Z0Gamma.Vector(2)
+            Output.Vector(3) = Z0Gamma.Vector(3)
             Return ToArray(Output)
 
         End Function
