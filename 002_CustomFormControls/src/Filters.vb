@@ -485,6 +485,102 @@ Partial Public Class Post_PDP : Implements ICloneable
         End Property
     End Class
 
+
+    ''' <summary>
+    ''' Time at which a sampled pulse crosses Level times its peak amplitude, on the rising edge before
+    ''' the peak (Edge = -1) or on the falling edge after it (Edge = 1). The crossings of the level on that
+    ''' edge are located first; the fit is centred on the mean of all of them (Centering 0) or midway
+    ''' between the first and the last (Centering 1). A least-squares polynomial, quadratic (FitType 0) or
+    ''' straight line (FitType 1), is fitted to the NFit samples around that centre and solved for the
+    ''' level. With no crossing on that edge the time of the edge's outermost sample is returned.
+    ''' FirstTime marks the first call of a run; it changes nothing in the result.
+    ''' </summary>
+    Public Function findtrImp_wls2(ByVal Times As RealMatrix, ByVal Amplitudes As RealMatrix, ByVal Level As Double, ByVal NFit As Integer, _
+                                   ByVal Edge As Integer, ByVal FitType As Integer, ByVal Centering As Integer, ByVal FirstTime As Boolean) As Double
+        Dim N As Integer = Amplitudes.NRows
+        Dim PeakIndex As Integer = 1
+        For i As Integer = 2 To N
+            If Amplitudes.Element(i, 1) > Amplitudes.Element(PeakIndex, 1) Then PeakIndex = i
+        Next
+        Dim Target As Double = Level * Amplitudes.Element(PeakIndex, 1)
+        ' Crossings as fractional sample positions: the crossing lies between samples i and i + 1.
+        Dim Crossings As New List(Of Double)
+        Dim FirstRow As Integer = If(Edge < 0, 1, PeakIndex)
+        Dim LastRow As Integer = If(Edge < 0, PeakIndex - 1, N - 1)
+        For i As Integer = FirstRow To LastRow
+            Dim y1 As Double = Amplitudes.Element(i, 1) - Target
+            Dim y2 As Double = Amplitudes.Element(i + 1, 1) - Target
+            If (Edge < 0 AndAlso y1 < 0 AndAlso y2 >= 0) OrElse (Edge >= 0 AndAlso y1 >= 0 AndAlso y2 < 0) Then
+                Crossings.Add(i + y1 / (y1 - y2))
+            End If
+        Next
+        If Crossings.Count = 0 Then Return Times.Element(If(Edge < 0, 1, N), 1)
+        Dim Center As Double
+        If Centering = 1 Then
+            Center = 0.5 * (Crossings(0) + Crossings(Crossings.Count - 1))
+        Else
+            Center = Crossings.Average()
+        End If
+        Dim iC As Integer = Math.Min(Math.Max(CInt(Math.Floor(Center)), 1), N - 1)
+        ' NFit samples around the interval iC .. iC + 1, kept inside the record.
+        If NFit < 2 Then NFit = 2
+        If NFit > N Then NFit = N
+        Dim iStart As Integer = iC - NFit \ 2 + 1
+        iStart = Math.Max(1, Math.Min(iStart, N - NFit + 1))
+        Dim Degree As Integer = If(FitType = 0 AndAlso NFit >= 3, 2, 1)
+        Dim t0 As Double = Times.Element(iC, 1)
+        Dim h As Double = Times.Element(iC + 1, 1) - t0
+        If h = 0 Then h = 1
+        ' Normal equations of the least-squares fit in u = (t - t0)/h.
+        Dim M(Degree, Degree + 1) As Double
+        For i As Integer = iStart To iStart + NFit - 1
+            Dim u As Double = (Times.Element(i, 1) - t0) / h
+            Dim y As Double = Amplitudes.Element(i, 1) - Target
+            For r As Integer = 0 To Degree
+                For c As Integer = 0 To Degree
+                    M(r, c) += u ^ (r + c)
+                Next
+                M(r, Degree + 1) += y * u ^ r
+            Next
+        Next
+        For c As Integer = 0 To Degree
+            Dim p As Integer = c
+            For r As Integer = c + 1 To Degree
+                If Math.Abs(M(r, c)) > Math.Abs(M(p, c)) Then p = r
+            Next
+            For k As Integer = 0 To Degree + 1
+                Dim tmp As Double = M(c, k) : M(c, k) = M(p, k) : M(p, k) = tmp
+            Next
+            For r As Integer = 0 To Degree
+                If r <> c AndAlso M(c, c) <> 0 Then
+                    Dim f As Double = M(r, c) / M(c, c)
+                    For k As Integer = c To Degree + 1
+                        M(r, k) -= f * M(c, k)
+                    Next
+                End If
+            Next
+        Next
+        Dim a(Degree) As Double
+        For r As Integer = 0 To Degree
+            a(r) = If(M(r, r) <> 0, M(r, Degree + 1) / M(r, r), 0)
+        Next
+        ' The crossing nearest the centre of the located crossings.
+        Dim uCenter As Double = Center - iC
+        Dim uCross As Double = uCenter
+        If Degree = 2 AndAlso a(2) <> 0 Then
+            Dim Disc As Double = a(1) * a(1) - 4 * a(2) * a(0)
+            If Disc >= 0 Then
+                Dim r1 As Double = (-a(1) + Math.Sqrt(Disc)) / (2 * a(2))
+                Dim r2 As Double = (-a(1) - Math.Sqrt(Disc)) / (2 * a(2))
+                uCross = If(Math.Abs(r1 - uCenter) <= Math.Abs(r2 - uCenter), r1, r2)
+            ElseIf a(1) <> 0 Then
+                uCross = -a(0) / a(1)
+            End If
+        ElseIf a(1) <> 0 Then
+            uCross = -a(0) / a(1)
+        End If
+        Return t0 + uCross * h
+    End Function
 #End Region
 
 End Module

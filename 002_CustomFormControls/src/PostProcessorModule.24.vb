@@ -672,4 +672,15 @@ Partial Public Class Post_NormalizedPowers
     End Class 'Normalized powers
 
     
+    ''' <summary>
+    ''' Number of points of a transform whose sample spacings are Delta1 and Delta2 (a frequency step and
+    ''' a time step, in either order): N = 1/(Delta1*Delta2). Returns -1 when that is not within 0.001
+    ''' of an integer, marking grids that do not fit together.
+    ''' </summary>
+    Public Function Npad(ByVal Delta1 As Double, ByVal Delta2 As Double) As Integer
+        Dim N As Double = 1.0 / (Delta1 * Delta2)
+        If Double.IsNaN(N) OrElse Double.IsInfinity(N) OrElse Math.Abs(Math.Round(N) - N) > 0.001 Then Return -1
+        Return CInt(Math.Round(N))
+    End Function
+
 End Module 'PostProcessorModule

@@ -5,57 +5,6 @@ Partial Public Module PostProcessorModule
     Partial Public Class Post_PDP
         Implements ICloneable
         'Declare private variables
-        Private myPullDownSelection1 As Integer = -1
-        Private myPullDownSelection2 As Integer = -1
-        Private myPullDownSelection3 As Integer = -1
-        Private myTextBoxContents As String = ""
-
-        Public Function Clone() As Object Implements ICloneable.Clone
-            Return Me.MemberwiseClone()
-        End Function
-
-        Public ReadOnly Property getAllMultipleMeasurementsAtOnce() As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public ReadOnly Property setFrequencyList() As Integer
-            Get
-                Return 0
-            End Get
-        End Property
-
-        Public ReadOnly Property setTimeList() As Integer
-            Get
-                Return -1
-            End Get
-        End Property
-
-        Public ReadOnly Property getMultipleMeasurements() As String
-            Get
-                Return ""
-            End Get
-        End Property
-
-        Public ReadOnly Property getTextBoxDescription() As String
-            Get
-                Return ""
-            End Get
-        End Property
-
-        Public WriteOnly Property setTextBoxContents() As String
-            Set(ByVal value As String)
-                myTextBoxContents = value
-            End Set
-        End Property
-
-        Public ReadOnly Property getResetOnPullDownSelect() As Boolean()
-            Get
-                Return New Boolean() {False, False, False}
-            End Get
-        End Property
-
         Public ReadOnly Property getNameList() As String()
             Get
                 ' The order of these entries fixes the MechValues indices read in getRealMatrix,

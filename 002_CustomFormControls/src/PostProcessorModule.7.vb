@@ -851,4 +851,43 @@ Partial Public Module PostProcessorModule
 
     
     End Class
+
+    ''' <summary>
+    ''' Normalizes the phase of the waves of a .wnp matrix so that, in each drive state, the incident
+    ''' wave of the driven port has zero phase at the fundamental; every other row (harmonic) is turned
+    ''' by the same time shift, i.e. by that phase times its frequency over the fundamental frequency.
+    ''' The fundamental is the row whose frequency lies closest to NormFreq, or the first row when
+    ''' NormFreq is not a number.
+    ''' </summary>
+    Public Sub NormalizeFundamental(ByRef DataIn As RealMatrix, ByVal NormFreq As String)
+        Dim FundamentalSpotNumber As Integer = 1
+        If IsNumericInternational(NormFreq) Then
+            Dim Frequency As Double = ValInternational(NormFreq)
+            Dim Diff As Double = Double.MaxValue
+            For Index As Integer = 1 To DataIn.NRows
+                If Math.Abs(DataIn.Element(Index, 1) - Frequency) < Diff Then
+                    FundamentalSpotNumber = Index
+                    Diff = Math.Abs(DataIn.Element(Index, 1) - Frequency)
+                End If
+            Next
+        End If
+        Dim NPorts As Integer = DataIn.NPorts
+        For PList As Integer = 1 To NPorts
+            Dim StartPt As Integer = (PList - 1) * 4 * NPorts
+            ' The a wave of port PList in drive state PList.
+            Dim RefColumn As Integer = 2 + StartPt + 4 * (PList - 1)
+            If RefColumn + 1 > DataIn.NCols Then Exit Sub
+            Dim FactAbsSum As Double = Arg(toComplex(DataIn.Element(FundamentalSpotNumber, RefColumn), DataIn.Element(FundamentalSpotNumber, RefColumn + 1)))
+            For II As Integer = 1 To DataIn.NRows
+                Dim A As Double = FactAbsSum * DataIn.Element(II, 1) / DataIn.Element(FundamentalSpotNumber, 1)
+                Dim FactAbs As New Complex(Math.Cos(A), Math.Sin(A))
+                For PP As Integer = 2 + StartPt To StartPt + 4 * NPorts Step 2
+                    Dim Tmp As New Complex(DataIn.Element(II, PP), DataIn.Element(II, PP + 1))
+                    Tmp = Tmp / FactAbs
+                    DataIn.Element(II, PP) = Tmp.Re
+                    DataIn.Element(II, PP + 1) = Tmp.Im
+                Next
+            Next
+        Next
+    End Sub
 End Module
