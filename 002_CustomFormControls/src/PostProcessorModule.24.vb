@@ -141,7 +141,7 @@ Partial Public Module PostProcessorModule
                     FrequencyValues(kindex).y = FrequencyValuesInput(kk, 3)
                     If TimeTranslation <> 0 Then
                         Dim phasearray = New Complex_Number_Class.Complex
-                        phasearray = Exp(toComplex(0, Pi * 2 * (kk - 1) * deltaF * TimeTranslation))
+                        phasearray = modComplexFunctions.Exp(toComplex(0, Pi * 2 * (kk - 1) * deltaF * TimeTranslation))
                         Dim phase As New alglib.complex(phasearray.Re, phasearray.Im)
                         FrequencyValues(kindex) = phase * FrequencyValues(kindex)
                     End If
@@ -452,7 +452,7 @@ Partial Public Class Post_TimeToFrequency_FFT
                     If MechanismList1.FrequencyList(1, 1) <> 0.0 Then
                         Dim phasearray = New Complex_Number_Class.Complex
                         Dim phase As New Complex_Number_Class.Complex(1, 0)
-                        phasearray = Exp(toComplex(0, -2 * Pi * deltaT * MechanismList1.FrequencyList(1, 1)))
+                        phasearray = modComplexFunctions.Exp(toComplex(0, -2 * Pi * deltaT * MechanismList1.FrequencyList(1, 1)))
                         For kk As Integer = 1 To MinTimeRecord - 1
                             phase = phase * phasearray
                             Dim complexphase As New alglib.complex(phase.Re, phase.Im)

@@ -346,15 +346,15 @@ Partial Public Module PostProcessorModule
                     ' so it sets only the phase. For example, a ratio of 0.8 with every mismatch
                     ' factor equal to 1 gives a magnitude of 0.8.
                     S21_iteration = Abs(myP2.Element(ii, 2) / myP1.Element(ii, 2) * _
-                     Abs((CounterComplex1 - Gamma_S * mySmatrix.Element(2, 2)) ^ 2) * _
-                     Abs((CounterComplex1 - Gamma_G * S21_NEW) ^ 2) / _
-                     Abs((CounterComplex1 - Gamma_G * Gamma_S) ^ 2)) * _
-                     myS2P.Element(1, 2) * myS2P.Element(2, 1) / _
-                     Abs(myS2P.Element(1, 2) * myS2P.Element(2, 1))
+                     Complex_Number_Class.modComplexFunctions.Abs((CounterComplex1 - Gamma_S * mySmatrix.Element(2, 2)) ^ 2) * _
+                     Complex_Number_Class.modComplexFunctions.Abs((CounterComplex1 - Gamma_G * S21_NEW) ^ 2) / _
+                     Complex_Number_Class.modComplexFunctions.Abs((CounterComplex1 - Gamma_G * Gamma_S) ^ 2)) * _
+                     mySmatrix.Element(1, 2) * mySmatrix.Element(2, 1) / _
+                     Complex_Number_Class.modComplexFunctions.Abs(mySmatrix.Element(1, 2) * mySmatrix.Element(2, 1))
 
                     ' The test is on the absolute change of the complex product, so 0.01 matches 1
                     ' % only when |S12*S21| is near 1.
-                    If Abs(S21_iteration - S21_OLD) < myThresholdStop Then
+                    If Complex_Number_Class.modComplexFunctions.Abs(S21_iteration - S21_OLD) < myThresholdStop Then
                         Exit For
                     ElseIf iter = 100 Then
                         ' Non-convergence only writes a warning. FatalError stays unset and the
@@ -368,10 +368,10 @@ Partial Public Module PostProcessorModule
                 ' The refined |S12*S21| is split evenly, so S12 and S21 each get its square root
                 ' and keep their own phase. For example, |S12*S21| = 0.81 gives |S12| = |S21| =
                 ' 0.9.
-                mySmatrix.Element(1, 2) = Sqrt(Abs(S21_iteration)) * mySmatrix.Element(1, 2) _
-                 / Abs(mySmatrix.Element(1, 2))
-                mySmatrix.Element(2, 1) = Sqrt(Abs(S21_iteration)) * mySmatrix.Element(2, 1) _
-                 / Abs(mySmatrix.Element(2, 1))
+                mySmatrix.Element(1, 2) = Sqrt(Complex_Number_Class.modComplexFunctions.Abs(S21_iteration)) * mySmatrix.Element(1, 2) _
+                 / Complex_Number_Class.modComplexFunctions.Abs(mySmatrix.Element(1, 2))
+                mySmatrix.Element(2, 1) = Sqrt(Complex_Number_Class.modComplexFunctions.Abs(S21_iteration)) * mySmatrix.Element(2, 1) _
+                 / Complex_Number_Class.modComplexFunctions.Abs(mySmatrix.Element(2, 1))
                 SParameterData1.SMatrix(ii) = mySmatrix
             Next ii
             Return SParameterData1.ToArray
