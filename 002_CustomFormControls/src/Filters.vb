@@ -183,7 +183,7 @@ Partial Public Class Post_PDP : Implements ICloneable
                 End If
             Next
             ' Now calculate the delay window. Find the max W such that sum(thresh(|h|^2)>0)>=W
-            Dim ProportionOfEnergyInWindow As Double = MechValues(3).MechanismValue(MechanismList1)
+            Dim ProportionOfEnergyInWindow As Double = MechValues(4).MechanismValue(MechanismList1)
             ' Values outside [0.5, 1) fall back to 0.9. For 0.9 the window runs from 5% to 95% of
             ' total energy.
             If ProportionOfEnergyInWindow < 0.5 Or ProportionOfEnergyInWindow >= 1 Then

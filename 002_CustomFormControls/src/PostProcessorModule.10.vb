@@ -178,63 +178,63 @@ Partial Public Module PostProcessorModule
                     Next
                 Case 2
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 0.05 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 0.01 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 0.05 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 0.01 Then mMin = counter
                     Next
                 Case 3
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 0.1 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 0.02 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 0.1 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 0.02 Then mMin = counter
                     Next
                 Case 4
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 0.2 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 0.05 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 0.2 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 0.05 Then mMin = counter
                     Next
                 Case 5
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 0.5 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 0.1 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 0.5 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 0.1 Then mMin = counter
                     Next
                 Case 6
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 1.0 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 0.2 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 1.0 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 0.2 Then mMin = counter
                     Next
                 Case 7
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 2.0 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 0.5 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 2.0 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 0.5 Then mMin = counter
                     Next
                 Case 8
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 5.0 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 1.0 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 5.0 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 1.0 Then mMin = counter
                     Next
                 Case 9
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 10 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 2 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 10 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 2 Then mMin = counter
                     Next
                 Case 10
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 20 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 5 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 20 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 5 Then mMin = counter
                     Next
                 Case 11
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 50 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 10 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 50 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 10 Then mMin = counter
                     Next
                 Case 12
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 100 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 20 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 100 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 20 Then mMin = counter
                     Next
                 Case 13
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 200 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 50 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 200 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 50 Then mMin = counter
                     Next
 
             End Select

@@ -718,10 +718,10 @@ Partial Public Module PostProcessorModule
                                         myRealMatrix1.Element(jFrequency, 7) = myRealMatrix1.Element(jFrequency, 7) + randomSign * myParameterValues(i - 1) * Math.Sqrt(dof_factor) * ResidualYsMC(kCoupled).Element(jFrequency, 1).Im
                                     Case ".w2p"
                                         For kWaveform = 2 To myRealMatrix1.NCols Step 8
-                                            Dim mySE22_REFLECTION As Complex = New Complex(myRealMatrix1.Element(kWaveform, jFrequency), myRealMatrix1.Element(kWaveform + 1, jFrequency))
+                                            Dim mySE22_REFLECTION As Complex = New Complex(myRealMatrix1.Element(jFrequency, kWaveform), myRealMatrix1.Element(jFrequency, kWaveform + 1))
                                             myRealMatrix1.Element(jFrequency, kWaveform + 6) = myRealMatrix1.Element(jFrequency, kWaveform + 6) + (randomSign * myParameterValues(i - 1) * Math.Sqrt(dof_factor) * ResidualYsMC(kCoupled).Element(jFrequency, 1) * mySE22_REFLECTION).Re
                                             myRealMatrix1.Element(jFrequency, kWaveform + 7) = myRealMatrix1.Element(jFrequency, kWaveform + 7) + (randomSign * myParameterValues(i - 1) * Math.Sqrt(dof_factor) * ResidualYsMC(kCoupled).Element(jFrequency, 1) * mySE22_REFLECTION).Im
-                                            Dim mySE11_REFLECTION As Complex = New Complex(myRealMatrix1.Element(kWaveform, jFrequency), myRealMatrix1.Element(kWaveform + 1, jFrequency))
+                                            Dim mySE11_REFLECTION As Complex = New Complex(myRealMatrix1.Element(jFrequency, kWaveform), myRealMatrix1.Element(jFrequency, kWaveform + 1))
                                             myRealMatrix1.Element(jFrequency, kWaveform + 2) = myRealMatrix1.Element(jFrequency, kWaveform + 2) + (randomSign * myParameterValues(i - 1) * Math.Sqrt(dof_factor) * ResidualYsMC(kCoupled).Element(jFrequency, 1) * mySE11_REFLECTION).Re
                                             myRealMatrix1.Element(jFrequency, kWaveform + 3) = myRealMatrix1.Element(jFrequency, kWaveform + 3) + (randomSign * myParameterValues(i - 1) * Math.Sqrt(dof_factor) * ResidualYsMC(kCoupled).Element(jFrequency, 1) * mySE11_REFLECTION).Im
                                         Next kWaveform

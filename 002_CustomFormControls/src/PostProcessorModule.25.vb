@@ -739,11 +739,11 @@ Partial Public Module PostProcessorModule
             myMagnitude = InputMatrix.Vector(2) + myFactorA * InputMatrix.Vector(3) + _
                           myFactorB * InputMatrix.Vector(4) + myFactorC * InputMatrix.Vector(5)
             myPhase = New RealMatrix(InputMatrix.NRows, 1, "")
-            ' Phase is perturbed the same way from columns 8 to 10 and then converted from degrees
+            ' Phase is perturbed by factors D to F times columns 8 to 10 and then converted from degrees
             ' to radians. Example: arg = 90 with zero factors gives π/2, so the output is (0,
             ' |Gam|).
-            myPhase = (Math.PI / 180) * (InputMatrix.Vector(7) + myFactorA * InputMatrix.Vector(8) + _
-                                         myFactorB * InputMatrix.Vector(9) + myFactorC * InputMatrix.Vector(10))
+            myPhase = (Math.PI / 180) * (InputMatrix.Vector(7) + myFactorD * InputMatrix.Vector(8) + _
+                                         myFactorE * InputMatrix.Vector(9) + myFactorF * InputMatrix.Vector(10))
             For I = 1 To InputMatrix.NRows
                 OutputMatrix.Element(I, 2) = myMagnitude.Element(I, 1) * Math.Cos(myPhase.Element(I, 1))
                 OutputMatrix.Element(I, 3) = myMagnitude.Element(I, 1) * Math.Sin(myPhase.Element(I, 1))

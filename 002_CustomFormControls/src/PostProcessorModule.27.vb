@@ -60,7 +60,7 @@ Partial Public Module PostProcessorModule
             ' Phase columns 7 to 10 are in degrees and are converted to radians for Cos and Sin.
             ' For example, 90 degrees becomes pi/2, so magnitude 0.5 gives real 0 and imaginary
             ' 0.5.
-            PELSALIO_Phase = (pi / 180) * (InputMeasurement.Vector(7) + PELSALIO_Param1 * InputMeasurement.Vector(8) + PELSALIO_Param2 * InputMeasurement.Vector(9) + PELSALIO_Param3 * InputMeasurement.Vector(10))
+            PELSALIO_Phase = (pi / 180) * (InputMeasurement.Vector(7) + PELSALIO_Param4 * InputMeasurement.Vector(8) + PELSALIO_Param5 * InputMeasurement.Vector(9) + PELSALIO_Param6 * InputMeasurement.Vector(10))
             For r = 1 To InputMeasurement.NRows
                 OutputMeasurement.Element(r, 2) = PELSALIO_Magnitude.Element(r, 1) * Math.Cos(PELSALIO_Phase.Element(r, 1))
                 OutputMeasurement.Element(r, 3) = PELSALIO_Magnitude.Element(r, 1) * Math.Sin(PELSALIO_Phase.Element(r, 1))
@@ -79,7 +79,7 @@ Partial Public Module PostProcessorModule
             PELSALIO_Param5 = MechValues(12).MechanismValue(MechanismList1)
             PELSALIO_Param6 = MechValues(13).MechanismValue(MechanismList1)
             PELSALIO_Magnitude = InputMeasurement.Vector(2) + PELSALIO_Param1 * InputMeasurement.Vector(3) + PELSALIO_Param2 * InputMeasurement.Vector(4) + PELSALIO_Param3 * InputMeasurement.Vector(5)
-            PELSALIO_Phase = (pi / 180) * (InputMeasurement.Vector(7) + PELSALIO_Param1 * InputMeasurement.Vector(8) + PELSALIO_Param2 * InputMeasurement.Vector(9) + PELSALIO_Param3 * InputMeasurement.Vector(10))
+            PELSALIO_Phase = (pi / 180) * (InputMeasurement.Vector(7) + PELSALIO_Param4 * InputMeasurement.Vector(8) + PELSALIO_Param5 * InputMeasurement.Vector(9) + PELSALIO_Param6 * InputMeasurement.Vector(10))
             ' The dB-to-linear option applies only to the second and third blocks (columns 4 to
             ' 7). It runs after the sensitivity shifts, so those shifts are in dB. For example, 20
             ' dB gives 10^(-1) = 0.1, and 3 dB gives about 0.708.
@@ -108,7 +108,7 @@ Partial Public Module PostProcessorModule
             PELSALIO_Param5 = MechValues(19).MechanismValue(MechanismList1)
             PELSALIO_Param6 = MechValues(20).MechanismValue(MechanismList1)
             PELSALIO_Magnitude = InputMeasurement.Vector(2) + PELSALIO_Param1 * InputMeasurement.Vector(3) + PELSALIO_Param2 * InputMeasurement.Vector(4) + PELSALIO_Param3 * InputMeasurement.Vector(5)
-            PELSALIO_Phase = (pi / 180) * (InputMeasurement.Vector(7) + PELSALIO_Param1 * InputMeasurement.Vector(8) + PELSALIO_Param2 * InputMeasurement.Vector(9) + PELSALIO_Param3 * InputMeasurement.Vector(10))
+            PELSALIO_Phase = (pi / 180) * (InputMeasurement.Vector(7) + PELSALIO_Param4 * InputMeasurement.Vector(8) + PELSALIO_Param5 * InputMeasurement.Vector(9) + PELSALIO_Param6 * InputMeasurement.Vector(10))
             If myPullDownSelection1 = 1 Then
                 For r = 1 To InputMeasurement.NRows
                     PELSALIO_Magnitude.Element(r, 1) = 10 ^ (-PELSALIO_Magnitude.Element(r, 1) / 20)
@@ -132,7 +132,7 @@ Partial Public Module PostProcessorModule
             PELSALIO_Param5 = MechValues(26).MechanismValue(MechanismList1)
             PELSALIO_Param6 = MechValues(27).MechanismValue(MechanismList1)
             PELSALIO_Magnitude = InputMeasurement.Vector(2) + PELSALIO_Param1 * InputMeasurement.Vector(3) + PELSALIO_Param2 * InputMeasurement.Vector(4) + PELSALIO_Param3 * InputMeasurement.Vector(5)
-            PELSALIO_Phase = (pi / 180) * (InputMeasurement.Vector(7) + PELSALIO_Param1 * InputMeasurement.Vector(8) + PELSALIO_Param2 * InputMeasurement.Vector(9) + PELSALIO_Param3 * InputMeasurement.Vector(10))
+            PELSALIO_Phase = (pi / 180) * (InputMeasurement.Vector(7) + PELSALIO_Param4 * InputMeasurement.Vector(8) + PELSALIO_Param5 * InputMeasurement.Vector(9) + PELSALIO_Param6 * InputMeasurement.Vector(10))
             For r = 1 To InputMeasurement.NRows
                 OutputMeasurement.Element(r, 8) = PELSALIO_Magnitude.Element(r, 1) * Math.Cos(PELSALIO_Phase.Element(r, 1))
                 OutputMeasurement.Element(r, 9) = PELSALIO_Magnitude.Element(r, 1) * Math.Sin(PELSALIO_Phase.Element(r, 1))

@@ -606,7 +606,7 @@ Partial Public Module PostProcessorModule
             End Get
         End Property
         ''' <summary>
-        ''' Under selection 1, column 3 becomes −ERim/ERe; otherwise it becomes −ERim·ERe. These
+        ''' Under selection 1, column 3 becomes −ERim·ERe; otherwise it becomes −ERim/ERe. These
         ''' are inverses: ERe = 4 with ERim = −0.08 gives 0.02, and 4 with 0.02 gives −0.08.
         ''' </summary>
         Public Function getRealMatrix(ByVal MechValues() As Object, ByVal MechanismList1 As Complex_Number_Class.MechanismList, ByVal MultipleModelInput() As Object) As Object()
@@ -628,7 +628,7 @@ Partial Public Module PostProcessorModule
                 Dim ERim As Double = AllSubstrateMaterialParameters.Element(FrequencyCount, 3)
 
                 ' Check that the substrate epsilon can be normalized
-                If myPullDownSelection1 = 1 Then
+                If myPullDownSelection1 <> 1 Then
                     ' Rows with a zero real part are left unwritten so that there is no
                     ' division by zero.
                     If ERe <> 0 Then
