@@ -269,6 +269,15 @@ Partial Public Module PostProcessorModule
         End Select
     End Sub
 
+    ''' <summary>
+    ''' A result matrix handed back as the post-processors' object array, written as a member call
+    ''' (Results.ToArray); the same as ToArray(Results).
+    ''' </summary>
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function ToArray(ByVal Results As RealMatrix) As Object()
+        Return New Object() {Results}
+    End Function
+
 #End Region
 
 End Module

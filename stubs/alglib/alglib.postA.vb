@@ -175,8 +175,3 @@ Partial Public Class alglib
     End Sub
 
 End Class
-
-''' <summary>The same library under the name some callers use.</summary>
-Public Class XAlglib
-    Inherits alglib
-End Class
