@@ -154,8 +154,8 @@ Partial Public Module PostProcessorModule
 
             Next i
             Dim tt0 As Double
-            tt0 = MechValues(3).MechanismValue(MechanismList1)
-            ' MechValues(3) is read here as a fraction, and anything outside [0.5, 1) falls back
+            tt0 = MechValues(4).MechanismValue(MechanismList1)
+            ' MechValues(4) is read here as a fraction, and anything outside [0.5, 1) falls back
             ' to 0.9.
             If tt0 < 0.5 Or tt0 >= 1 Then
                 tt0 = 0.9
