@@ -8,7 +8,7 @@ Partial Public Module PostProcessorModule
         Implements ICloneable
 
         ''' <summary>
-        ''' This returns {scaled TDR, variables}. MechValues(0) supplies the data, and 1, 2, 3 and 5
+        ''' This returns {scaled TDR, variables}. MechValues(0) supplies the data, and 1 to 5
         ''' supply the levels and scale read below.
         ''' </summary>
         Public Function getRealMatrix(ByVal MechValues() As Object, ByVal MechanismList1 As Complex_Number_Class.MechanismList, _
