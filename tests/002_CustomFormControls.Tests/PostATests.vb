@@ -1,0 +1,158 @@
+Imports Complex_Number_Class
+Imports CustomFormControls
+
+' Rules the part-A post-processors rest on: the Levenberg-Marquardt fit, the FFT pair, the PDP
+' metrics and the calibrate/uncalibrate round trip.
+Public Class PostATests
+
+    ' An input as the post-processors read it (late bound): a matrix through getSParams and a
+    ' number through MechanismValue.
+    Public Class Input
+        Private ReadOnly myMatrix As RealMatrix
+        Private ReadOnly myValue As Double
+        Public Sub New(ByVal M As RealMatrix)
+            myMatrix = M
+        End Sub
+        Public Sub New(ByVal V As Double)
+            myValue = V
+        End Sub
+        Public Function getSParams(ByVal ML As MechanismList) As RealMatrix
+            Dim Copy As New RealMatrix(myMatrix.NRows, myMatrix.NCols, myMatrix.DataType)
+            Copy.Fill(myMatrix)
+            Return Copy
+        End Function
+        Public Function MechanismValue(ByVal ML As MechanismList) As Double
+            Return myValue
+        End Function
+    End Class
+
+    Private Shared Function Grid(ByVal N As Integer, ByVal Stp As Double) As RealMatrix
+        Dim G As New RealMatrix(N, 1, "")
+        For i As Integer = 1 To N
+            G(i, 1) = (i - 1) * Stp
+        Next
+        Return G
+    End Function
+
+    Private Shared Sub Near(ByVal Expected As Double, ByVal Actual As Double, Optional ByVal Tol As Double = 0.000001)
+        Assert.True(Math.Abs(Expected - Actual) <= Tol, $"expected {Expected}, got {Actual}")
+    End Sub
+
+    ' Residuals of y = a exp(-b t) against samples of a = 2, b = 0.5.
+    Private Shared Sub Decay(ByVal x() As Double, ByVal fi() As Double, ByVal obj As Object)
+        For i As Integer = 0 To fi.Length - 1
+            Dim t As Double = 0.25 * i
+            fi(i) = x(0) * Math.Exp(-x(1) * t) - 2 * Math.Exp(-0.5 * t)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub LevenbergMarquardtFitFindsTheModelParameters()
+        Dim State As alglib.minlmstate = Nothing
+        Dim Report As alglib.minlmreport = Nothing
+        Dim x() As Double = {1.0, 1.0}
+        alglib.minlmcreatev(2, 20, x, 0.001, State)
+        alglib.minlmsetcond(State, 0, 0, 0.0000000001, 0)
+        alglib.minlmoptimize(State, AddressOf Decay, Nothing, Nothing)
+        alglib.minlmresults(State, x, Report)
+        Near(2.0, x(0), 0.00001)
+        Near(0.5, x(1), 0.00001)
+    End Sub
+
+    <Fact>
+    Public Sub InverseThenForwardTransformGivesTheSpectrumBack()
+        Const N As Integer = 16
+        Dim Spectrum As New RealMatrix(N, 3, ".complex")
+        For i As Integer = 1 To N
+            Spectrum(i, 1) = (i - 1) * 0.01
+            Spectrum(i, 2) = Math.Cos(0.7 * i) / i
+            Spectrum(i, 3) = Math.Sin(1.3 * i)
+        Next
+        Dim Inverse As New PostProcessorModule.Post_IFFT_TimeDelayProfile
+        Inverse.setPullDownSelections = {0, -1, -1}
+        Dim ML As New MechanismList(Spectrum.Vector(1), 6.95, -0.01)
+        Dim Profile As RealMatrix = CType(Inverse.getRealMatrix({New Input(Spectrum)}, ML, Nothing)(0), RealMatrix)
+        Near(1 / (N * 0.01), Profile(2, 1))
+        Dim Forward As New PostProcessorModule.Post_FFT_TimeDelayProfile
+        Dim ML2 As New MechanismList(Profile.Vector(1), 6.95, -0.01)
+        Dim Back As RealMatrix = CType(Forward.getRealMatrix({New Input(Profile)}, ML2, Nothing)(0), RealMatrix)
+        For i As Integer = 1 To N
+            Near(Spectrum(i, 1), Back(i, 1), 0.000000001)
+            Near(Spectrum(i, 2), Back(i, 2), 0.000000001)
+            Near(Spectrum(i, 3), Back(i, 3), 0.000000001)
+        Next
+    End Sub
+
+    ' A power-delay profile on a 1 ns grid: pulses of relative power 1 at 10 ns and 0.25 at 30 ns,
+    ' each of Gaussian shape with the given width (0 for single samples).
+    Private Shared Function TwoPath(ByVal Width As Double) As RealMatrix
+        Dim W As New RealMatrix(61, 3, ".waveform")
+        For i As Integer = 1 To 61
+            Dim t As Double = i - 1
+            W(i, 1) = t
+            If Width = 0 Then
+                W(i, 2) = If(t = 10, 1.0, If(t = 30, 0.5, 0.0))
+            Else
+                W(i, 2) = Math.Exp(-((t - 10) / Width) ^ 2 / 2) + 0.5 * Math.Exp(-((t - 30) / Width) ^ 2 / 2)
+            End If
+        Next
+        Return W
+    End Function
+
+    Private Shared Function Metrics(ByVal Profile As RealMatrix, ByVal EnergyProportion As Double) As RealMatrix
+        Dim PDP As New PostProcessorModule.Post_PDP_TemporalInput
+        Dim Inputs() As Object = {New Input(Profile), New Input(60.0), New Input(30.0), New Input(20.0), New Input(EnergyProportion), New Input(0.0)}
+        Return CType(PDP.getRealMatrix(Inputs, New MechanismList(Grid(2, 1), 6.95, -0.01), Nothing)(1), RealMatrix)
+    End Function
+
+    <Fact>
+    Public Sub TwoPathProfileGivesMeanDelaySpreadWindowAndComponents()
+        Dim V As RealMatrix = Metrics(TwoPath(0), 0.8)
+        ' Mean delay (10 + 0.25 * 30) / 1.25 = 14 ns, 4 ns after the first peak.
+        Near(4, V(1, 2))
+        Near(14, V(8, 2))
+        ' RMS spread Sqrt((16 + 0.25 * 256) / 1.25) = 8 ns.
+        Near(8, V(2, 2))
+        ' 80 % of the energy lies between 10 % and 90 % of the running sum: 9.125 ns to 29.5 ns.
+        Near(20.375, V(3, 2))
+        Near(2, V(5, 2))
+    End Sub
+
+    <Fact>
+    Public Sub PeakCentresOfWidePulsesComeFromTheHalfPowerCrossings()
+        Dim V As RealMatrix = Metrics(TwoPath(2), 0.9)
+        Near(10, V(13, 2))
+        Near(10, V(15, 2))
+    End Sub
+
+    <Fact>
+    Public Sub UncalibratingAndRecalibratingWithTheSameCalibrationLeavesTheMeasurement()
+        Const NF As Integer = 3
+        Dim Cal As New RealMatrix(NF, 33, ".s4p")
+        Dim Meas As New RealMatrix(NF, 9, ".s2p")
+        For i As Integer = 1 To NF
+            Cal(i, 1) = i : Meas(i, 1) = i
+            For c As Integer = 2 To 33
+                Cal(i, c) = 0.05 * Math.Sin(c * i)
+            Next
+            ' Near-unity transmission through the error boxes, small leakage elsewhere.
+            For Each c As Integer In {6, 18, 16, 28}
+                Cal(i, c) = 0.9 + 0.01 * i
+            Next
+            For c As Integer = 2 To 9
+                Meas(i, c) = 0.3 * Math.Cos(c + i)
+            Next
+        Next
+        Dim AU As New PostProcessorModule.Post_AddUncertainties
+        AU.setPullDownSelections = {1, 0, 0}
+        Dim ML As New MechanismList(Meas.Vector(1), 6.95, -0.01)
+        ML.InitializeFlag = True
+        Dim Result As RealMatrix = CType(AU.getRealMatrix({New Input(Cal)}, ML, {New Input(Meas)})(0), RealMatrix)
+        For i As Integer = 1 To NF
+            For c As Integer = 1 To 9
+                Near(Meas(i, c), Result(i, c), 0.000000001)
+            Next
+        Next
+    End Sub
+
+End Class
