@@ -1,8 +1,5 @@
-Imports Complex_Number_Class
-Imports CustomFormControls
-
 ' Rules the part-A post-processors rest on: the Levenberg-Marquardt fit, the FFT pair, the PDP
-' metrics and the calibrate/uncalibrate round trip.
+' metrics, the calibrate/uncalibrate round trip and the cross-talk phase adjustment.
 Public Class PostATests
 
     ' An input as the post-processors read it (late bound): a matrix through getSParams and a
@@ -153,6 +150,25 @@ Public Class PostATests
                 Near(Meas(i, c), Result(i, c), 0.000000001)
             Next
         Next
+    End Sub
+
+    <Fact>
+    Public Sub CrossTalkPhaseSkipsOnlyTheMatchingPortPairsOfA10x10()
+        Dim Cal As New RealMatrix(1, 201, ".s10p")
+        Cal(1, 1) = 10
+        For c As Integer = 2 To 201 Step 2
+            Cal(1, c) = 1
+        Next
+        Dim Adjust As New PostProcessorModule.Post_AdjustCouplingCoef
+        Adjust.setPullDownSelections = {3, -1, -1}
+        Dim Inputs() As Object = {New Input(Cal), New Input(0.01), New Input(0.001), New Input(4.0), New Input(0.0), New Input(1.0)}
+        Dim S As ComplexMatrix = CType(Adjust.getRealMatrix(Inputs, New MechanismList(Grid(1, 10), 6.95, -0.01), Nothing)(0), RealMatrix).SMatrix(1)
+        ' Port n couples to port n + 5 unchanged; other off-diagonal terms turn by
+        ' 2 pi L Sqrt(er) f / c = 4.19 rad.
+        Near(1, S(1, 6).Re) : Near(0, S(1, 6).Im)
+        Near(1, S(1, 1).Re)
+        Dim Phase As Double = 2 * Math.PI * 0.01 * 2 * 10000000000.0 / 299792458.0
+        Near(Math.Cos(Phase), S(1, 5).Re) : Near(Math.Sin(Phase), S(1, 5).Im)
     End Sub
 
 End Class
