@@ -850,6 +850,39 @@ Partial Public Module PostProcessorModule
         End Property
 
     
+
+        ''' <summary>
+        ''' Z0 = (R + j omega L) / gamma at each frequency, with the propagation constant gamma from the
+        ''' effective dielectric constant; R and L are read from column 2 of their inputs, row by row.
+        ''' </summary>
+        Public Function getRealMatrix(ByVal MechValues() As Object, ByVal MechanismList1 As MechanismList, ByVal MultipleModelInput() As Object) As Object()
+            Dim EpsilonEff As RealMatrix = MechValues(0).getSParams(MechanismList1)
+            Dim Resistance As RealMatrix = MechValues(1).getSParams(MechanismList1)
+            Dim Inductance As RealMatrix = MechValues(2).getSParams(MechanismList1)
+
+            If EpsilonEff.NCols <> 3 Then
+                MechanismList1.ErrorReport = "The effective dielectric contant file did not have three columns"
+                MechanismList1.FatalError = True
+                Return ToArray(EpsilonEff)
+            End If
+            If Resistance.NRows <> EpsilonEff.NRows Or Inductance.NRows <> EpsilonEff.NRows Then
+                MechanismList1.ErrorReport = "R and L must have the frequencies of the effective dielectric constant"
+                MechanismList1.FatalError = True
+                Return ToArray(EpsilonEff)
+            End If
+
+            Dim Output As New RealMatrix(EpsilonEff.NRows, 3, ".complex")
+            Output.Vector(1) = EpsilonEff.Vector(1)
+            For i As Integer = 1 To EpsilonEff.NRows
+                Dim Frequency As Double = EpsilonEff.Element(i, 1)
+                Dim gamma As Complex = GammaFromEpsEff(toComplex(EpsilonEff.Element(i, 2), EpsilonEff.Element(i, 3)), Frequency)
+                Dim Z0 As Complex = toComplex(Resistance.Element(i, 2), 2 * Math.PI * Frequency * 1.0E+9 * Inductance.Element(i, 2)) / gamma
+                Output.Element(i, 2) = Z0.Re
+                Output.Element(i, 3) = Z0.Im
+            Next
+            Return ToArray(Output)
+        End Function
+
     End Class
 
     ''' <summary>
