@@ -125,7 +125,7 @@ Partial Public Module PostProcessorModule
                         ' 1. For example, start 50 with limit 10 gives scale 60, and the solver
                         ' sees 50/60 ≈ 0.83. This matters because the 0.001 differentiation step
                         ' below is applied in scaled units.
-                        myScales(counter4) = Abs(myDistributionLimits(counter)) + Abs(myNewValues(counter))
+                        myScales(counter4) = Math.Abs(myDistributionLimits(counter)) + Math.Abs(myNewValues(counter))
                         ' A zero scale would divide by zero when x is scaled.
                         If myScales(counter4) = 0 Then myScales(counter4) = 1
                     End If
@@ -178,63 +178,63 @@ Partial Public Module PostProcessorModule
                     Next
                 Case 2
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 0.05 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 0.01 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 0.05 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 0.01 Then mMin = counter
                     Next
                 Case 3
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 0.1 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 0.02 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 0.1 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 0.02 Then mMin = counter
                     Next
                 Case 4
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 0.2 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 0.05 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 0.2 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 0.05 Then mMin = counter
                     Next
                 Case 5
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 0.5 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 0.1 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 0.5 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 0.1 Then mMin = counter
                     Next
                 Case 6
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 1.0 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 0.2 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 1.0 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 0.2 Then mMin = counter
                     Next
                 Case 7
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 2.0 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 0.5 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 2.0 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 0.5 Then mMin = counter
                     Next
                 Case 8
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 5.0 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 1.0 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 5.0 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 1.0 Then mMin = counter
                     Next
                 Case 9
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 10 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 2 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 10 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 2 Then mMin = counter
                     Next
                 Case 10
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 20 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 5 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 20 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 5 Then mMin = counter
                     Next
                 Case 11
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 50 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 10 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 50 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 10 Then mMin = counter
                     Next
                 Case 12
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 100 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 20 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 100 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 20 Then mMin = counter
                     Next
                 Case 13
                     For counter = 1 To myRealMatrix0.NRows
-                        If myRealMatrix0.Element(counter, 1) <= 200 Then mMax = myRealMatrix0.Element(counter, 1)
-                        If myRealMatrix0.Element(counter, 1) < 50 Then mMin = myRealMatrix0.Element(counter, 1)
+                        If myRealMatrix0.Element(counter, 1) <= 200 Then mMax = counter
+                        If myRealMatrix0.Element(counter, 1) < 50 Then mMin = counter
                     Next
 
             End Select
