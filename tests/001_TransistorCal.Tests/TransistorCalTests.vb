@@ -96,4 +96,22 @@ Public Class TransistorCalTests
             Next
         Next
     End Sub
+    <Fact>
+    Public Sub TheMenuFileKeepsTheSettingsThroughNewAndOpen()
+        Dim form As New TransistorCal.Form1()
+        form.Show()
+        Item(Of ComboBox)(form, "ComboBoxEmbedNetwork").SelectedIndex = 4
+        Item(Of TextBox)(form, "TextEmbed_Pads").Text = Save("Pads.s2p", BoxA)
+        Item(Of ComboBox)(form, "ComboBoxSwitch").SelectedIndex = 0
+        Dim MenuFile = Path.Combine(Dir, "Problem.cdp")
+        Answer({MenuFile}, Sub() Item(Of ToolStripMenuItem)(form, "SaveAsToolStripMenuItem").PerformClick())
+        Answer({}, Sub() Item(Of ToolStripMenuItem)(form, "NewToolStripMenuItem").PerformClick())
+        Assert.Equal(0, Item(Of ComboBox)(form, "ComboBoxEmbedNetwork").SelectedIndex)
+        Assert.Equal("", Item(Of TextBox)(form, "TextEmbed_Pads").Text)
+        Answer({MenuFile}, Sub() Item(Of ToolStripMenuItem)(form, "OpenToolStripMenuItem").PerformClick())
+        form.Close()
+        Assert.Equal(4, Item(Of ComboBox)(form, "ComboBoxEmbedNetwork").SelectedIndex)
+        Assert.Equal(Path.Combine(Dir, "Pads.s2p"), Item(Of TextBox)(form, "TextEmbed_Pads").Text)
+        Assert.Equal(0, Item(Of ComboBox)(form, "ComboBoxSwitch").SelectedIndex)
+    End Sub
 End Class
