@@ -46,5 +46,6 @@ Public Class TimeBaseCorrectionTests
                 Assert.True(Math.Abs(Corrected(k, 2) - Waveform(t)) < 0.001, $"file {n} at {t}: {Corrected(k, 2)} against {Waveform(t)}")
             Next
         Next
+        Directory.Delete(Dir, True)
     End Sub
 End Class
