@@ -2,8 +2,8 @@ Imports System.Collections.Generic
 Imports System.Reflection
 
 ''' <summary>
-''' Drives a form as a user would: answers its file dialogs by typing the next path into the
-''' dialog's file-name box and pressing Open/Save, and fails on any other modal window (a message
+''' Drives a form as a user would: answers its file dialogs by giving each the next path as its
+''' file name and closing it with OK, and fails on any other modal window (a message
 ''' box), which it closes so that the test cannot hang.
 ''' </summary>
 Friend Module FormDriver
@@ -18,9 +18,12 @@ Friend Module FormDriver
                 For Each f In Application.OpenForms.Cast(Of Form).ToArray()
                     If Not f.Modal Then Continue For
                     If f.GetType().Name = "DialogForm" AndAlso q.Count > 0 Then
-                        Dim dlg = f.GetType().GetField("owner", Flags).GetValue(f)
-                        CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(dlg), ComboBox).Text = q.Dequeue()
-                        CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(dlg), Button).PerformClick()
+                        Dim dlg = CType(f.GetType().GetField("owner", Flags).GetValue(f), FileDialog)
+                        dlg.FileName = q.Dequeue()
+                        ' Closed with OK as the Open/Save button would, without the button's write to the shared
+                        ' ~/.recently-used, which blocks while another process holds it.
+                        GetType(FileDialog).GetField("disable_form_closed_event", Flags).SetValue(dlg, True)
+                        f.DialogResult = DialogResult.OK
                     Else
                         unexpected &= f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text)) & vbLf
                         f.Close()
