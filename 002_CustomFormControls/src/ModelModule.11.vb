@@ -563,9 +563,9 @@ Partial Public Module ModelModule
         Dim k0 As Double = 2 * Math.PI
         Dim q As Double = Math.PI / a
         Dim beta As Double = Math.Sqrt(k0 * k0 - q * q)
-        Const NPhi As Integer = 400
-        Const NTheta As Integer = 60
-        Const NT As Integer = 600
+        Const NPhi As Integer = 200
+        Const NTheta As Integer = 40
+        Const NT As Integer = 300
         Dim TMax As Double = Math.Log(80 + Math.Sqrt(80 * 80 - 1)) ' k up to 80 k0
         Dim Gsum As Double = 0
         Dim Bsum As Double = 0
