@@ -5,8 +5,6 @@ Imports System.Runtime.Serialization.Formatters.Binary
 Partial Public Module PostProcessorModule
 
     Partial Class Post_IBM_Open_Short : Implements ICloneable
-        Private myPullDownSelection2 As Integer
-        Private myPullDownSelection3 As Integer
 
         Public ReadOnly Property setFrequencyList() As Integer
             Get

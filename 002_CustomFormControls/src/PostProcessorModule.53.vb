@@ -12,8 +12,6 @@ Partial Public Module PostProcessorModule
         ''' Pair-gain post processor. It divides the per-distance spreading, pointing, beam-walk,
         ''' polarization and cable-flex factors out of S21, then fits a series in 1/(r - r_offset).
         ''' </summary>
-        Private myPullDownSelection2 As Integer
-        Private myPullDownSelection3 As Integer
 
         Public ReadOnly Property getNameList() As String()
             Get

@@ -7,8 +7,47 @@ Imports Complex_Number_Class
 Imports Complex_Number_Class.modComplexFunctions
 
 Partial Module PostProcessorModule
-    Partial Public Class Post_Cascade_S4Ps
+    <Serializable()> Partial Public Class Post_Cascade_S4Ps
         Implements System.ICloneable
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Dim mstream As New MemoryStream
+            Dim binaryFormatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            binaryFormatter.Serialize(mstream, Me)
+            mstream.Seek(0, SeekOrigin.Begin)
+            Return binaryFormatter.Deserialize(mstream)
+        End Function
+        Public ReadOnly Property getAllMultipleMeasurementsAtOnce() As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+        Public ReadOnly Property getMultipleMeasurements() As String
+            Get
+                Return ""
+            End Get
+        End Property
+        Dim myTextBoxContents As String = ""
+        ReadOnly Property getTextBoxDescription() As String
+            Get
+                Return ""
+            End Get
+        End Property
+        WriteOnly Property setTextBoxContents() As String
+            Set(ByVal Value As String)
+                myTextBoxContents = Value
+            End Set
+        End Property
+        ' The error boxes (input 0) give the frequency list; there is no time list.
+        Public ReadOnly Property setFrequencyList() As Integer
+            Get
+                Return 0
+            End Get
+        End Property
+        Public ReadOnly Property setTimeList() As Integer
+            Get
+                Return -1
+            End Get
+        End Property
 
         ''' <summary>
         ''' One flag per pull-down list, False for all three.

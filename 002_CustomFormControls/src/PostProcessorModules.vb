@@ -13,8 +13,6 @@ Partial Public Module PostProcessorModule
     Partial Public Class Post_PairGainMatLab
         Private myMatLab As MLApp.MLApp
 
-        Private myMatLabMain As String
-        Private myMatLabSubs As String
 
         Public Function getRealMatrix(ByVal MechValues() As Object, ByVal MechanismList1 As MechanismList, ByVal MultipleModelInput() As Object) As Object()
 
