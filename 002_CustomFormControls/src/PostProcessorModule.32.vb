@@ -138,7 +138,7 @@ Partial Public Module PostProcessorModule
                 ABCDin = New Complex_Number_Class.Complex(0, 0)
                 ' For a uniform line, B/C is the square of the characteristic impedance, so this
                 ' is the impedance normalized to the reference. It is reported times 50 below.
-                ABCDin = Sqrt(Sin.Element(1, 2) / Sin.Element(2, 1))
+                ABCDin = Complex_Number_Class.modComplexFunctions.Sqrt(Sin.Element(1, 2) / Sin.Element(2, 1))
 
                 Zo2020 = New Complex_Number_Class.Complex(MechanismList1.EpsEff(XX, 2), MechanismList1.EpsEff(XX, 3))
 
@@ -147,12 +147,12 @@ Partial Public Module PostProcessorModule
                 ' This is an estimated complex propagation term for the length difference.
                 ' FrequencyList is scaled by 1e9. The estimate is used only as a target for
                 ' choosing the arcCosh and arcSinh branch, so it does not need to be exact.
-                Ztd = 2 * pi * MechanismList1.FrequencyList(XX, 1) * 1000000000 / 297500000.0 * toComplex(0, 1) * Sqrt(Zo2020) * (Line_L2 - Line_L1)
+                Ztd = 2 * Math.PI * MechanismList1.FrequencyList(XX, 1) * 1000000000 / 297500000.0 * toComplex(0, 1) * Complex_Number_Class.modComplexFunctions.Sqrt(Zo2020) * (Line_L2 - Line_L1)
 
                 ' This is the number of whole 2*pi turns in the estimate's imaginary part. Integer
                 ' conversion rounds it: Ztd.Im = 20 gives 20/6.283 = 3.18, so 3, and the loop
                 ' below tries offsets 0 to 4.
-                Dim RemTmp6 As Integer = Ztd.Im / (2 * pi)
+                Dim RemTmp6 As Integer = Ztd.Im / (2 * Math.PI)
                 ABCDline = New Complex_Number_Class.Complex(0, 0)
                 ' arcCosh only fixes gamma*L up to its sign and multiples of 2*pi*j. The loop
                 ' below keeps whichever branch lies nearest the estimate Ztd.
@@ -160,24 +160,24 @@ Partial Public Module PostProcessorModule
                 Dim ArcCh As New Complex_Number_Class.Complex(ABCDline.Re, ABCDline.Im)
 
                 Dim ArcSh As New Complex_Number_Class.Complex(0, 0)
-                ArcSh = arcSinh(Sqrt(Sin.Element(1, 2) * Sin.Element(2, 1)))
+                ArcSh = arcSinh(Complex_Number_Class.modComplexFunctions.Sqrt(Sin.Element(1, 2) * Sin.Element(2, 1)))
                 Dim ArcS As New Complex_Number_Class.Complex(ArcSh.Re, ArcSh.Im)
 
                 For XX1 As Integer = 0 To RemTmp6 + 1
-                    If Abs(toComplex(0, 2 * XX1 * pi) + ABCDline - Ztd) < Abs(ArcCh - Ztd) Then
-                        ArcCh = toComplex(0, 2 * XX1 * pi) + ABCDline
+                    If Complex_Number_Class.modComplexFunctions.Abs(toComplex(0, 2 * XX1 * Math.PI) + ABCDline - Ztd) < Complex_Number_Class.modComplexFunctions.Abs(ArcCh - Ztd) Then
+                        ArcCh = toComplex(0, 2 * XX1 * Math.PI) + ABCDline
                     End If
 
-                    If Abs(toComplex(0, 2 * XX1 * pi) - ABCDline - Ztd) < Abs(ArcCh - Ztd) Then
-                        ArcCh = toComplex(0, 2 * XX1 * pi) - ABCDline
+                    If Complex_Number_Class.modComplexFunctions.Abs(toComplex(0, 2 * XX1 * Math.PI) - ABCDline - Ztd) < Complex_Number_Class.modComplexFunctions.Abs(ArcCh - Ztd) Then
+                        ArcCh = toComplex(0, 2 * XX1 * Math.PI) - ABCDline
                     End If
 
-                    If Abs(toComplex(0, 2 * XX1 * pi) + ArcSh - Ztd) < Abs(ArcS - Ztd) Then
-                        ArcS = toComplex(0, 2 * XX1 * pi) + ArcSh
+                    If Complex_Number_Class.modComplexFunctions.Abs(toComplex(0, 2 * XX1 * Math.PI) + ArcSh - Ztd) < Complex_Number_Class.modComplexFunctions.Abs(ArcS - Ztd) Then
+                        ArcS = toComplex(0, 2 * XX1 * Math.PI) + ArcSh
                     End If
 
-                    If Abs(toComplex(0, (2 * XX1 + 1) * pi) - ArcSh - Ztd) < Abs(ArcS - Ztd) Then
-                        ArcS = toComplex(0, (2 * XX1 + 1) * pi) - ArcSh
+                    If Complex_Number_Class.modComplexFunctions.Abs(toComplex(0, (2 * XX1 + 1) * Math.PI) - ArcSh - Ztd) < Complex_Number_Class.modComplexFunctions.Abs(ArcS - Ztd) Then
+                        ArcS = toComplex(0, (2 * XX1 + 1) * Math.PI) - ArcSh
                     End If
 
                 Next XX1
@@ -191,15 +191,15 @@ Partial Public Module PostProcessorModule
                 ' Zlinee is gamma for the length difference, so scaling by Lline / (Line_L2 -
                 ' Line_L1) gives gamma*Lline. Line_L2 must differ from Line_L1, because every
                 ' scaling divides by the difference.
-                Zline.Element(1, 1) = Cosh(Zlinee * Lline / (Line_L2 - Line_L1))
+                Zline.Element(1, 1) = Complex_Number_Class.modComplexFunctions.Cosh(Zlinee * Lline / (Line_L2 - Line_L1))
                 Zline.Element(2, 2) = Zline.Element(1, 1)
-                Zline.Element(1, 2) = ABCDin * Sinh(Zlinee * Lline / (Line_L2 - Line_L1))
-                Zline.Element(2, 1) = Sinh(Zlinee * Lline / (Line_L2 - Line_L1)) / ABCDin
+                Zline.Element(1, 2) = ABCDin * Complex_Number_Class.modComplexFunctions.Sinh(Zlinee * Lline / (Line_L2 - Line_L1))
+                Zline.Element(2, 1) = Complex_Number_Class.modComplexFunctions.Sinh(Zlinee * Lline / (Line_L2 - Line_L1)) / ABCDin
 
-                Zline2.Element(1, 1) = Cosh(Zlinee * tmpReal1 / (Line_L2 - Line_L1))
+                Zline2.Element(1, 1) = Complex_Number_Class.modComplexFunctions.Cosh(Zlinee * tmpReal1 / (Line_L2 - Line_L1))
                 Zline2.Element(2, 2) = Zline2.Element(1, 1)
-                Zline2.Element(1, 2) = ABCDin * Sinh(Zlinee * tmpReal1 / (Line_L2 - Line_L1))
-                Zline2.Element(2, 1) = Sinh(Zlinee * tmpReal1 / (Line_L2 - Line_L1)) / ABCDin
+                Zline2.Element(1, 2) = ABCDin * Complex_Number_Class.modComplexFunctions.Sinh(Zlinee * tmpReal1 / (Line_L2 - Line_L1))
+                Zline2.Element(2, 1) = Complex_Number_Class.modComplexFunctions.Sinh(Zlinee * tmpReal1 / (Line_L2 - Line_L1)) / ABCDin
 
                 ' The order matters because matrices do not commute. The input-side line and shunt
                 ' are removed on the left, and the output-side line of length tmpReal1 and shunt
@@ -215,14 +215,14 @@ Partial Public Module PostProcessorModule
                 ' Column 1 was copied from the transistor data earlier, so that copy has to come
                 ' before this line. It is scaled by 1e9, the same as FrequencyList in the
                 ' propagation estimate.
-                Omega = 2.0 * PI * DeEmbeddedMatrix.Element(XX, 1) * 1000000000.0
+                Omega = 2.0 * Math.PI * DeEmbeddedMatrix.Element(XX, 1) * 1000000000.0
                 ElecLengther = New Complex_Number_Class.Complex(0, 0)
 
                 ' This inverts the propagation estimate. If Zlinee equalled Ztd, then Zlinee /
                 ' (Line_L2 - Line_L1) times 297500000 / omega would be j*Sqrt(Zo2020), and minus
                 ' its square gives Zo2020 back. The columns that receive it therefore hold a
                 ' permittivity-like value recovered from the measured line.
-                ElecLengther = -(297500000.0 / (2 * PI * MechanismList1.FrequencyList(XX, 1) * 1000000000) * Zlinee / (Line_L2 - Line_L1)) ^ 2
+                ElecLengther = -(297500000.0 / (2 * Math.PI * MechanismList1.FrequencyList(XX, 1) * 1000000000) * Zlinee / (Line_L2 - Line_L1)) ^ 2
 
                 ' This has to use the same selection as the layout chosen above. Case 1 writes
                 ' columns 2 to 12 in steps of 2, plus 14 to 17. The other cases write columns 2 to
@@ -499,7 +499,7 @@ Partial Public Module PostProcessorModule
                 ThePowerSum = ThePowerSum * TmpReal1 * 1000000000.0
                 ' After the division, the sum of squares times the step equals 1 for each
                 ' waveform.
-                tmpNormalization = Sqrt(ThePowerSum)
+                tmpNormalization = Math.Sqrt(ThePowerSum)
                 For XX2 = 1 To myRealMatrix.NRows
                     myRealMatrix.Element(XX2, 2 * XX) = myRealMatrix.Element(XX2, 2 * XX) / tmpNormalization
                     myRealMatrix.Element(XX2, 2 * XX + 1) = myRealMatrix.Element(XX2, 2 * XX + 1) / tmpNormalization

@@ -87,9 +87,9 @@ Partial Public Module PostProcessorModule
             Dim NStat As Integer = 0
             Dim maxVal As Double = 0
             For N = 1 To TopRawVect.NRows
-                If Abs(TopRawVect(N, 1)) > maxVal Then
+                If Math.Abs(TopRawVect(N, 1)) > maxVal Then
                     NStat = N
-                    maxVal = Abs(TopRawVect(N, 1))
+                    maxVal = Math.Abs(TopRawVect(N, 1))
                 End If
             Next
 
@@ -193,15 +193,15 @@ Partial Public Module PostProcessorModule
             ' period.
             For I = ChopperWaveformStart To ChopperWaveformEnd
                 ChopperRe = ChopperRe + ChopperWaveform(I, 1)
-                ChopperIm1 = ChopperIm1 + ChopperWaveform(I, 1) * Cos(2 * PI * (I - ChopperWaveformStart) / chopperpts)
-                ChopperIm2 = ChopperIm2 + ChopperWaveform(I, 1) * Sin(2 * PI * (I - ChopperWaveformStart) / chopperpts)
+                ChopperIm1 = ChopperIm1 + ChopperWaveform(I, 1) * Math.Cos(2 * Math.PI * (I - ChopperWaveformStart) / chopperpts)
+                ChopperIm2 = ChopperIm2 + ChopperWaveform(I, 1) * Math.Sin(2 * Math.PI * (I - ChopperWaveformStart) / chopperpts)
             Next
 
             ' This is the ratio of the DC sum to the first-harmonic magnitude over one period,
             ' divided by sqrt(2). For an ideal 50% square wave between 0 and A, the DC sum is
             ' N*A/2 and the harmonic magnitude is N*A/pi, so the factor is pi/2/sqrt(2), about
             ' 1.111.
-            Dim ChopperFact As Double = Abs(ChopperRe) / Abs(toComplex(ChopperIm1, ChopperIm2)) / sqrt(2)
+            Dim ChopperFact As Double = Math.Abs(ChopperRe) / modComplexFunctions.Abs(toComplex(ChopperIm1, ChopperIm2)) / Math.sqrt(2)
             If GeneratePlots = True Then
                 ' This check runs only when plots are requested.
                 If ChopperWaveformEnd >= ChopperWaveform.NRows Then MsgBox("Warning: Could not find a full cycle in chopper waveform!", MsgBoxStyle.Information, "PostProcessorModule:Post_EOS:SolveEOS")
@@ -223,8 +223,8 @@ Partial Public Module PostProcessorModule
             For I = 1 To EOSScanTop.NRows
 
                 '===Normalize to the calibration voltage
-                TopRawVect(I, 1) = TopRawVect(I, 1) / (Abs(EOSScanTop(I, 10)) - Abs(DarkCurrentValue))
-                BotRawVect(I, 1) = BotRawVect(I, 1) / (Abs(EOSScanBot(I, 10)) - Abs(DarkCurrentValue))
+                TopRawVect(I, 1) = TopRawVect(I, 1) / (Math.Abs(EOSScanTop(I, 10)) - Math.Abs(DarkCurrentValue))
+                BotRawVect(I, 1) = BotRawVect(I, 1) / (Math.Abs(EOSScanBot(I, 10)) - Math.Abs(DarkCurrentValue))
 
                 '----Convert to total current (from amp)----
                 TopRawVect(I, 1) = TopRawVect(I, 1) * (RSense * LaserRepRate * 1000 ^ 3)
@@ -235,7 +235,7 @@ Partial Public Module PostProcessorModule
                 BotRawVect(I, 1) = BotRawVect(I, 1) * ChopperFact
 
                 '----Get max amplitude to scale y-axis----
-                If Abs(TopRawVect(I, 1)) > RefVolt Then RefVolt = Abs(TopRawVect(I, 1))
+                If Math.Abs(TopRawVect(I, 1)) > RefVolt Then RefVolt = Math.Abs(TopRawVect(I, 1))
 
             Next
 
@@ -345,11 +345,11 @@ Partial Public Module PostProcessorModule
             TiltFacts4bTopVect = Transpose(TiltFactsTopVect) * TiltFactsTopVect
             xmatrix4bTopVect = Transpose(TiltFactsTopVect) * TopCalRefVect
             ''//  Defines the lu decomposition used to solve for coefficients.
-            LUDCMPr(xmatrix, IndxTopVect, FitErrorEst)
-            LUDCMPr(TiltFacts4bTopVect, IndxTopVect4b, FitErrorEst)
+            LuDecomposeReal(xmatrix, IndxTopVect, FitErrorEst)
+            LuDecomposeReal(TiltFacts4bTopVect, IndxTopVect4b, FitErrorEst)
             ''//Solves for the coefficients to be stored in y.
-            LUBKSBr(xmatrix, IndxTopVect, ymatrix)
-            LUBKSBr(TiltFacts4bTopVect, IndxTopVect4b, xmatrix4bTopVect)
+            LuBackSubstituteReal(xmatrix, IndxTopVect, ymatrix)
+            LuBackSubstituteReal(TiltFacts4bTopVect, IndxTopVect4b, xmatrix4bTopVect)
 
             ' The bottom fit reuses the top time column, so EOSCalBot must be sampled at the same
             ' times as EOSCalTop.
@@ -379,12 +379,12 @@ Partial Public Module PostProcessorModule
             ymatrix4bTopVect = Transpose(TiltFactsTopVect) * BotCalRefVect
             ''//  Defines the lu decomposition used to solve for coefficients.
 
-            LUDCMPr(xmatrix, IndxTopVect, FitErrorEst)
-            LUDCMPr(TiltFacts4bTopVect, IndxTopVect4b, FitErrorEst)
+            LuDecomposeReal(xmatrix, IndxTopVect, FitErrorEst)
+            LuDecomposeReal(TiltFacts4bTopVect, IndxTopVect4b, FitErrorEst)
             ''//Solves for the coefficients to be stored in z.
 
-            LUBKSBr(xmatrix, IndxTopVect, zmatrix)
-            LUBKSBr(TiltFacts4bTopVect, IndxTopVect4b, ymatrix4bTopVect)
+            LuBackSubstituteReal(xmatrix, IndxTopVect, zmatrix)
+            LuBackSubstituteReal(TiltFacts4bTopVect, IndxTopVect4b, ymatrix4bTopVect)
 
 
             If GeneratePlots = True Then
@@ -499,11 +499,11 @@ Partial Public Module PostProcessorModule
             TopTheta = PhaseLinearize(UnWrap(TopNumerMatrixTF), Frequencies, MaxPhaseLin)
 
             For I = 1 To TotalVoltageMatrixTF.NRows
-                TopNumerMatrixTF(I, 1) = Abs(TopNumerMatrixTF(I, 1)) * Exp(toComplex(0, 1) * TopTheta(I, 1))
+                TopNumerMatrixTF(I, 1) = modComplexFunctions.Abs(TopNumerMatrixTF(I, 1)) * modComplexFunctions.Exp(toComplex(0, 1) * TopTheta(I, 1))
             Next
             TopTheta = PhaseLinearize(UnWrap(BotNumerMatrixTF), Frequencies, MaxPhaseLin)
             For I = 1 To TotalVoltageMatrixTF.NRows
-                BotNumerMatrixTF(I, 1) = Abs(BotNumerMatrixTF(I, 1)) * Exp(toComplex(0, 1) * TopTheta(I, 1))
+                BotNumerMatrixTF(I, 1) = modComplexFunctions.Abs(BotNumerMatrixTF(I, 1)) * modComplexFunctions.Exp(toComplex(0, 1) * TopTheta(I, 1))
             Next
             ' The same 5e-10 factor scales the difference in the slot-ratio plot, so that ratio
             ' compares equally scaled quantities.
@@ -513,7 +513,7 @@ Partial Public Module PostProcessorModule
             TotalVoltageTheta = PhaseLinearize(UnWrap(TotalVoltageMatrixTF), Frequencies, MaxPhaseLin)
 
             For I = 1 To TotalVoltageMatrixTF.NRows
-                TotalVoltageMatrixTF(I, 1) = Abs(TotalVoltageMatrixTF(I, 1)) * Exp(toComplex(0, 1) * TotalVoltageTheta(I, 1))
+                TotalVoltageMatrixTF(I, 1) = modComplexFunctions.Abs(TotalVoltageMatrixTF(I, 1)) * modComplexFunctions.Exp(toComplex(0, 1) * TotalVoltageTheta(I, 1))
             Next
 
             If GeneratePlots = True Then
@@ -559,8 +559,8 @@ Partial Public Module PostProcessorModule
 
             ' The prepended photodiode row is the magnitude of PDSparams' first row, signed by its
             ' real part, so it is a purely real reflection.
-            CPWGammaPDLoadVect(1, 2) = Sqrt(PDSparams(1, 2) ^ 2 + PDSparams(1, 3) ^ 2)
-            CPWGammaPDLoadVect(1, 8) = Sqrt(PDSparams(1, 8) ^ 2 + PDSparams(1, 9) ^ 2)
+            CPWGammaPDLoadVect(1, 2) = Math.Sqrt(PDSparams(1, 2) ^ 2 + PDSparams(1, 3) ^ 2)
+            CPWGammaPDLoadVect(1, 8) = Math.Sqrt(PDSparams(1, 8) ^ 2 + PDSparams(1, 9) ^ 2)
 
             If PDSparams(1, 2) < 0 Then
                 CPWGammaPDLoadVect(1, 2) = -CPWGammaPDLoadVect(1, 2)
@@ -590,7 +590,7 @@ Partial Public Module PostProcessorModule
                 DisplayTotalGammaMatrix.VectorRealPart(1) = s2pData.Vector(4)
                 DisplayTotalGammaMatrix.VectorImagPart(1) = s2pData.Vector(5)
                 FTestPlot.AddCurve(Frequencies, dB(DisplayTotalGammaMatrix), "S21 probe head")
-                STestPlot.AddCurve(Frequencies, 180 / PI * PhaseLinearize(UnWrap(DisplayTotalGammaMatrix), Frequencies, 40), "S21 probe head")
+                STestPlot.AddCurve(Frequencies, 180 / Math.PI * PhaseLinearize(UnWrap(DisplayTotalGammaMatrix), Frequencies, 40), "S21 probe head")
                 DisplayTotalGammaMatrix.VectorRealPart(1) = s2pData.Vector(8)
                 DisplayTotalGammaMatrix.VectorImagPart(1) = s2pData.Vector(9)
                 FTestPlot.AddCurve(Frequencies, dB(DisplayTotalGammaMatrix), "S22 probe head")
@@ -601,7 +601,7 @@ Partial Public Module PostProcessorModule
             ' The first frequency point is overwritten with a real value. It takes the magnitude
             ' of the second point and the sign of its real part. This replaces whatever the
             ' stacked first row supplied.
-            GammaCPWPDInLineVect(1, 1) = Abs(GammaCPWPDInLineVect(2, 1))
+            GammaCPWPDInLineVect(1, 1) = modComplexFunctions.Abs(GammaCPWPDInLineVect(2, 1))
             If GammaCPWPDInLineVect.Re(2, 1) < 0 Then GammaCPWPDInLineVect(1, 1) = -GammaCPWPDInLineVect(1, 1)
 
 
@@ -661,8 +661,8 @@ Partial Public Module PostProcessorModule
             ' Each magnitude is relative to the first frequency point, so the first point is
             ' always 1. A zero first point divides by zero.
             For I = 1 To NFreq
-                BeforeMagAutocorrelation(I, 1) = Abs(AutocorDenom(I, 1) / AutocorDenom(1, 1))
-                AfterMagAutocorrelation(I, 1) = Abs(AutocorNumer(I, 1) / AutocorNumer(1, 1)) 'Magnitude of autocorrelation experiment for both positive and negative branches of the autocorrelation
+                BeforeMagAutocorrelation(I, 1) = modComplexFunctions.Abs(AutocorDenom(I, 1) / AutocorDenom(1, 1))
+                AfterMagAutocorrelation(I, 1) = modComplexFunctions.Abs(AutocorNumer(I, 1) / AutocorNumer(1, 1)) 'Magnitude of autocorrelation experiment for both positive and negative branches of the autocorrelation
             Next
 
             If GeneratePlots = True Then
@@ -698,16 +698,16 @@ Partial Public Module PostProcessorModule
             ProbeTipInputVect.Fill(ImpulseResponsePhase)
             For I = 1 To ProbeTipInputVect.NRows
                 ' Degrees to radians. Column 3 gets the same width scaling as the magnitude.
-                ProbeTipInputVect(I, 3) = ProbeTipInputVect(I, 3) * PI / 180 * CPWCenterWidth / 0.00003
-                ProbeTipInputVect(I, 4) = ProbeTipInputVect(I, 4) * PI / 180
+                ProbeTipInputVect(I, 3) = ProbeTipInputVect(I, 3) * Math.PI / 180 * CPWCenterWidth / 0.00003
+                ProbeTipInputVect(I, 4) = ProbeTipInputVect(I, 4) * Math.PI / 180
             Next
             ProbeAngleInputVect = Linterp(Frequencies, ProbeTipInputVect.Vector(3), ProbeTipInputVect.Vector(1))
             For I = 1 To NFreq
-                TopProbeMagVect(I, 1) = TopProbeMagVect(I, 1) * Exp(toComplex(0, 1) * ProbeAngleInputVect(I, 1))
+                TopProbeMagVect(I, 1) = TopProbeMagVect(I, 1) * modComplexFunctions.Exp(toComplex(0, 1) * ProbeAngleInputVect(I, 1))
             Next
             ProbeAngleInputVect = Linterp(Frequencies, ProbeTipInputVect.Vector(4), ProbeTipInputVect.Vector(1))
             For I = 1 To NFreq
-                BotProbeMagVect(I, 1) = BotProbeMagVect(I, 1) * Exp(toComplex(0, 1) * ProbeAngleInputVect(I, 1))
+                BotProbeMagVect(I, 1) = BotProbeMagVect(I, 1) * modComplexFunctions.Exp(toComplex(0, 1) * ProbeAngleInputVect(I, 1))
             Next
             For I = 1 To NFreq
                 ' The response is divided by the mean of the before and after autocorrelation
@@ -722,15 +722,15 @@ Partial Public Module PostProcessorModule
             TotalVoltageTheta = PhaseLinearize(UnWrap(TimeDomainFilterCosTaper), Frequencies, MaxPhaseLin)
 
             For I = 1 To TotalVoltageMatrixTF.NRows
-                TimeDomainFilterCosTaper(I, 1) = Abs(TimeDomainFilterCosTaper(I, 1)) * Exp(toComplex(0, 1) * TotalVoltageTheta(I, 1))
+                TimeDomainFilterCosTaper(I, 1) = modComplexFunctions.Abs(TimeDomainFilterCosTaper(I, 1)) * modComplexFunctions.Exp(toComplex(0, 1) * TotalVoltageTheta(I, 1))
             Next
 
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
             If GeneratePlots = True Then
                 Dim TestPlot As New Plot("Frequency (GHz)", "Magnitude of voltage response (V/C)", "Mismatch correction comparison")
-                TestPlot.AddCurve(Frequencies, Abs(TotalVoltageMatrixTF), "No mismatch correction")
-                TestPlot.AddCurve(Frequencies, Abs(TimeDomainFilterCosTaper), "Mismatch corrected")
+                TestPlot.AddCurve(Frequencies, modComplexFunctions.Abs(TotalVoltageMatrixTF), "No mismatch correction")
+                TestPlot.AddCurve(Frequencies, modComplexFunctions.Abs(TimeDomainFilterCosTaper), "Mismatch corrected")
                 TestPlot.Show()
             End If
 

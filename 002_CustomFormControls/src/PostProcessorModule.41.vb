@@ -179,6 +179,7 @@ Partial Public Module PostProcessorModule
             End Get
         End Property
         Public Function getRealMatrix(ByVal MechValues() As Object, ByVal MechanismList1 As MechanismList, ByVal MultipleModelInput() As Object) As Object()
+            Dim j As Complex = ImaginaryUnit
             Dim Times As RealMatrix = MechanismList1.FrequencyList()
             Dim N As Integer = Times.NRows
             Dim ReferenceSParams As New RealMatrix(N, 3, "")
@@ -222,8 +223,8 @@ Partial Public Module PostProcessorModule
             Dim MinDeltaTime As Double = 10 * deltaT
             Dim iCounter As Integer
             For iCounter = 1 To ReferenceTimes.NRows
-                If Abs(ReferenceTimes(iCounter, 1) - FirstMeasTime) < MinDeltaTime Then
-                    MinDeltaTime = Abs(ReferenceTimes(iCounter, 1) - FirstMeasTime)
+                If Math.Abs(ReferenceTimes(iCounter, 1) - FirstMeasTime) < MinDeltaTime Then
+                    MinDeltaTime = Math.Abs(ReferenceTimes(iCounter, 1) - FirstMeasTime)
                     FirstMeasSampleIndex = iCounter
                 End If
             Next
@@ -269,8 +270,8 @@ Partial Public Module PostProcessorModule
                         For iCounter = -FilterFMid To FilterFMid
                             XTemp(iCounter + FilterFMid + 1, 1) = iCounter
                         Next
-                        ConstellationPlot.AddCurve(XTemp, Abs(MeasuredBasebandF), "Ideal", -1, -1, False, True)
-                        ConstellationPlot.AddCurve(XTemp, Abs(ReferenceBasebandF), "Measured", -1, -1, False, True)
+                        ConstellationPlot.AddCurve(XTemp, modComplexFunctions.Abs(MeasuredBasebandF), "Ideal", -1, -1, False, True)
+                        ConstellationPlot.AddCurve(XTemp, modComplexFunctions.Abs(ReferenceBasebandF), "Measured", -1, -1, False, True)
                         ConstellationPlot.Show()
                     End If
                     ' Row 1 of every spectrum is bin -FilterFMid, so the filter and both spectra
@@ -380,7 +381,7 @@ Partial Public Module PostProcessorModule
             Dim MeasuredVariables_File As New RealMatrix(nSyms + 1, 2, ".variables")
             For iCounter = 1 To nSyms
                 MeasuredVariables_File(iCounter + 1, 1) = iCounter
-                MeasuredVariables_File(iCounter + 1, 2) = Abs(MeasuredConstallation(iCounter, 1) - ReferenceConstellation(iCounter, 1))
+                MeasuredVariables_File(iCounter + 1, 2) = modComplexFunctions.Abs(MeasuredConstallation(iCounter, 1) - ReferenceConstellation(iCounter, 1))
                 MeasuredEVM(iCounter, 1) = ReferenceConstellationTimes(iCounter, 1)
                 MeasuredEVM(iCounter, 2) = ReferenceConstellation(iCounter, 1).Re
                 MeasuredEVM(iCounter, 3) = ReferenceConstellation(iCounter, 1).Im
@@ -390,7 +391,7 @@ Partial Public Module PostProcessorModule
             Next
             ' rms over symbols. Example: errors 0.03 and 0.04 give sqrt(0.00125) ≈ 0.0354. With
             ' nSyms = 0 this is 0/0, which is NaN.
-            MeasuredVectorErrorMagnitude = Sqrt(MeasuredVectorErrorMagnitude / nSyms)
+            MeasuredVectorErrorMagnitude = Math.Sqrt(MeasuredVectorErrorMagnitude / nSyms)
             MeasuredVariables_File(1, 1) = 0
             MeasuredVariables_File(1, 2) = MeasuredVectorErrorMagnitude
             ' Order matches GetOutputNames: \EVM gets the variables file and \SampledValues gets
@@ -439,12 +440,13 @@ Partial Public Module PostProcessorModule
         ''' by 1/N. Example: ns = 21 gives 43 rows, and row 22 is the DC bin.
         ''' </summary>
         Private Function BasebandT2F(ByRef TemporalValues As ComplexMatrix, ByVal ns As Integer) As ComplexMatrix
+            Dim j As Complex = ImaginaryUnit
             Dim FreqDomain As New ComplexMatrix(1 + 2 * ns, 1)
             Dim NFreq As Integer
             For NFreq = -ns To ns
                 Dim iCounter As Integer
                 For iCounter = 1 To TemporalValues.NRows
-                    FreqDomain(NFreq + ns + 1, 1) = FreqDomain(NFreq + ns + 1, 1) + TemporalValues(iCounter, 1) * Exp(j * (-2 * PI * NFreq / TemporalValues.NRows) * (iCounter - 1))
+                    FreqDomain(NFreq + ns + 1, 1) = FreqDomain(NFreq + ns + 1, 1) + TemporalValues(iCounter, 1) * modComplexFunctions.Exp(j * (-2 * Math.PI * NFreq / TemporalValues.NRows) * (iCounter - 1))
                 Next
                 FreqDomain(NFreq + ns + 1, 1) = 1 / TemporalValues.NRows * FreqDomain(NFreq + ns + 1, 1)
             Next
@@ -455,13 +457,14 @@ Partial Public Module PostProcessorModule
         ''' signal. Bins outside ±ns count as zero. Cost is N * (2ns + 1) complex exponentials.
         ''' </summary>
         Private Function BasebandF2T(ByRef FreqDomain As ComplexMatrix, ByVal N As Integer) As ComplexMatrix
+            Dim j As Complex = ImaginaryUnit
             Dim Temporal As New ComplexMatrix(N, 1)
             Dim ns As Integer = (FreqDomain.NRows - 1) / 2
             Dim MaxFreqTimeIndex As Integer
             For MaxFreqTimeIndex = 1 To Temporal.NRows
                 Dim NFreq As Integer
                 For NFreq = -ns To ns
-                    Temporal(MaxFreqTimeIndex, 1) = Temporal(MaxFreqTimeIndex, 1) + FreqDomain(NFreq + ns + 1, 1) * Exp(j * (2 * PI * (MaxFreqTimeIndex - 1) / N) * NFreq)
+                    Temporal(MaxFreqTimeIndex, 1) = Temporal(MaxFreqTimeIndex, 1) + FreqDomain(NFreq + ns + 1, 1) * modComplexFunctions.Exp(j * (2 * Math.PI * (MaxFreqTimeIndex - 1) / N) * NFreq)
                 Next
             Next
             Return Temporal
@@ -481,7 +484,7 @@ Partial Public Module PostProcessorModule
             Dim MaxMeasureDIdealValue As New Complex(0, 0)
             Dim iCounter As Integer
             For iCounter = 1 To MeasuredComplex.NRows
-                If Abs(MaxMeasureDIdeal(iCounter, 1)) > Abs(MaxMeasureDIdealValue) Then
+                If modComplexFunctions.Abs(MaxMeasureDIdeal(iCounter, 1)) > modComplexFunctions.Abs(MaxMeasureDIdealValue) Then
                     MaxMeasureDIdealIndex = iCounter
                     MaxMeasureDIdealValue = MaxMeasureDIdeal(iCounter, 1)
                 End If
@@ -489,7 +492,7 @@ Partial Public Module PostProcessorModule
             ' The conjugate of the peak, divided by its magnitude, has unit size, so the
             ' multiplication only removes the phase offset and leaves the amplitude alone.
             Dim NormedMeasureDIdealValue As Complex = New Complex(MaxMeasureDIdealValue.Re, -MaxMeasureDIdealValue.Im)
-            NormedMeasureDIdealValue = NormedMeasureDIdealValue / Abs(NormedMeasureDIdealValue)
+            NormedMeasureDIdealValue = NormedMeasureDIdealValue / modComplexFunctions.Abs(NormedMeasureDIdealValue)
             For iCounter = 1 To MeasuredComplex.NRows
                 Dim SynchIndex As Integer = iCounter + MaxMeasureDIdealIndex - 1
                 ' Wraps the shifted index, because the waveform repeats over N samples.
@@ -561,12 +564,12 @@ Partial Public Module PostProcessorModule
             Dim fMaxIndex As Integer = Int(f1 / deltaF)
             Dim nfreqs As Integer = 1 + 2 * fMaxIndex
             Dim BaseFilter As New ComplexMatrix(nfreqs, 1)
-            Dim norm As Double = Sqrt(Tsym)
+            Dim norm As Double = Math.Sqrt(Tsym)
             Dim i As Integer = 0
             For nFreq As Integer = -fMaxIndex To fMaxIndex
                 Dim f As Double = nFreq * deltaF
                 i = i + 1
-                Dim af As Double = Abs(f)
+                Dim af As Double = Math.Abs(f)
                 ' With alpha = 0, f0 equals f1, so every bin is caught here and the rolloff branch
                 ' never divides by alpha / Tsym.
                 If af <= f0 Then
@@ -574,7 +577,7 @@ Partial Public Module PostProcessorModule
                 ElseIf af <= f1 Then
                     ' Continuous at both edges: at |f| = f0 this gives norm, and at |f| = f1 the
                     ' cosine is -1, giving 0.
-                    BaseFilter(i, 1) = norm / Sqrt(2) * Sqrt(1 + Cos(PI * ((Abs(f) - f0) / (alpha / Tsym))))
+                    BaseFilter(i, 1) = norm / Math.Sqrt(2) * Math.Sqrt(1 + Math.Cos(Math.PI * ((Math.Abs(f) - f0) / (alpha / Tsym))))
                 End If
             Next
             Return BaseFilter
@@ -585,10 +588,11 @@ Partial Public Module PostProcessorModule
         ''' phase.
         ''' </summary>
         Private Function downConversion(ByRef x As ComplexMatrix, ByVal Fc As Double, ByRef Times As RealMatrix, Optional ByVal ThetaAdjust As Double = 0) As ComplexMatrix
+            Dim j As Complex = ImaginaryUnit
             Dim Temporal As New ComplexMatrix(Times.NRows, 1)
             Dim iCounter As Integer
             For iCounter = 1 To x.NRows
-                Temporal(iCounter, 1) = x(iCounter, 1) * Exp(j * (ThetaAdjust - 2 * PI * Fc * Times(iCounter, 1)))
+                Temporal(iCounter, 1) = x(iCounter, 1) * modComplexFunctions.Exp(j * (ThetaAdjust - 2 * Math.PI * Fc * Times(iCounter, 1)))
             Next
             Return Temporal
         End Function

@@ -59,8 +59,8 @@ Partial Public Module PostProcessorModule
                                         MeasS22.Element(i, 3) * MeasS22.Element(i, 3))
 
                 fromPwrMeter = fromPwrMeter - _
-                    MeasS22.Element(i, 4) * MeasS22.Element(i, 4) + _
-                    MeasS22.Element(i, 5) * MeasS22.Element(i, 5)
+                    (MeasS22.Element(i, 4) * MeasS22.Element(i, 4) + _
+                    MeasS22.Element(i, 5) * MeasS22.Element(i, 5))
 
                 ' Calculate power efficiency, which is the ratio of the two powers
 
@@ -101,7 +101,7 @@ Partial Public Module PostProcessorModule
 
                 ' The power delivered to the power meter is the power efficiency the (1-abs(S11pm)^2) 
 
-                Dim PwrDeliv As Double = PwrEff * (1 - modComplexFunctions.Abs(S11pm) * modComplexFunctions.Abs(S11pm))
+                Dim PwrDeliv As Double = PwrEff * (1 - Complex_Number_Class.modComplexFunctions.Abs(S11pm) * Complex_Number_Class.modComplexFunctions.Abs(S11pm))
 
                 Result(1)(i, 2) = PwrDeliv
                 Result(4)(i, 4) = PwrDeliv

@@ -127,11 +127,11 @@ Partial Public Module PostProcessorModule
 
                 ' For Monte-Carlo calibration average power added by calibrator for exact calibration
 
-                Dim sigR As Double = Sqrt(Abs(powerVector.Element(indexFrequency, 2)))
+                Dim sigR As Double = Math.Sqrt(Math.Abs(powerVector.Element(indexFrequency, 2)))
 
                 'ratio of the newly created uncertainty to the new error to calculate new newuncertainty
 
-                newM1.element(indexFrequency, 4) = (Sqrt(Abs(newPower / trueValueRandomNumber))) * sigR
+                newM1.element(indexFrequency, 4) = (Math.Sqrt(Math.Abs(newPower / trueValueRandomNumber))) * sigR
 
             Next indexFrequency
 
@@ -455,7 +455,7 @@ Partial Public Module PostProcessorModule
                                 ' Multiplying the unit vector by j turns it 90 degrees, so the
                                 ' noise moves the point along the tangent and shifts its phase.
                                 ' Example: (1, 0) with noise 0.1 becomes (1, 0.1).
-                                Dim phaseComp As Complex_Number_Class.Complex = toComplex(0, 1) * (phaseCompComplex / Abs(phaseCompComplex))
+                                Dim phaseComp As Complex_Number_Class.Complex = toComplex(0, 1) * (phaseCompComplex / Complex_Number_Class.modComplexFunctions.Abs(phaseCompComplex))
 
                                 phaseComp = NoiseMeanValue * phaseComp
                                 newM.Element(rowIndex, colIndex) += phaseComp.Re

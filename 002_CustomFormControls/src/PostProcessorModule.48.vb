@@ -250,7 +250,7 @@ Partial Public Module PostProcessorModule
             output.Vector(1) = i_UncorrectedEfficiency.Vector(1)
 
             For i As Integer = 1 To i_UncorrectedEfficiency.NRows
-                Dim Gamma_M As Complex = toComplex(i_Gamma_M(i, 2), i_Gamma_M(i, 3))
+                Dim Gamma_M As Complex_Number_Class.Complex = toComplex(i_Gamma_M(i, 2), i_Gamma_M(i, 3))
                 ' Only the real column of g is used. Example: |Gamma_M| = 0.2 gives 1.04 / 0.96 =
                 ' 1.0833, and with g = 0.01 the factor is 1.010833, so 0.95 becomes 0.9603.
                 ' |Gamma_M| = 1 divides by zero and yields Infinity or NaN, with no exception.
@@ -286,8 +286,8 @@ Partial Public Module PostProcessorModule
             output.Vector(1) = i_UncorrectedEfficiency.Vector(1)
 
             For i As Integer = 1 To i_UncorrectedEfficiency.NRows
-                Dim g As Complex = toComplex(i_g(i, 2), i_g(i, 3))
-                Dim Gamma_M As Complex = toComplex(i_Gamma_M(i, 2), i_Gamma_M(i, 3))
+                Dim g As Complex_Number_Class.Complex = toComplex(i_g(i, 2), i_g(i, 3))
+                Dim Gamma_M As Complex_Number_Class.Complex = toComplex(i_Gamma_M(i, 2), i_Gamma_M(i, 3))
                 ' Here g is taken as complex, and only its magnitude enters. |g| = 1 makes this
                 ' term infinite.
                 Dim DC_Term As Double = (1 + modComplexFunctions.Abs(g) ^ 2) / (1 - modComplexFunctions.Abs(g) ^ 2)

@@ -214,15 +214,16 @@ Partial Public Module PostProcessorModule
         ''' Any r(i) equal to r_offset makes a term divide by zero.
         ''' </summary>
         Public Function CalcResidualL2(ByVal NMeasurementSets As Integer, ByRef r_track As RealMatrix, ByVal r_offset As Double, ByVal k0 As Double, ByRef q As ComplexMatrix, ByRef S21 As ComplexMatrix, ByRef S21fac As ComplexMatrix, ByRef InWeights As RealMatrix) As Double
+            Dim j As Complex = ImaginaryUnit
             Dim Residual As Double = 0.0
             Dim sum As Complex
             For i As Integer = 1 To NMeasurementSets
                 sum = 0 + j * 0
                 For jj As Integer = 1 To q.NRows
-                    sum += q.get_Element(jj, 1) * toComplex(1.0 / ((r_track.get_Element(i, 1) - r_offset) ^ (jj - 1)), 0)
+                    sum += q.Element(jj, 1) * toComplex(1.0 / ((r_track.Element(i, 1) - r_offset) ^ (jj - 1)), 0)
                 Next
-                sum = sum * InWeights.get_Element(i, 2)
-                Residual += Abs(S21fac.get_Element(i, 1) * sum - S21.get_Element(i, 1)) ^ 2
+                sum = sum * InWeights.Element(i, 2)
+                Residual += modComplexFunctions.Abs(S21fac.Element(i, 1) * sum - S21.Element(i, 1)) ^ 2
             Next
             Return Residual
         End Function
@@ -232,7 +233,7 @@ Partial Public Module PostProcessorModule
             Dim x2 As Double
             Dim x3 As Double
             Dim x4 As Double
-            Dim phi As Double = (1 + Sqrt(5)) / 2
+            Dim phi As Double = (1 + Math.Sqrt(5)) / 2
             Dim resphi As Double
             Dim x2overlap As Double
             Dim dx As Double
@@ -300,10 +301,10 @@ Partial Public Module PostProcessorModule
             ' Otherwise the complex S21 is fit directly, with all weight columns.
             If myPullDownSelection1 > Me.Magangcut Then
                 For i = 1 To NMeasurementSets
-                    weights.set_Element(i, 1, InWeights.get_Element(i, 1))
-                    weights.set_Element(i, 2, InWeights.get_Element(i, 2))
-                    S21Sq.set_Element(i, 1, Abs(S21.get_Element(i, 1)) ^ 2)
-                    S21facSq.set_Element(i, 1, Abs(S21fac.get_Element(i, 1)) ^ 2)
+                    weights.Element(i, 1) = InWeights.Element(i, 1)
+                    weights.Element(i, 2) = InWeights.Element(i, 2)
+                    S21Sq.Element(i, 1) = modComplexFunctions.Abs(S21.Element(i, 1)) ^ 2
+                    S21facSq.Element(i, 1) = modComplexFunctions.Abs(S21fac.Element(i, 1)) ^ 2
                 Next
             Else
                 weights = InWeights.Clone
@@ -315,7 +316,7 @@ Partial Public Module PostProcessorModule
             rPowerMatrix = New ComplexMatrix(NMeasurementSets, paramIndex)
             For i = 1 To paramIndex
                 For f = 1 To NMeasurementSets
-                    rPowerMatrix.set_Element(f, i, S21facSq.get_Element(f, 1) * toComplex(1.0 / ((r_track.get_Element(f, 1) - r_offset) ^ (i - 1)), 0))
+                    rPowerMatrix.Element(f, i) = S21facSq.Element(f, 1) * toComplex(1.0 / ((r_track.Element(f, 1) - r_offset) ^ (i - 1)), 0)
                 Next
             Next
 
@@ -325,6 +326,7 @@ Partial Public Module PostProcessorModule
 
         Public Sub calcRDependentValues(ByVal NMeasurementSets As Integer, ByRef InWeights As RealMatrix, ByRef r_track As RealMatrix, ByVal r_offset As Double, ByVal f As Integer, ByRef r_min As Double, ByRef r_max As Double, ByVal k0 As Double, ByRef S11 As Complex, ByRef S21 As ComplexMatrix, ByRef S22 As Complex, _
                                         ByVal Theta_x_AUT As Double, ByVal Theta_y_AUT As Double, ByVal PolarizationAngleAUT As Double, ByVal PolarizationAngleProbe As Double, ByVal BeamWidth_AUT_Rx As Double, ByVal BeamWidth_AUT_Ry As Double, ByVal BeamWidth_probe_Rx As Double, ByVal BeamWidth_probe_Ry As Double, ByVal Cable_phase_per_m As Double, ByRef W As Double, ByRef S21fac As ComplexMatrix, ByRef sortIndicesGated() As Integer)
+            Dim j As Complex = ImaginaryUnit
 
             Dim r As Double
             Dim imag As Complex = 0 + j * 1
@@ -363,19 +365,19 @@ Partial Public Module PostProcessorModule
 
                 ' A NaN weight compares false, so NaN and non-positive weights both skip the row.
                 ' Its S21fac entry is left unchanged, and it adds nothing to S11, S22 or W.
-                If InWeights.get_Element(i, 2) > 0 Then  'Omit NaN line
-                    r = Sqrt(AntennaPositions(index).get_Element(f, 2) ^ 2 + AntennaPositions(index).get_Element(f, 3) ^ 2 + AntennaPositions(index).get_Element(f, 4) ^ 2)
+                If InWeights.Element(i, 2) > 0 Then  'Omit NaN line
+                    r = Math.Sqrt(AntennaPositions(index).Element(f, 2) ^ 2 + AntennaPositions(index).Element(f, 3) ^ 2 + AntennaPositions(index).Element(f, 4) ^ 2)
                     r = r - r_offset
                     ' Divides by r only, not by k0*r. Here r already has r_offset removed, so the
                     ' offset search changes this spreading factor and its phase.
-                    EphiOverr = Exp(-imag * k0 * r) / (r)
+                    EphiOverr = modComplexFunctions.Exp(-imag * k0 * r) / (r)
 
 
                     ' The angles use the offset-corrected r, so r_offset also moves the pointing
                     ' and beam-walk corrections. Asin returns NaN if a transverse coordinate
                     ' exceeds this r in magnitude.
-                    ThetaProbeRx = -Asin(AntennaPositions(index).get_Element(f, 3) / r) 'Asin gives a result in radians
-                    ThetaProbeRy = +Asin(AntennaPositions(index).get_Element(f, 2) / r) 'Asin gives a result in radians
+                    ThetaProbeRx = -Asin(AntennaPositions(index).Element(f, 3) / r) 'Asin gives a result in radians
+                    ThetaProbeRy = +Asin(AntennaPositions(index).Element(f, 2) / r) 'Asin gives a result in radians
 
 
                     ThetaAUTRx = ThetaProbeRx 'The probe is centered and facing the AUT
@@ -387,19 +389,19 @@ Partial Public Module PostProcessorModule
                     ' The probe is turned 180 deg to face the AUT, so its rotation is folded back
                     ' toward zero before conversion: 179 deg becomes -1 deg and -179 deg becomes
                     ' +1 deg.
-                    If AntennaPositions(index).get_Element(f, 5) >= 0 Then 'Angle is between 0 and 180
-                        DeltaThetaProbeRx = ((AntennaPositions(index).get_Element(f, 5) - 180) * [Math].PI / 180) - ThetaProbeRx
+                    If AntennaPositions(index).Element(f, 5) >= 0 Then 'Angle is between 0 and 180
+                        DeltaThetaProbeRx = ((AntennaPositions(index).Element(f, 5) - 180) * [Math].PI / 180) - ThetaProbeRx
                     Else 'Angle is between 0 and -180
-                        DeltaThetaProbeRx = ((AntennaPositions(index).get_Element(f, 5) + 180) * [Math].PI / 180) - ThetaProbeRx
+                        DeltaThetaProbeRx = ((AntennaPositions(index).Element(f, 5) + 180) * [Math].PI / 180) - ThetaProbeRx
                     End If
-                    DeltaThetaProbeRy = (AntennaPositions(index).get_Element(f, 6) * [Math].PI / 180) - ThetaProbeRy
+                    DeltaThetaProbeRy = (AntennaPositions(index).Element(f, 6) * [Math].PI / 180) - ThetaProbeRy
                     'Polarization angle error issues.  Since phase is defined in terms of VV VH -VH and VV the phase compoensation
                     'of the antennas is completely determined by the E plane alignment
                     'the extra 180 degree phase rotation for antennas at 180 is automically incorporated into this term
-                    If AntennaPositions(index).get_Element(f, 7) >= 0 Then  '0 to 180
-                        DPhi = (PolarizationAngleAUT * [Math].PI / 180) + ((AntennaPositions(index).get_Element(f, 7) - 180) * [Math].PI / 180) + (PolarizationAngleProbe * [Math].PI / 180)
+                    If AntennaPositions(index).Element(f, 7) >= 0 Then  '0 to 180
+                        DPhi = (PolarizationAngleAUT * [Math].PI / 180) + ((AntennaPositions(index).Element(f, 7) - 180) * [Math].PI / 180) + (PolarizationAngleProbe * [Math].PI / 180)
                     Else  '0 to -180
-                        DPhi = (PolarizationAngleAUT * [Math].PI / 180) + ((AntennaPositions(index).get_Element(f, 7) + 180) * [Math].PI / 180) + (PolarizationAngleProbe * [Math].PI / 180)
+                        DPhi = (PolarizationAngleAUT * [Math].PI / 180) + ((AntennaPositions(index).Element(f, 7) + 180) * [Math].PI / 180) + (PolarizationAngleProbe * [Math].PI / 180)
                     End If
 
                     'Apply 3dB beamwidth factors.  These simply attenuate the radiation intensity assuming a
@@ -423,12 +425,12 @@ Partial Public Module PostProcessorModule
                     ' become an amplitude factor on S21. Dividing by CableFlexComplex removes a
                     ' phase of r*Cable_phase_per_m radians; for example 0.01 rad/m at r = 2 m
                     ' takes out 0.02 rad.
-                    S21fac.set_Element(i, 1, (EphiOverr * CosD2PolAngle * Sqrt(BeamWalk_RxTerm * BeamWalk_RyTerm)) / CableFlexComplex)
+                    S21fac.Element(i, 1) = (EphiOverr * CosD2PolAngle * Math.Sqrt(BeamWalk_RxTerm * BeamWalk_RyTerm)) / CableFlexComplex
 
                     ' S11 and S22 accumulate r-weighted sums, and W holds the total weight, so
                     ' dividing by W gives the r-weighted mean.
-                    S11 += toComplex(SParametersE(index).get_Element(f, 6), SParametersE(index).get_Element(f, 7)) * r
-                    S22 += toComplex(SParametersE(index).get_Element(f, 8), SParametersE(index).get_Element(f, 9)) * r
+                    S11 += toComplex(SParametersE(index).Element(f, 6), SParametersE(index).Element(f, 7)) * r
+                    S22 += toComplex(SParametersE(index).Element(f, 8), SParametersE(index).Element(f, 9)) * r
                     W += r
                 End If
             Next
@@ -439,11 +441,11 @@ Partial Public Module PostProcessorModule
             'first generate r_track list, r_min,r_max
 
             For i = 1 To NMeasurementSets
-                If InWeights.get_Element(i, 2) > 0 Then  'Omits a weight of NaN from s21vsf.parameter
+                If InWeights.Element(i, 2) > 0 Then  'Omits a weight of NaN from s21vsf.parameter
                     ' Rows are read here by i directly, not through sortIndicesGated.
-                    r = sqrt(AntennaPositions(i).get_Element(f, 2) ^ 2 + AntennaPositions(i).get_Element(f, 3) ^ 2 + AntennaPositions(i).get_Element(f, 4) ^ 2)
+                    r = Math.sqrt(AntennaPositions(i).Element(f, 2) ^ 2 + AntennaPositions(i).Element(f, 3) ^ 2 + AntennaPositions(i).Element(f, 4) ^ 2)
 
-                    r_track.set_Element(i, 1, r)
+                    r_track.Element(i, 1) = r
                     If i = 1 Then
                         r_min = r
                         r_max = r
@@ -458,7 +460,7 @@ Partial Public Module PostProcessorModule
                     ' S21 is the mean of two transmission entries, with columns 2/3 and 4/5 as
                     ' real/imaginary pairs. Rows with NaN or non-positive weight leave r_track and
                     ' S21 unset and do not move r_min or r_max.
-                    S21.set_Element(i, 1, toComplex(0.5 * (SParametersE(i).get_Element(f, 2) + SParametersE(i).get_Element(f, 4)), 0.5 * (SParametersE(i).get_Element(f, 3) + SParametersE(i).get_Element(f, 5))))
+                    S21.Element(i, 1) = toComplex(0.5 * (SParametersE(i).Element(f, 2) + SParametersE(i).Element(f, 4)), 0.5 * (SParametersE(i).Element(f, 3) + SParametersE(i).Element(f, 5)))
                 End If
             Next
 

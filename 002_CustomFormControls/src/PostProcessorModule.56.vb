@@ -86,13 +86,13 @@ Partial Public Module PostProcessorModule
             Dim ReMatrix3, ReMatrix4 As New RealMatrix(MechanismList1.FrequencyList.NRows, 3, ".complex")
             Dim ReMatrix5, ReMatrix6 As New RealMatrix(MechanismList1.FrequencyList.NRows, 3, ".complex")
             Dim ReMatrix7 As New RealMatrix(MechanismList1.FrequencyList.NRows, 3, ".complex")
-            ReMatrix1.set_Vector(1, MechanismList1.FrequencyList)
-            ReMatrix2.set_Vector(1, MechanismList1.FrequencyList)
-            ReMatrix3.set_Vector(1, MechanismList1.FrequencyList)
-            ReMatrix4.set_Vector(1, MechanismList1.FrequencyList)
-            ReMatrix5.set_Vector(1, MechanismList1.FrequencyList)
-            ReMatrix6.set_Vector(1, MechanismList1.FrequencyList)
-            ReMatrix7.set_Vector(1, MechanismList1.FrequencyList)
+            ReMatrix1.Vector(1) = MechanismList1.FrequencyList
+            ReMatrix2.Vector(1) = MechanismList1.FrequencyList
+            ReMatrix3.Vector(1) = MechanismList1.FrequencyList
+            ReMatrix4.Vector(1) = MechanismList1.FrequencyList
+            ReMatrix5.Vector(1) = MechanismList1.FrequencyList
+            ReMatrix6.Vector(1) = MechanismList1.FrequencyList
+            ReMatrix7.Vector(1) = MechanismList1.FrequencyList
 
             ' The position in MechValues alone decides which input each parameter reads, so
             ' indices 0 to 7 must keep this order.
@@ -138,10 +138,10 @@ Partial Public Module PostProcessorModule
                 ' The code builds sqrt((LSKO + j w2 RSKO) / (FACTSKU + j w2 FACTSKO)). By output
                 ' position, LSKO is written to R, RSKO to L, FACTSKU to G and FACTSKO to C, so
                 ' this is sqrt((R + jwL) / (G + jwC)).
-                Z0 = Sqrt(toComplex(LSKO, w2 * RSKO) / toComplex(FACTSKU, w2 * FACTSKO))
+                Z0 = modComplexFunctions.Sqrt(toComplex(LSKO, w2 * RSKO) / toComplex(FACTSKU, w2 * FACTSKO))
                 ' Despite its name, this variable holds sqrt((R + jwL)(G + jwC)), the propagation
                 ' constant. It is written to the Gamma output.
-                EpsEff = Sqrt(toComplex(LSKO, w2 * RSKO) * toComplex(FACTSKU, w2 * FACTSKO))
+                EpsEff = modComplexFunctions.Sqrt(toComplex(LSKO, w2 * RSKO) * toComplex(FACTSKU, w2 * FACTSKO))
                 If (EpsEff.Im < 0.0) Then 'To get it to match the output of coplanar.exe
                     EpsEff = -EpsEff
                 End If
@@ -149,20 +149,20 @@ Partial Public Module PostProcessorModule
                 ' Gamma = j w sqrt(eps) / c0. With eps = 6.25, c0 Gamma / w = 2.5j, which squares
                 ' to -6.25 and is negated to 6.25.
                 PropConst = -(c0 * EpsEff / w2) ^ 2
-                ReMatrix7.set_Element(q, 2, PropConst.Re)
-                ReMatrix7.set_Element(q, 3, PropConst.Im)
+                ReMatrix7.Element(q, 2) = PropConst.Re
+                ReMatrix7.Element(q, 3) = PropConst.Im
 
-                ReMatrix1.set_Element(q, 2, Z0.Re)
-                ReMatrix1.set_Element(q, 3, Z0.Im)
+                ReMatrix1.Element(q, 2) = Z0.Re
+                ReMatrix1.Element(q, 3) = Z0.Im
 
-                ReMatrix2.set_Element(q, 2, EpsEff.Re)
-                ReMatrix2.set_Element(q, 3, EpsEff.Im)
+                ReMatrix2.Element(q, 2) = EpsEff.Re
+                ReMatrix2.Element(q, 3) = EpsEff.Im
 
                 ' These four outputs are real-valued, so only column 2 is filled.
-                ReMatrix3.set_Element(q, 2, LSKO)
-                ReMatrix4.set_Element(q, 2, RSKO)
-                ReMatrix5.set_Element(q, 2, FACTSKU)
-                ReMatrix6.set_Element(q, 2, FACTSKO)
+                ReMatrix3.Element(q, 2) = LSKO
+                ReMatrix4.Element(q, 2) = RSKO
+                ReMatrix5.Element(q, 2) = FACTSKU
+                ReMatrix6.Element(q, 2) = FACTSKO
             Next
 
             ' The order must match GetOutputNames position by position. Element 0 carries the

@@ -76,7 +76,7 @@ Partial Public Module PostProcessorModule
                 ' GHz, hence 1e9, and 29979245800 is the speed of light in cm/s. At 1 GHz the
                 ' factor before Sqrt(zsd) is 2π·1e9/2.998e10, about 0.2096 rad/cm. dcData is read
                 ' row for row with sFiles, so it needs at least as many rows.
-                Dim gamsd As Complex = 2 * PI * sFiles.Element(f, 1) * 1000000000.0 / 29979245800.0 * toComplex(0.0, 1.0) * Sqrt(zsd)
+                Dim gamsd As Complex = 2 * PI * sFiles.Element(f, 1) * 1000000000.0 / 29979245800.0 * toComplex(0.0, 1.0) * modComplexFunctions.Sqrt(zsd)
 
                 'find capacitance
                 
@@ -417,8 +417,8 @@ Partial Public Module PostProcessorModule
                 ' abs(x·x) is |x|², so this is 10·(|inputwave1|² − |inputwave2|²). The 10 equals
                 ' 1000/(2·50), giving mW for peak amplitudes into 50 Ω. For example, |inputwave1|
                 ' = 1 with inputwave2 = 0 gives 10 mW.
-                powerV.Element(i, 2) = 10.0 * (abs(inputwave1.Element(i, 1) * inputwave1.Element(i, 1)) _
-                                            - abs(inputwave2.Element(i, 1) * inputwave2.Element(i, 1)))
+                powerV.Element(i, 2) = 10.0 * (modComplexFunctions.Abs(inputwave1.Element(i, 1) * inputwave1.Element(i, 1)) _
+                                            - modComplexFunctions.Abs(inputwave2.Element(i, 1) * inputwave2.Element(i, 1)))
 
                 ' A DC point has no one-half factor, so it is doubled. The comparison with zero is
                 ' exact.

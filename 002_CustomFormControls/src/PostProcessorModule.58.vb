@@ -206,7 +206,7 @@ Partial Module PostProcessorModule
         Public Function Clone() As Object Implements ICloneable.Clone
             'see http://www.codeproject.com/Articles/3128/What-WinForms-C-Developers-Need-to-Know-about-Seri
             Dim mstream As New MemoryStream
-            Dim binaryFormatter As New Serialization.Formatters.Binary.BinaryFormatter
+            Dim binaryFormatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
             binaryFormatter.Serialize(mstream, Me)
             mstream.Seek(0, SeekOrigin.Begin)
             Return binaryFormatter.Deserialize(mstream)
@@ -478,7 +478,7 @@ Partial Module PostProcessorModule
         Public Function Clone() As Object Implements ICloneable.Clone
             'see http://www.codeproject.com/Articles/3128/What-WinForms-C-Developers-Need-to-Know-about-Seri
             Dim mstream As New MemoryStream
-            Dim binaryFormatter As New Serialization.Formatters.Binary.BinaryFormatter
+            Dim binaryFormatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
             binaryFormatter.Serialize(mstream, Me)
             mstream.Seek(0, SeekOrigin.Begin)
             Return binaryFormatter.Deserialize(mstream)

@@ -27,7 +27,7 @@ Partial Public Module PostProcessorModule
             MechValuesContents(0) = mySolution
 
             Dim myMechanismList As Complex_Number_Class.MechanismList
-            myMechanismList = New Complex_Number_Class.MechanismList(MechanismList1.FrequencyList, 1.0#, -0.01, False, "", 0, False, 0.0#, False, 0.0#, 0.0#, 0.0#, MaxCycles:=5, LimitingUncertainty:=0.001)
+            myMechanismList = New Complex_Number_Class.MechanismList(MechanismList1.FrequencyList, 1.0#, -0.01, False, "", 0, False, 0.0#, False, 0.0#, 0.0#, 0.0#, EPS_NUMBER_FREQ:=5, SIGN_TOL:=0.001)
             myMechanismList.PreSolution = mySolution
 
             ReDim mySdutStore(myNumberDUTs)
@@ -115,7 +115,7 @@ Partial Public Module PostProcessorModule
                                         b = New ComplexMatrix(NPorts, 1)
                                         a = New ComplexMatrix(NPorts, 1)
                                         For index As Integer = 1 To NPorts
-                                            b.Element(index, 1) = myRealMatrix.Element(FrequencyCounter, (KK - 1) + 2 * index).toComplex(myRealMatrix.Element(FrequencyCounter, (KK - 1) + 2 * index + 1))
+                                            b.Element(index, 1) = toComplex(myRealMatrix.Element(FrequencyCounter, (KK - 1) + 2 * index), myRealMatrix.Element(FrequencyCounter, (KK - 1) + 2 * index + 1))
                                         Next
                                         a = S * b
                                         For index As Integer = 1 To NPorts
@@ -228,6 +228,11 @@ Partial Public Module PostProcessorModule
             Return myDUTRefl
         End Function
 
+        ' Tells the user of a setting the calculation cannot use, as the other post-processors do.
+        Private Sub ErrorMsg(ByVal Message As String)
+            MsgBox(Message, MsgBoxStyle.Exclamation, "Microwave Uncertainty Framework Post Processor")
+        End Sub
+
         Private Sub FindBeta(ByRef MechanismList1 As Complex_Number_Class.MechanismList, ByRef mySolution As Complex_Number_Class.RealMatrix, ByRef mySPmeas() As Complex_Number_Class.RealMatrix, _
                              Optional ByRef ResidualYs() As Complex_Number_Class.ComplexMatrix = Nothing)
 
@@ -339,7 +344,7 @@ Partial Public Module PostProcessorModule
                                        ByRef ResidualYs() As Complex_Number_Class.ComplexMatrix)
 
             Dim myMechanismList As Complex_Number_Class.MechanismList
-            myMechanismList = New Complex_Number_Class.MechanismList(MechanismList1.FrequencyList, 1.0#, 0.0#, False, "", 0, False, 0.0#, False, 0.0#, 0.0#, 0.0#, MaxCycles:=5, LimitingUncertainty:=0.001)
+            myMechanismList = New Complex_Number_Class.MechanismList(MechanismList1.FrequencyList, 1.0#, 0.0#, False, "", 0, False, 0.0#, False, 0.0#, 0.0#, 0.0#, EPS_NUMBER_FREQ:=5, SIGN_TOL:=0.001)
             myMechanismList.PreSolution = mySolution
 
             Dim SOLmat As RealMatrix
@@ -384,8 +389,8 @@ Partial Public Module PostProcessorModule
 
                 ' Only the coupling positions are set, symmetrically. Every other element of the
                 ' trial error matrix stays zero.
-                myerrorArow.Element(CalibrationP1(ProbeLoop), CalibrationP2(ProbeLoop)) = Beta(2 * ProbeLoop).toComplex(Beta(2 * ProbeLoop + 1))
-                myerrorArow.Element(CalibrationP2(ProbeLoop), CalibrationP1(ProbeLoop)) = Beta(2 * ProbeLoop).toComplex(Beta(2 * ProbeLoop + 1))
+                myerrorArow.Element(CalibrationP1(ProbeLoop), CalibrationP2(ProbeLoop)) = toComplex(Beta(2 * ProbeLoop), Beta(2 * ProbeLoop + 1))
+                myerrorArow.Element(CalibrationP2(ProbeLoop), CalibrationP1(ProbeLoop)) = toComplex(Beta(2 * ProbeLoop), Beta(2 * ProbeLoop + 1))
 
             Next
 

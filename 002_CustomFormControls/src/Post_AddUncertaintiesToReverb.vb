@@ -607,4 +607,54 @@ Partial Public Module PostProcessorModule
 
 #End Region
 
+    ' Slope of an impulse edge where it crosses Level times the peak amplitude: a straight line fitted by least
+    ' squares to NFit samples around the crossing. Edge -1 is the rising edge (before the peak), 1 the falling edge
+    ' (after it). Centering 0 centres the samples on the mean of the threshold crossings on that edge, 1 midway
+    ' between the first and last crossing. Times and Amplitudes are single-column matrices of the same length.
+    Public Function findSlope(ByVal Times As RealMatrix, ByVal Amplitudes As RealMatrix, ByVal Level As Double, _
+                              ByVal NFit As Integer, ByVal Edge As Integer, ByVal Centering As Integer) As Double
+        Dim N As Integer = Amplitudes.NRows
+        Dim Peak As Double = max1(Amplitudes)
+        Dim PeakRow As Integer = 1
+        For Row As Integer = 1 To N
+            If Amplitudes.Element(Row, 1) = Peak Then PeakRow = Row : Exit For
+        Next
+        Dim Threshold As Double = Level * Peak
+        Dim FirstRow As Integer = If(Edge < 0, 1, PeakRow)
+        Dim LastRow As Integer = If(Edge < 0, PeakRow, N)
+        Dim Crossings As New List(Of Integer)
+        For Row As Integer = FirstRow To LastRow - 1
+            If (Amplitudes.Element(Row, 1) - Threshold) * (Amplitudes.Element(Row + 1, 1) - Threshold) <= 0 Then Crossings.Add(Row)
+        Next
+        If Crossings.Count = 0 Then Return Double.NaN
+        Dim Center As Integer
+        If Centering = 1 Then
+            Center = CInt(Math.Round((Crossings(0) + Crossings(Crossings.Count - 1)) / 2))
+        Else
+            Center = CInt(Math.Round(Crossings.Average()))
+        End If
+        Dim Count As Integer = Math.Max(2, Math.Min(NFit, N))
+        Dim Start As Integer = Math.Min(Math.Max(1, Center - (Count - 1) \ 2), N - Count + 1)
+        Dim MeanT As Double = 0, MeanA As Double = 0
+        For Row As Integer = Start To Start + Count - 1
+            MeanT += Times.Element(Row, 1) / Count
+            MeanA += Amplitudes.Element(Row, 1) / Count
+        Next
+        Dim Sxy As Double = 0, Sxx As Double = 0
+        For Row As Integer = Start To Start + Count - 1
+            Sxy += (Times.Element(Row, 1) - MeanT) * (Amplitudes.Element(Row, 1) - MeanA)
+            Sxx += (Times.Element(Row, 1) - MeanT) ^ 2
+        Next
+        Return Sxy / Sxx
+    End Function
+
+    ' The largest value in the first column of a matrix.
+    Public Function max1(ByVal Values As RealMatrix) As Double
+        Dim Result As Double = Values.Element(1, 1)
+        For Row As Integer = 2 To Values.NRows
+            If Values.Element(Row, 1) > Result Then Result = Values.Element(Row, 1)
+        Next
+        Return Result
+    End Function
+
 End Module

@@ -4,29 +4,6 @@ Imports Complex_Number_Class
 Partial Public Module PostProcessorModule
 
     Partial Public Class Post_MatLab_Improved
-
-        Private myPullDownSelection3 As Integer
-
-        Private myTextBoxContents As String
-
-        Private FileExtensions() As String
-
-        Private myMatLabFileName As String
-        Private myMatLabPath As String
-        Private myMatLabPathInput As String
-        Private myMatLabPathOutput As String
-
-        Private myFirst As Boolean
-        Private myMatLab As MLApp.MLApp
-        Private myFirst2 As Boolean
-
-        Private myADSFileNames() As String
-
-        Private NFiles As Integer
-
-        Private myMatLabReadSub As String
-        Private myMatLabWriteSub As String
-
         ''' <summary>
         ''' Called once per evaluation. Element 0 of MechValues supplies the program bytes, and
         ''' elements from index 1 on are the measured inputs. The return value is one matrix per
@@ -341,7 +318,7 @@ Partial Public Module PostProcessorModule
     End Class
 
 
-    Partial Public Class Post_MatLab_Improved1
+    Partial Public Class Post_MatLab_Improved
 
         'Private Members
 
