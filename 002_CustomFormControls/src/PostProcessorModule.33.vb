@@ -6,6 +6,7 @@ Partial Public Module PostProcessorModule
 #Region "Agilent Post Processor Module"
     Partial Public Class Post_AgilentVSA_EVM
         Implements ICloneable
+        <NonSerialized()> Private vsaApp As Agilent.SA.Vsa.Application
         Public ReadOnly Property setConditionNameList() As String()
             Get
                 Return Nothing
