@@ -459,11 +459,11 @@ Partial Public Module PostProcessorModule
 #End Region
 
     <Serializable()> _
-    Partial Public Class Post_Dummy
+    Partial Public Class Post_TektronixFit
         Implements ICloneable
         ''' <summary>
-        ''' Placeholder post processor so a category with no real post processors still has an
-        ''' entry. Its members return fixed values.
+        ''' Normalizes the magnitude and removes a fitted linear phase from a response function
+        ''' (getRealMatrix in PostProcessorModule.4.vb).
         ''' </summary>
         Private myPullDownSelection1 As Integer = -1
         Private myPullDownSelection2 As Integer = -1
@@ -571,9 +571,9 @@ Partial Public Module PostProcessorModule
         End Property
         Public ReadOnly Property getDescription() As String()
             Get
-                getDescription = {"No post processors are available in this catagory.", _
+                getDescription = {"This post processor fits a line to the phase of a response function over the fit bandwidth about the center frequency, removes it, and normalizes the magnitude as the pull-down list selects.", _
                                   Nothing, _
-                                 "This is a dummy post processor to prevent errors only.", _
+                                 "The result is a .complex response function at the frequencies of the input.", _
                                   Nothing, _
                                   ""}
             End Get
@@ -585,7 +585,7 @@ Partial Public Module PostProcessorModule
         End Property
         Public ReadOnly Property getTitle() As String
             Get
-                getTitle = "Dummy post processor"
+                getTitle = "Normalize magnitude and phase using Tektronix algorithm"
             End Get
         End Property
         Public ReadOnly Property setConditionLocations As Integer()

@@ -467,59 +467,7 @@ Partial Public Module PostProcessorModule
 
 #End Region
 #Region "Tekronix_fit"
-
-    <Serializable()>
-    Partial Public Class Post_TektronixFit
-        Implements ICloneable
-
-        ''' <summary>
-        ''' Clone uses the same serialize/deserialize deep copy. MechanismList, RealMatrix and
-        ''' whatever is held in myModel must be serializable, or Serialize throws.
-        ''' </summary>
-        Public Function Clone() As Object Implements ICloneable.Clone
-            Dim stream As New MemoryStream()
-            Dim formatter As New BinaryFormatter()
-            formatter.Serialize(stream, Me)
-            stream.Seek(0, SeekOrigin.Begin)
-            Return formatter.Deserialize(stream)
-        End Function
-
-#Region "Set Properties"
-
-        Public ReadOnly Property getAllMultipleMeasurementsAtOnce As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-
-        Public ReadOnly Property getMultipleMeasurements As String
-            Get
-                Return ""
-            End Get
-        End Property
-
-        Private myPullDownSelection1 As Integer = -1
-        Private myPullDownSelection2 As Integer = -1
-        Private myPullDownSelection3 As Integer = -1
-        Private myTextBoxContents As String = ""
-        Private myDistributionLimits() As Double
-        Private myAllowForceNewValues() As Boolean
-        Private myForceNewValues() As Boolean
-        Private myNewValues() As Double
-        Private myModel As Object
-        Private myFirstTime As Boolean = True
-        Private myMechanismListModel As MechanismList
-        Private myForcedValuesCount As Integer = 0
-        Private myX() As Double
-        Private myXDistLimit() As Double
-        Private myScales() As Double
-        Private myRealMatrix0 As RealMatrix
-        Private mMax As Integer
-        Private mMin As Integer
-
-#End Region
-
-    End Class
+    ' Post_TektronixFit is PostProcessorModule.3.vb (metadata, Clone) and .4.vb (getRealMatrix).
 
 #End Region
 

@@ -8,7 +8,7 @@ Imports Agilent.SA.Vsa.BasicMeas
 
 Partial Public Module PostProcessorModule
 
-   Partial Public Class Post_Dummy
+   Partial Public Class Post_TektronixFit
       ''' <summary>
       ''' Expects MechValues(2) to give a response function with frequency in column 1 and real and
       ''' imaginary parts in columns 2 and 3. MechValues(0) is the window centre and MechValues(1)
