@@ -3,6 +3,11 @@ Imports System.Collections.ObjectModel
 Partial Public Module PostProcessorModule
 
     Partial Public Class Post_MatLab
+        Implements ICloneable
+        ' A shallow copy: the copies share the host session (MATLAB) and the file names found on the first run.
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
         ' Post processor user does not need to modify the Dictionary starting the class
         'Dictionary's used to keep track of the mechanisms after having been send to excitation and measurement output modules
         'These have to be outside the class and not in the class to survive through the FOR loop
@@ -23,7 +28,7 @@ Partial Public Module PostProcessorModule
         ''' While this is True, the next getRealMatrix call writes the programs and input lists and
         ''' runs the initialization script, then clears it.
         ''' </summary>
-        Private myFirst As Boolean
+        Private myFirst As Boolean = True
         ''' <summary>
         ''' The automation session is created once and kept in this field. Every call sends its
         ''' Execute commands to the same MATLAB session that ran the initialization script.
@@ -33,13 +38,31 @@ Partial Public Module PostProcessorModule
         ''' While this is True, the next getRealMatrix call scans for MATLAB output files and caches
         ''' them, then clears it.
         ''' </summary>
-        Dim myFirst2 As Boolean
+        Dim myFirst2 As Boolean = True
         Dim myADSFileNames As String()
         ''' <summary>
         ''' This counts the recognized result files and is also the next free slot in
         ''' myADSFileNames. It sets how many results getRealMatrix returns.
         ''' </summary>
         Dim NFiles As Integer
+
+        ReadOnly Property getAllMultipleMeasurementsAtOnce() As Boolean
+            Get
+                ' Each call hands MATLAB one item of the multiple-input list (MatLabMatrix0).
+                Return False
+            End Get
+        End Property
+        ReadOnly Property getMultipleMeasurements() As String
+            Get
+                Return "Multiple-input file list"
+            End Get
+        End Property
+        ReadOnly Property getTextBoxDescription() As String
+            Get
+                ' The programs come in through the first two inputs; the text box is not read.
+                Return ""
+            End Get
+        End Property
 
         WriteOnly Property setTextBoxContents() As String
             Set(ByVal Value As String)

@@ -5,6 +5,11 @@ Imports System.IO
 
 Partial Public Module PostProcessorModule
     Partial Public Class Post_Run_ADS_Improved
+        Implements ICloneable
+        ' A shallow copy: the copies share the host session (MATLAB) and the file names found on the first run.
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
 
         Public Function getRealMatrix(ByVal MechValues() As Object, ByVal MechanismList1 As Complex_Number_Class.MechanismList, ByVal MultipleModelInput() As Object) As Object()
             Dim myRealMatrixList() As Object,

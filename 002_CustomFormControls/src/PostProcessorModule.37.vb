@@ -6,6 +6,11 @@ Partial Public Module PostProcessorModule
 
 
     Partial Public Class Post_Run_ICCAP
+        Implements ICloneable
+        ' A shallow copy: the copies share the host session (MATLAB) and the file names found on the first run.
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
 
         'ADS file names
         Public ReadOnly Property GetOutputNames As String()

@@ -133,6 +133,11 @@ Partial Module PostProcessorModule
     End Class
 
     Public Class Post_PowerEff
+        Implements ICloneable
+        ' A shallow copy: the copies share the host session (MATLAB) and the file names found on the first run.
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
 
         ''' <summary>
         ''' -1 marks that no pull-down selection has been received. All three pull-down lists here

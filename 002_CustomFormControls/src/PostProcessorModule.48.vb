@@ -318,6 +318,11 @@ Partial Public Module PostProcessorModule
     ''' the offset-corrected voltage.
     ''' </summary>
     Public Class Post_DCPoseePowerFromThermopile
+        Implements ICloneable
+        ' A shallow copy: the copies share the host session (MATLAB) and the file names found on the first run.
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
         Private myPullDownSelection1 As Integer = -1
         Private myPullDownSelection2 As Integer = -1
         Private myPullDownSelection3 As Integer = -1
@@ -517,6 +522,11 @@ Partial Public Module PostProcessorModule
     ''' or a built-in simplified formula, chosen by the third pull down.
     ''' </summary>
     Public Class Post_PowerEff_ValteRel
+        Implements ICloneable
+        ' A shallow copy: the copies share the host session (MATLAB) and the file names found on the first run.
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
 
         Private myPullDownSelection1 As Integer = -1
         Private myPullDownSelection2 As Integer = -1

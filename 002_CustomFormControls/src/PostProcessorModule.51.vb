@@ -9,6 +9,11 @@ Partial Public Module PostProcessorModule
     ''' picks MATLAB (0 or 1) or the built-in formula (2).
     ''' </summary>
     Public Class Post_PowerNType
+        Implements ICloneable
+        ' A shallow copy: the copies share the host session (MATLAB) and the file names found on the first run.
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
         Private myPullDownSelection1 As Integer = -1
         Private myPullDownSelection2 As Integer = -1
         Private myPullDownSelection3 As Integer = -1
@@ -275,6 +280,11 @@ Partial Public Module PostProcessorModule
 
 '------------------------------------------------------------------------------------------
     Public Class Post_PowerEffRWG
+        Implements ICloneable
+        ' A shallow copy: the copies share the host session (MATLAB) and the file names found on the first run.
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
         ''' <summary>
         ''' RWG correction from bias and pile voltages, short and power-meter reflection, incident
         ''' power and k. Selection 3 picks MATLAB (0 or 1), k derived from R bias (2), or k as

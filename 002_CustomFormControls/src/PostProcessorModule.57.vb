@@ -593,6 +593,51 @@ Partial Public Module PostProcessorModule
             Return bf.Deserialize(ms)
         End Function
 
+        ''' <summary>
+        ''' The inverse of Post_wnp_to_vi. The voltage and current waveforms become one-sided voltage waves at the
+        ''' output frequencies (VoltageTimesToVoltageWaves), split into the waves of the 50 ohm reference,
+        ''' a = (V + 50 I)/2 and b = (V - 50 I)/2, written as a .w1p, with the power carried across the reference
+        ''' plane in mW, 10·(|a|² − |b|²) (doubled at DC), as Post_wnp_to_vi computes it. A .waveform in the first
+        ''' box is the voltage into a 50 ohm load, I = V/50, and the second box is not read.
+        ''' </summary>
+        Function getRealMatrix(ByVal MechValues() As Object, _
+                ByVal MechanismList1 As MechanismList, ByVal MultipleModelInput() As Object) As Object()
+
+            Dim Frequency As New RealMatrix(MechanismList1.FrequencyList.NRows, 1)
+            Frequency.Fill(MechanismList1.FrequencyList)
+            Dim Waves As New RealMatrix(Frequency.NRows, 5, ".w1p")
+            Dim powerV As New RealMatrix(Frequency.NRows, 3, ".power")
+            Dim myOutput() As Object = {Waves, powerV}
+
+            Dim VoltageFile As RealMatrix = MechValues(0).getSParams(MechanismList1)
+            Dim Voltage As New ComplexMatrix(Frequency.NRows, 1)
+            VoltageTimesToVoltageWaves(VoltageFile.Vector(1), VoltageFile.Vector(2), Frequency, Voltage)
+            Dim Current As New ComplexMatrix(Frequency.NRows, 1)
+            If VoltageFile.DataType.Replace("_binary", "").ToLower = ".waveform" Then
+                Current = 0.02 * Voltage
+            Else
+                Dim CurrentFile As RealMatrix = MechValues(1).getSParams(MechanismList1)
+                VoltageTimesToVoltageWaves(CurrentFile.Vector(1), CurrentFile.Vector(2), Frequency, Current)
+                ' The second choice ("out of DUT") flips the sign of the current.
+                If Me.myPullDownSelection1 > 0 Then Current = -Current
+            End If
+
+            Dim a As ComplexMatrix = 0.5 * (Voltage + 50.0 * Current)
+            Dim b As ComplexMatrix = 0.5 * (Voltage - 50.0 * Current)
+            Waves.Vector(1) = Frequency
+            powerV.Vector(1) = Frequency
+            For i As Integer = 1 To Frequency.NRows
+                Waves.Element(i, 2) = a.Re(i, 1)
+                Waves.Element(i, 3) = a.Im(i, 1)
+                Waves.Element(i, 4) = b.Re(i, 1)
+                Waves.Element(i, 5) = b.Im(i, 1)
+                powerV.Element(i, 2) = 10.0 * (modComplexFunctions.Abs(a.Element(i, 1)) ^ 2 - modComplexFunctions.Abs(b.Element(i, 1)) ^ 2)
+                If Frequency.Element(i, 1) = 0.0 Then powerV.Element(i, 2) = 2.0 * powerV.Element(i, 2)
+            Next
+
+            Return myOutput
+        End Function
+
         Public Sub New()
 
         End Sub

@@ -11,6 +11,11 @@ Imports System
 Partial Public Module PostProcessorModule
 
     Partial Public Class Post_PairGainMatLab
+        Implements ICloneable
+        ' A shallow copy: the copies share the host session (MATLAB) and the file names found on the first run.
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
         Private myMatLab As MLApp.MLApp
 
 
@@ -172,6 +177,11 @@ Partial Public Module PostProcessorModule
 
     End Class       ' class Post_PairGainMatLab
     Public Class Post_MUT_Taltaren
+        Implements ICloneable
+        ' A shallow copy: the copies share the host session (MATLAB) and the file names found on the first run.
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
         ' Add Property that returns an empty string.
         Public ReadOnly Property getMultipleMeasurements() As String
             Get
@@ -420,6 +430,11 @@ Partial Public Module PostProcessorModule
     End Class       ' class Post_MUT_Taltaren
 
     Public Class Post_MUT_Song
+        Implements ICloneable
+        ' A shallow copy: the copies share the host session (MATLAB) and the file names found on the first run.
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
         ' Add Property that returns an empty string.
         Public ReadOnly Property getMultipleMeasurements() As String
             Get
