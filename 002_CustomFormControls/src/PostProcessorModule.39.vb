@@ -202,7 +202,7 @@ Partial Public Module PostProcessorModule
         ''' </summary>
         Private myFirstTime As Boolean = True
         Private myFirstRealMatrixNominal1 As Complex_Number_Class.RealMatrix
-        Private myExtension As String = Nothing
+        Private myExtension As String = ""
 
         ReadOnly Property getAllMultipleMeasurementsAtOnce() As Boolean
             Get

@@ -64,28 +64,30 @@ Partial Public Module PostProcessorModule
 
             End Select
 
-            ' MechValues positions are fixed: 0 is nominal, 1 is measured power, 2 to 12 are
-            ' scalar terms, and 13 is the vector read for sigR.
+            ' MechValues positions are fixed by getNameList: 0 is nominal, 1 is measured power, 2 to 12
+            ' are scalar terms, and 13 is the vector read for sigR. Multiplied: 6 (oscillator mismatch)
+            ' and 7 (oscillator power); added: 8 and 10 times full scale (2), 9 times low-range full
+            ' scale (3); divided by 11, multiplied by 12; 5 (compression) only warns.
             Dim maxDisplayPowerPN1 As Double = MechValues(2).MechanismValue(MechanismList1)
-            Dim attenuatorPN As Double = MechValues(3).MechanismValue(MechanismList1)
-            Dim conversionLossPN As Double = MechValues(4).MechanismValue(MechanismList1)
-            Dim adjustmentFactorPN As Double = MechValues(5).MechanismValue(MechanismList1)
+            Dim attenuatorPN As Double = MechValues(11).MechanismValue(MechanismList1)
+            Dim conversionLossPN As Double = MechValues(5).MechanismValue(MechanismList1)
+            Dim adjustmentFactorPN As Double = MechValues(12).MechanismValue(MechanismList1)
             Dim maxDisplayPowerPN As Double = MechValues(6).MechanismValue(MechanismList1)
             Dim uncertaintyDueToNonlinearityPN As Double = MechValues(7).MechanismValue(MechanismList1)
             Dim uncertaintyDuetoDriftPN As Double = MechValues(8).MechanismValue(MechanismList1)
-            Dim uncertaintyDuetoMatchMeterPN As Double = MechValues(9).MechanismValue(MechanismList1)
-            Dim resolutionPN As Double = MechValues(10).MechanismValue(MechanismList1)
-            Dim hardRectificationPN As Double = MechValues(11).MechanismValue(MechanismList1)
-            Dim hardRectificationMaxPN As Double = MechValues(12).MechanismValue(MechanismList1)
+            Dim uncertaintyDuetoMatchMeterPN As Double = MechValues(6).MechanismValue(MechanismList1)
+            Dim resolutionPN As Double = MechValues(9).MechanismValue(MechanismList1)
+            Dim hardRectificationPN As Double = MechValues(8).MechanismValue(MechanismList1)
+            Dim hardRectificationMaxPN As Double = MechValues(10).MechanismValue(MechanismList1)
 
             ' Mech(13,14) = linearity models for powermeter
 
             Dim powerVector As Complex_Number_Class.RealMatrix = MechValues(13).getSParams(MechanismList1)
 
-            ' Index 2 scales hard rectification, while index 6 scales the resolution and match
-            ' offsets.
+            ' Index 2 (full scale) scales the instrumentation and zero carry-over offsets, index 3
+            ' (low-range full scale) the zero-set offset.
             Dim maxDisplayPower As Double = maxDisplayPowerPN1
-            Dim maxDisplayPowerLinear As Double = MechValues(6).MechanismValue(MechanismList1)
+            Dim maxDisplayPowerLinear As Double = MechValues(3).MechanismValue(MechanismList1)
 
             ' Rows follow the nominal vector. errorPowerVector and the vector from MechValues(13)
             ' are read at the same row, so they need at least as many rows.
@@ -100,7 +102,7 @@ Partial Public Module PostProcessorModule
 
                 ' This only sets a warning, rewritten on each row, and leaves FatalError unset.
                 ' The loop goes on, and the hard-rectification offset below is still added.
-                If hardRectificationPN <> 0 Then
+                If conversionLossPN <> 0 Then
 
                     MechanismList1.ErrorReport = "Warning: Linearity models not yet implemented. No uncertainty due to linearity added."
 
@@ -118,7 +120,7 @@ Partial Public Module PostProcessorModule
 
                 newPower += resolutionPN * maxDisplayPowerLinear
 
-                newPower += uncertaintyDuetoMatchMeterPN * maxDisplayPowerLinear
+                newPower += hardRectificationMaxPN * maxDisplayPower
 
                 ' A zero attenuatorPN gives an infinite or NaN result at every frequency.
                 newPower /= attenuatorPN
@@ -491,7 +493,7 @@ Partial Public Module PostProcessorModule
 
         Private myFirstTime As Boolean = True
         Private myFirstRealMatrixNominal1 As Complex_Number_Class.RealMatrix
-        Private myExtension As String = Nothing
+        Private myExtension As String = ""
 
         Public Function Clone() Implements System.ICloneable.Clone
 
@@ -614,7 +616,7 @@ Partial Public Module PostProcessorModule
         Public ReadOnly Property getResultExtension() As String
 
             Get
-                ' Returns Nothing while myExtension is unassigned.
+                ' Returns "" until the first run sets myExtension.
                 Return myExtension
             End Get
 
