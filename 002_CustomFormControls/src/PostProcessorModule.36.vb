@@ -114,7 +114,7 @@ Partial Public Module PostProcessorModule
                 Dim Mat1_s1p(0 To Count_s1p - 1) As Complex_Number_Class.RealMatrix
                 For i = 0 To Count_s1p - 1
                     Dim Mat1 As Complex_Number_Class.RealMatrix = MultipleModelInput(Inputs_s1p(i)).getSParams(MechanismList1)
-                    Mat1_s1p(i).Fill(Mat1)
+                    Mat1_s1p(i) = Mat1
                 Next
                 CreateCITI(Mat1_s1p, myFrequencyList, ".s1p", myADSPath, Count_s1p, Count_s2p, Count_s4p, Count_w1p, Count_w2p)
             End If
@@ -125,7 +125,7 @@ Partial Public Module PostProcessorModule
                     Dim Mat1 As Complex_Number_Class.RealMatrix = MultipleModelInput(Inputs_s2p(i)).getSParams(MechanismList1)
                     ' AddDC is applied to .s2p, .w1p and .w2p inputs only.
                     AddDC(Mat1, MultipleModelInput(Inputs_s2p(i)), MechanismList1)
-                    Mat1_s2p(i).Fill(Mat1)
+                    Mat1_s2p(i) = Mat1
                 Next
                 CreateCITI(Mat1_s2p, myFrequencyList, ".s2p", myADSPath, Count_s1p, Count_s2p, Count_s4p, Count_w1p, Count_w2p)
             End If
@@ -134,7 +134,7 @@ Partial Public Module PostProcessorModule
                 Dim Mat1_s4p(0 To Count_s4p - 1) As Complex_Number_Class.RealMatrix
                 For i = 0 To Count_s4p - 1
                     Dim Mat1 As Complex_Number_Class.RealMatrix = MultipleModelInput(Inputs_s4p(i)).getSParams(MechanismList1)
-                    Mat1_s4p(i).Fill(Mat1)
+                    Mat1_s4p(i) = Mat1
                 Next
                 CreateCITI(Mat1_s4p, myFrequencyList, ".s4p", myADSPath, Count_s1p, Count_s2p, Count_s4p, Count_w1p, Count_w2p)
             End If
@@ -143,7 +143,7 @@ Partial Public Module PostProcessorModule
                 Dim Mat1_complex(0 To Count_complex - 1) As Complex_Number_Class.RealMatrix
                 For i = 0 To Count_complex - 1
                     Dim Mat1 As Complex_Number_Class.RealMatrix = MultipleModelInput(Inputs_complex(i)).getSParams(MechanismList1)
-                    Mat1_complex(i).Fill(Mat1)
+                    Mat1_complex(i) = Mat1
                 Next
                 CreateCITIforComplex(Mat1_complex, myFrequencyList, ".complex", myADSPath, Count_complex)
             End If
@@ -153,7 +153,7 @@ Partial Public Module PostProcessorModule
                 For i = 0 To Count_w1p - 1
                     Dim Mat1 As Complex_Number_Class.RealMatrix = MultipleModelInput(Inputs_w1p(i)).getSParams(MechanismList1)
                     AddDC(Mat1, MultipleModelInput(Inputs_w1p(i)), MechanismList1)
-                    Mat1_w1p(i).Fill(Mat1)
+                    Mat1_w1p(i) = Mat1
                 Next
                 CreateCITI(Mat1_w1p, myFrequencyList, ".w1p", myADSPath, Count_s1p, Count_s2p, Count_s4p, Count_w1p, Count_w2p)
             End If
@@ -163,7 +163,7 @@ Partial Public Module PostProcessorModule
                 For i = 0 To Count_w2p - 1
                     Dim Mat1 As Complex_Number_Class.RealMatrix = MultipleModelInput(Inputs_w2p(i)).getSParams(MechanismList1)
                     AddDC(Mat1, MultipleModelInput(Inputs_w2p(i)), MechanismList1)
-                    Mat1_w2p(i).Fill(Mat1)
+                    Mat1_w2p(i) = Mat1
                 Next
                 CreateCITI(Mat1_w2p, myFrequencyList, ".w2p", myADSPath, Count_s1p, Count_s2p, Count_s4p, Count_w1p, Count_w2p)
             End If
@@ -172,7 +172,7 @@ Partial Public Module PostProcessorModule
                 Dim Mat1_variables(0 To Count_variables - 1) As Complex_Number_Class.RealMatrix
                 For i = 0 To Count_variables - 1
                     Dim Mat1 As Complex_Number_Class.RealMatrix = MultipleModelInput(Inputs_variables(i)).getSParams(MechanismList1)
-                    Mat1_variables(i).Fill(Mat1)
+                    Mat1_variables(i) = Mat1
                 Next
                 ' The row count of the first variable list is the one passed on for every list.
                 Dim Mat1_variables_NRows As Integer = Mat1_variables(0).NRows

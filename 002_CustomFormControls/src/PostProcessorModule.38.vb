@@ -313,7 +313,7 @@ Partial Public Module PostProcessorModule
                     ReDim Objectmatrix(0 To Count_s1p - 1)
                     For i As Integer = 0 To Count_s1p - 1
                         NewRealMatrix6 = MultipleModelInput(Inputs_s1p(i)).getSParams(MechanismList1)
-                        Objectmatrix(i).Fill(NewRealMatrix6)
+                        Objectmatrix(i) = NewRealMatrix6
                     Next
                     ' Every CreateCITI call receives all group counts and the ICCAP variables in
                     ' NewRealMatrix1, whichever group it writes.
@@ -333,7 +333,7 @@ Partial Public Module PostProcessorModule
                         ' AddDC is applied only to the .s2p, .w1p and .w2p groups, not to .s1p or
                         ' .s4p.
                         AddDC(NewRealMatrix6, MultipleModelInput(Inputs_s2p(i)), MechanismList1)
-                        Objectmatrix(i).Fill(NewRealMatrix6)
+                        Objectmatrix(i) = NewRealMatrix6
                     Next
                     CreateCITI(Objectmatrix, NewRealMatrix1, ".s2p", myADSPath, Count_s1p, Count_s2p, Count_s4p, Count_w1p, Count_w2p)
                 End If
@@ -344,7 +344,7 @@ Partial Public Module PostProcessorModule
                     ReDim Objectmatrix(0 To Count_s4p - 1)
                     For i As Integer = 0 To Count_s4p - 1
                         NewRealMatrix6 = MultipleModelInput(Inputs_s4p(i)).getSParams(MechanismList1)
-                        Objectmatrix(i).Fill(NewRealMatrix6)
+                        Objectmatrix(i) = NewRealMatrix6
                     Next
                     CreateCITI(Objectmatrix, NewRealMatrix1, ".s4p", myADSPath, Count_s1p, Count_s2p, Count_s4p, Count_w1p, Count_w2p)
 
@@ -356,7 +356,7 @@ Partial Public Module PostProcessorModule
                     ReDim Objectmatrix(0 To Count_complex - 1)
                     For i As Integer = 0 To Count_complex - 1
                         NewRealMatrix6 = MultipleModelInput(Inputs_complex(i)).getSParams(MechanismList1)
-                        Objectmatrix(i).Fill(NewRealMatrix6)
+                        Objectmatrix(i) = NewRealMatrix6
                     Next
                     CreateCITIforComplex(Objectmatrix, NewRealMatrix1, ".complex", myADSPath, Count_complex)
                 End If
@@ -370,7 +370,7 @@ Partial Public Module PostProcessorModule
                         'The AddDC subroutine adds a grouund node for each 1-port s-parameter file when we are dealing
                         'with differential amplifier circuits.
                         AddDC(NewRealMatrix6, MultipleModelInput(Inputs_w1p(i)), MechanismList1)
-                        Objectmatrix(i).Fill(NewRealMatrix6)
+                        Objectmatrix(i) = NewRealMatrix6
                     Next
                     CreateCITI(Objectmatrix, NewRealMatrix1, ".w1p", myADSPath, Count_s1p, Count_s2p, Count_s4p, Count_w1p, Count_w2p)
                 End If
@@ -384,7 +384,7 @@ Partial Public Module PostProcessorModule
                         'The AddDC subroutine adds a grouund node for each 1-port s-parameter file when we are dealing
                         'with differential amplifier circuits.
                         AddDC(NewRealMatrix6, MultipleModelInput(Inputs_w2p(i)), MechanismList1)
-                        Objectmatrix(i).Fill(NewRealMatrix6)
+                        Objectmatrix(i) = NewRealMatrix6
                     Next
                     CreateCITI(Objectmatrix, NewRealMatrix1, ".w2p", myADSPath, Count_s1p, Count_s2p, Count_s4p, Count_w1p, Count_w2p)
                 End If
@@ -396,7 +396,7 @@ Partial Public Module PostProcessorModule
                     ReDim Objectmatrix(0 To Count_variables - 1)
                     For i As Integer = 0 To Count_variables - 1
                         NewRealMatrix6 = MultipleModelInput(Inputs_variables(i)).getSParams(MechanismList1)
-                        Objectmatrix(i).Fill(NewRealMatrix6)
+                        Objectmatrix(i) = NewRealMatrix6
                     Next
 
                     ' The row count of the first list is passed to CreateCITIfromVAR for all
