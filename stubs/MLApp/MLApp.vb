@@ -7,7 +7,14 @@ Public Class MLApp
     Private myOutput As New StringBuilder
     Private Const Done As String = "<<MLApp.Execute done>>"
 
+    ' Copies of a post-processor share one session, as clients of the automation server do: one command at a time.
     Public Function Execute(ByVal Name As String) As String
+        SyncLock Me
+            Return Run(Name)
+        End SyncLock
+    End Function
+
+    Private Function Run(ByVal Name As String) As String
         If myOctave Is Nothing OrElse myOctave.HasExited Then Start()
         Dim Command As String = Name
         ' MATLAB on Windows takes either slash in a path; Octave here takes only "/".
@@ -37,6 +44,12 @@ Public Class MLApp
     End Function
 
     Public Sub Quit()
+        SyncLock Me
+            Close()
+        End SyncLock
+    End Sub
+
+    Private Sub Close()
         If myOctave Is Nothing Then Exit Sub
         Try
             If Not myOctave.HasExited Then
