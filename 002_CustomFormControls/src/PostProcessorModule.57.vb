@@ -633,6 +633,8 @@ Partial Public Module PostProcessorModule
                 Waves.Element(i, 5) = b.Im(i, 1)
                 powerV.Element(i, 2) = 10.0 * (modComplexFunctions.Abs(a.Element(i, 1)) ^ 2 - modComplexFunctions.Abs(b.Element(i, 1)) ^ 2)
                 If Frequency.Element(i, 1) = 0.0 Then powerV.Element(i, 2) = 2.0 * powerV.Element(i, 2)
+                ' As in Post_wnp_to_vi, the power takes the direction the current is defined in.
+                If Me.myPullDownSelection1 > 0 Then powerV.Element(i, 2) = -powerV.Element(i, 2)
             Next
 
             Return myOutput

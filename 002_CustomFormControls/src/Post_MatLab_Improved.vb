@@ -4,6 +4,11 @@ Imports Complex_Number_Class
 Partial Public Module PostProcessorModule
 
     Partial Public Class Post_MatLab_Improved
+        Implements ICloneable
+        ' A shallow copy: the copies share the MATLAB session and the file names found on the first run.
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
         ''' <summary>
         ''' Called once per evaluation. Element 0 of MechValues supplies the program bytes, and
         ''' elements from index 1 on are the measured inputs. The return value is one matrix per
