@@ -8,7 +8,7 @@ Partial Public Module PostProcessorModule
         Implements ICloneable
 
         ''' <summary>
-        ''' This returns {scaled TDR, variables}. MechValues(0) supplies the data, and 1, 2, 3 and 5
+        ''' This returns {scaled TDR, variables}. MechValues(0) supplies the data, and 1 to 5
         ''' supply the levels and scale read below.
         ''' </summary>
         Public Function getRealMatrix(ByVal MechValues() As Object, ByVal MechanismList1 As Complex_Number_Class.MechanismList, _
@@ -154,8 +154,8 @@ Partial Public Module PostProcessorModule
 
             Next i
             Dim tt0 As Double
-            tt0 = MechValues(3).MechanismValue(MechanismList1)
-            ' MechValues(3) is read here as a fraction, and anything outside [0.5, 1) falls back
+            tt0 = MechValues(4).MechanismValue(MechanismList1)
+            ' MechValues(4) is read here as a fraction, and anything outside [0.5, 1) falls back
             ' to 0.9.
             If tt0 < 0.5 Or tt0 >= 1 Then
                 tt0 = 0.9

@@ -385,12 +385,12 @@ Partial Public Module PostProcessorModule
             ' Five columns: column 1 from the input, then R (ohms/m), L (H/m), G (S/m) and C
             ' (F/m).
             Dim RLGC As New RealMatrix(EpsilonEff.NRows, 5, ".complex")
-            RLGC.set_Vector(1, EpsilonEff.Vector(1))
+            RLGC.Vector(1) = EpsilonEff.Vector(1)
 
             ' Three columns: column 1 from the input, then relative phase constant and loss in
             ' dB/cm.
             Dim PropagationConst As New RealMatrix(EpsilonEff.NRows, 3, ".complex")
-            PropagationConst.set_Vector(1, EpsilonEff.Vector(1))
+            PropagationConst.Vector(1) = EpsilonEff.Vector(1)
             Output(0) = RLGC
             Output(1) = PropagationConst
 
@@ -648,9 +648,9 @@ Partial Public Module PostProcessorModule
             Dim Z0Gamma As RealMatrix = Z0GammaFromEpsEff(EpsilonEff, Capacitance)
 
             Dim Output As New RealMatrix(EpsilonEff.NRows, 3, ".complex")
-            Output.set_Vector(1, Z0Gamma.Vector(1))
-            Output.set_Vector(2, Z0Gamma.Vector(2))
-            Output.set_Vector(3, Z0Gamma.Vector(3))
+            Output.Vector(1) = Z0Gamma.Vector(1)
+            Output.Vector(2) = Z0Gamma.Vector(2)
+            Output.Vector(3) = Z0Gamma.Vector(3)
             Return ToArray(Output)
 
         End Function
@@ -850,5 +850,77 @@ Partial Public Module PostProcessorModule
         End Property
 
     
+
+        ''' <summary>
+        ''' Z0 = (R + j omega L) / gamma at each frequency, with the propagation constant gamma from the
+        ''' effective dielectric constant; R and L are read from column 2 of their inputs, row by row.
+        ''' </summary>
+        Public Function getRealMatrix(ByVal MechValues() As Object, ByVal MechanismList1 As MechanismList, ByVal MultipleModelInput() As Object) As Object()
+            Dim EpsilonEff As RealMatrix = MechValues(0).getSParams(MechanismList1)
+            Dim Resistance As RealMatrix = MechValues(1).getSParams(MechanismList1)
+            Dim Inductance As RealMatrix = MechValues(2).getSParams(MechanismList1)
+
+            If EpsilonEff.NCols <> 3 Then
+                MechanismList1.ErrorReport = "The effective dielectric contant file did not have three columns"
+                MechanismList1.FatalError = True
+                Return ToArray(EpsilonEff)
+            End If
+            If Resistance.NRows <> EpsilonEff.NRows Or Inductance.NRows <> EpsilonEff.NRows Then
+                MechanismList1.ErrorReport = "R and L must have the frequencies of the effective dielectric constant"
+                MechanismList1.FatalError = True
+                Return ToArray(EpsilonEff)
+            End If
+
+            Dim Output As New RealMatrix(EpsilonEff.NRows, 3, ".complex")
+            Output.Vector(1) = EpsilonEff.Vector(1)
+            For i As Integer = 1 To EpsilonEff.NRows
+                Dim Frequency As Double = EpsilonEff.Element(i, 1)
+                Dim gamma As Complex = GammaFromEpsEff(toComplex(EpsilonEff.Element(i, 2), EpsilonEff.Element(i, 3)), Frequency)
+                Dim Z0 As Complex = toComplex(Resistance.Element(i, 2), 2 * Math.PI * Frequency * 1.0E+9 * Inductance.Element(i, 2)) / gamma
+                Output.Element(i, 2) = Z0.Re
+                Output.Element(i, 3) = Z0.Im
+            Next
+            Return ToArray(Output)
+        End Function
+
     End Class
+
+    ''' <summary>
+    ''' Normalizes the phase of the waves of a .wnp matrix so that, in each drive state, the incident
+    ''' wave of the driven port has zero phase at the fundamental; every other row (harmonic) is turned
+    ''' by the same time shift, i.e. by that phase times its frequency over the fundamental frequency.
+    ''' The fundamental is the row whose frequency lies closest to NormFreq, or the first row when
+    ''' NormFreq is not a number.
+    ''' </summary>
+    Public Sub NormalizeFundamental(ByRef DataIn As RealMatrix, ByVal NormFreq As String)
+        Dim FundamentalSpotNumber As Integer = 1
+        If IsNumericInternational(NormFreq) Then
+            Dim Frequency As Double = ValInternational(NormFreq)
+            Dim Diff As Double = Double.MaxValue
+            For Index As Integer = 1 To DataIn.NRows
+                If Math.Abs(DataIn.Element(Index, 1) - Frequency) < Diff Then
+                    FundamentalSpotNumber = Index
+                    Diff = Math.Abs(DataIn.Element(Index, 1) - Frequency)
+                End If
+            Next
+        End If
+        Dim NPorts As Integer = DataIn.NPorts
+        For PList As Integer = 1 To NPorts
+            Dim StartPt As Integer = (PList - 1) * 4 * NPorts
+            ' The a wave of port PList in drive state PList.
+            Dim RefColumn As Integer = 2 + StartPt + 4 * (PList - 1)
+            If RefColumn + 1 > DataIn.NCols Then Exit Sub
+            Dim FactAbsSum As Double = Arg(toComplex(DataIn.Element(FundamentalSpotNumber, RefColumn), DataIn.Element(FundamentalSpotNumber, RefColumn + 1)))
+            For II As Integer = 1 To DataIn.NRows
+                Dim A As Double = FactAbsSum * DataIn.Element(II, 1) / DataIn.Element(FundamentalSpotNumber, 1)
+                Dim FactAbs As New Complex(Math.Cos(A), Math.Sin(A))
+                For PP As Integer = 2 + StartPt To StartPt + 4 * NPorts Step 2
+                    Dim Tmp As New Complex(DataIn.Element(II, PP), DataIn.Element(II, PP + 1))
+                    Tmp = Tmp / FactAbs
+                    DataIn.Element(II, PP) = Tmp.Re
+                    DataIn.Element(II, PP + 1) = Tmp.Im
+                Next
+            Next
+        Next
+    End Sub
 End Module
