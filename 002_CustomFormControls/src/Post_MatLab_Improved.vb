@@ -4,29 +4,11 @@ Imports Complex_Number_Class
 Partial Public Module PostProcessorModule
 
     Partial Public Class Post_MatLab_Improved
-
-        Private myPullDownSelection3 As Integer
-
-        Private myTextBoxContents As String
-
-        Private FileExtensions() As String
-
-        Private myMatLabFileName As String
-        Private myMatLabPath As String
-        Private myMatLabPathInput As String
-        Private myMatLabPathOutput As String
-
-        Private myFirst As Boolean
-        Private myMatLab As MLApp.MLApp
-        Private myFirst2 As Boolean
-
-        Private myADSFileNames() As String
-
-        Private NFiles As Integer
-
-        Private myMatLabReadSub As String
-        Private myMatLabWriteSub As String
-
+        Implements ICloneable
+        ' A shallow copy: the copies share the MATLAB session and the file names found on the first run.
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
         ''' <summary>
         ''' Called once per evaluation. Element 0 of MechValues supplies the program bytes, and
         ''' elements from index 1 on are the measured inputs. The return value is one matrix per
@@ -341,7 +323,7 @@ Partial Public Module PostProcessorModule
     End Class
 
 
-    Partial Public Class Post_MatLab_Improved1
+    Partial Public Class Post_MatLab_Improved
 
         'Private Members
 
