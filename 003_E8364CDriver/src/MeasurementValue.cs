@@ -107,7 +107,7 @@ namespace E8364C_Driver{
 
     public string ToStringFormatted(string NumericFormat, string UnitSymbol)
     {
-      return this.BaseUnit.ToStringFormatted(this._BaseValue, NumericFormat, UnitSymbol);
+      return this.BaseUnit.ToStringFormatted(this.GetAs(UnitSymbol), NumericFormat, UnitSymbol);
     }
 
     /// <summary>

@@ -136,8 +136,8 @@ namespace gpib_Driver
 
             Open();
             Error = Visa32.viPrintf(this.Session, Command);
-            Close();
             CheckForErrors();
+            Close();
         }
         /// <summary>
         /// Sends a hex command to the instrument
@@ -150,8 +150,8 @@ namespace gpib_Driver
             Error = Visa32.viWrite(Session, buffer, count, out returnCount);
             //send buffer
             Error = count - returnCount;
-            Close();
             CheckForErrors();
+            Close();
             
         }
         /// <summary>
@@ -165,8 +165,8 @@ namespace gpib_Driver
             StringBuilder result = new StringBuilder(1024);
             // %t reads up to the termination character into a 1024-character buffer.
             Error = Visa32.viScanf(Session, "%t", result);
-            Close();
             CheckForErrors();
+            Close();
 
             return result.ToString();
         }
@@ -209,7 +209,7 @@ namespace gpib_Driver
             StringBuilder result = new StringBuilder(stringSize);
             // The caller picks the buffer size, and that size is also passed to the read as its
             // limit.
-            Error = Visa32.viScanf(Session, "%t", ref stringSize, result);
+            Error = Visa32.viScanf(Session, "%#t", ref stringSize, result);
             CheckForErrors();
 
             Close();
@@ -257,8 +257,8 @@ namespace gpib_Driver
             if (Session != 0) Close();
             Open();
             Error = Visa32.viClear(Session);
-            Close();
             CheckForErrors();
+            Close();
         }
         /// <summary>
         /// Restores front and rear panel controls.
@@ -268,8 +268,8 @@ namespace gpib_Driver
             if (Session != 0) Close();
             Open();
             Error = Visa32.viGpibControlREN(Session, 6);
-            Close();
             CheckForErrors();
+            Close();
         }
         /// <summary>
         /// Reads the value of the status byte. Useful when the SRQ is high.
@@ -281,19 +281,19 @@ namespace gpib_Driver
             short result = 0;
             // The status byte arrives as a short and is widened to int on return.
             Error = Visa32.viReadSTB(Session, ref result);
-            Close();
             CheckForErrors();
+            Close();
             return result;
         }
         private void CheckForErrors()
         {
-            // The code treats this status as a session timeout and reports it as its own error
-            // kind, so callers can tell it apart from other failures.
-            if (Error == -1073807343)
+            // The VISA timeout status is reported as a session timeout, its own error kind, so
+            // callers can tell it apart from other failures.
+            if (Error == -1073807339)
                 throw new InstrumentException(InstrumentError.SessionTimedOut, GetErrorDescription());
-            // The code counts this status as success and clears Error before the negative check
-            // below.
-            if (Error == -1073807339) Error = 0;
+            // The code counts the resource-not-found status as success and clears Error before the
+            // negative check below.
+            if (Error == -1073807343) Error = 0;
             // VISA reports failures as negative status codes. Zero and positive completion or
             // warning codes pass without an exception.
             if (Error < 0)
