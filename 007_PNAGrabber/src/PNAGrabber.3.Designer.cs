@@ -816,8 +816,8 @@ namespace PNAGrabber
 
                             case 7:
                                 {
-                                    Textbox_Text = TextBox6.Text;
-                                    D2patOption = ComboBox6.SelectedText;
+                                    Textbox_Text = TextBox7.Text;
+                                    D2patOption = ComboBox7.SelectedText;
                                     ecs1_Text = ecs1_7.Text;
                                     ecs2_Text = ecs2_7.Text;
                                     break;
@@ -825,8 +825,8 @@ namespace PNAGrabber
 
                             case 8:
                                 {
-                                    Textbox_Text = TextBox7.Text;
-                                    D2patOption = ComboBox7.SelectedText;
+                                    Textbox_Text = TextBox8.Text;
+                                    D2patOption = ComboBox8.SelectedText;
                                     ecs1_Text = ecs1_8.Text;
                                     ecs2_Text = ecs2_8.Text;
                                     break;
@@ -834,8 +834,8 @@ namespace PNAGrabber
 
                             case 9:
                                 {
-                                    Textbox_Text = TextBox8.Text;
-                                    D2patOption = ComboBox8.SelectedText;
+                                    Textbox_Text = TextBox9.Text;
+                                    D2patOption = ComboBox9.SelectedText;
                                     ecs1_Text = ecs1_9.Text;
                                     ecs2_Text = ecs2_9.Text;
                                     break;
@@ -843,8 +843,8 @@ namespace PNAGrabber
 
                             case 10:
                                 {
-                                    Textbox_Text = TextBox9.Text;
-                                    D2patOption = ComboBox9.SelectedText;
+                                    Textbox_Text = TextBox10.Text;
+                                    D2patOption = ComboBox10.SelectedText;
                                     ecs1_Text = ecs1_10.Text;
                                     ecs2_Text = ecs2_10.Text;
                                     break;
@@ -866,8 +866,8 @@ namespace PNAGrabber
                             {
                                 case 1:
                                     {
-                                        Textbox_Text = TextBox10.Text;
-                                        D2patOption = ComboBox10.SelectedText;
+                                        Textbox_Text = TextBox11.Text;
+                                        D2patOption = ComboBox11.SelectedText;
                                         ecs1_Text = ecs1_11.Text;
                                         ecs2_Text = ecs2_11.Text;
                                         break;
@@ -875,8 +875,8 @@ namespace PNAGrabber
 
                                 case 2:
                                     {
-                                        Textbox_Text = TextBox11.Text;
-                                        D2patOption = ComboBox11.SelectedText;
+                                        Textbox_Text = TextBox12.Text;
+                                        D2patOption = ComboBox12.SelectedText;
                                         ecs1_Text = ecs1_12.Text;
                                         ecs2_Text = ecs2_12.Text;
                                         break;
@@ -884,8 +884,8 @@ namespace PNAGrabber
 
                                 case 3:
                                     {
-                                        Textbox_Text = TextBox12.Text;
-                                        D2patOption = ComboBox12.SelectedText;
+                                        Textbox_Text = TextBox13.Text;
+                                        D2patOption = ComboBox13.SelectedText;
                                         ecs1_Text = ecs1_13.Text;
                                         ecs2_Text = ecs2_13.Text;
                                         break;
@@ -893,8 +893,8 @@ namespace PNAGrabber
 
                                 case 4:
                                     {
-                                        Textbox_Text = TextBox13.Text;
-                                        D2patOption = ComboBox13.SelectedText;
+                                        Textbox_Text = TextBox14.Text;
+                                        D2patOption = ComboBox14.SelectedText;
                                         ecs1_Text = ecs1_14.Text;
                                         ecs2_Text = ecs2_14.Text;
                                         break;

@@ -4,20 +4,14 @@ namespace PNAGrabber
     using System.Windows.Forms;
     using Microsoft.VisualBasic;
     using System.IO.Ports;
-    using SubSynth;
     using Complex_Number_Class;
     using PNAUtility;
     using U2722Alib;
     using System.Threading;
 
-    [Microsoft.VisualBasic.CompilerServices.DesignerGenerated()]
     public partial class PNAGrabber : System.Windows.Forms.Form
     {
-        private object biasIO_Flag;
-        private U2722A myU2722A;
 
-        internal virtual System.Windows.Forms.NumericUpDown CH1_CurrentLimit { get; set; }
-        internal virtual System.Windows.Forms.NumericUpDown CH1_VoltageLimit { get; set; }
 
         private void RampBias(string Bias1, string Bias2, double deltaIbMax, ref double[] BiasStates)
         {

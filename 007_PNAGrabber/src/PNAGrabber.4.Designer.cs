@@ -202,22 +202,22 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 					My_PNA_Utility.ExecutePNACommand1("SOUR:POW:COUPle OFF");
 					
 					if (Microsoft.VisualBasic.Information.IsNumeric(PCal1)) {
-						if (Microsoft.VisualBasic.Conversion.Val(PCal1) < -25 && Interaction.MsgBox("Warning! Setting source power levels below -25 dBm places attenuation in the receiver path that may be unaccounted for by the calibration. Continue?", MsgBoxStyle.YesNo, "PNA Grabber") == MsgBoxResult.No) { return;
+						if (Microsoft.VisualBasic.Conversion.Val(PCal1) < -25 && Interaction.MsgBox("Warning! Setting source power levels below -25 dBm places attenuation in the receiver path that may be unaccounted for by the calibration. Continue?", MsgBoxStyle.YesNo, "PNA Grabber") == MsgBoxResult.No) { StartRTdisp(); Monitor.Exit(biasIO_Flag); return;
 }
 						My_PNA_Utility.ExecutePNACommand1("SOUR:POW1 " + PCal1);
 					}
 					if (Microsoft.VisualBasic.Information.IsNumeric(PCal2)) {
-						if (Microsoft.VisualBasic.Conversion.Val(PCal2) < -25 && Interaction.MsgBox("Warning! Setting source power levels below -25 dBm places attenuation in the receiver path that may be unaccounted for by the calibration. Continue?", MsgBoxStyle.YesNo, "PNA Grabber") == MsgBoxResult.No) { return;
+						if (Microsoft.VisualBasic.Conversion.Val(PCal2) < -25 && Interaction.MsgBox("Warning! Setting source power levels below -25 dBm places attenuation in the receiver path that may be unaccounted for by the calibration. Continue?", MsgBoxStyle.YesNo, "PNA Grabber") == MsgBoxResult.No) { StartRTdisp(); Monitor.Exit(biasIO_Flag); return;
 }
 						My_PNA_Utility.ExecutePNACommand1("SOUR:POW2 " + PCal2);
 					}
 					if (Microsoft.VisualBasic.Information.IsNumeric(PCal3)) {
-						if (Microsoft.VisualBasic.Conversion.Val(PCal3) < -25 && Interaction.MsgBox("Warning! Setting source power levels below -25 dBm places attenuation in the receiver path that may be unaccounted for by the calibration. Continue?", MsgBoxStyle.YesNo, "PNA Grabber") == MsgBoxResult.No) { return;
+						if (Microsoft.VisualBasic.Conversion.Val(PCal3) < -25 && Interaction.MsgBox("Warning! Setting source power levels below -25 dBm places attenuation in the receiver path that may be unaccounted for by the calibration. Continue?", MsgBoxStyle.YesNo, "PNA Grabber") == MsgBoxResult.No) { StartRTdisp(); Monitor.Exit(biasIO_Flag); return;
 }
 						My_PNA_Utility.ExecutePNACommand1("SOUR:POW3 " + PCal3);
 					}
 					if (Microsoft.VisualBasic.Information.IsNumeric(PCal4)) {
-						if (Microsoft.VisualBasic.Conversion.Val(PCal4) < -25 && Interaction.MsgBox("Warning! Setting source power levels below -25 dBm places attenuation in the receiver path that may be unaccounted for by the calibration. Continue?", MsgBoxStyle.YesNo, "PNA Grabber") == MsgBoxResult.No) { return;
+						if (Microsoft.VisualBasic.Conversion.Val(PCal4) < -25 && Interaction.MsgBox("Warning! Setting source power levels below -25 dBm places attenuation in the receiver path that may be unaccounted for by the calibration. Continue?", MsgBoxStyle.YesNo, "PNA Grabber") == MsgBoxResult.No) { StartRTdisp(); Monitor.Exit(biasIO_Flag); return;
 }
 						My_PNA_Utility.ExecutePNACommand1("SOUR:POW4 " + PCal4);
 					}
@@ -387,27 +387,27 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 								PowBiasedMatrix_Bin.set_Vector(1, PowBiasedMatrix.get_Vector(1));
 								PowerMatrix_Bin.set_Vector(1, PowBiasedMatrix.get_Vector(1));
 								for (int i = 1, loopTo = PowBiasedMatrix.NRows; i <= loopTo; i++) {
-									double PowerC = PowBiasedMatrix.get_Element(i, 6) * PowBiasedMatrix.get_Element(i, 6) + PowBiasedMatrix.get_Element(i, 7) * PowBiasedMatrix.get_Element(i, 7);
-									PowerMatrix_Bin.set_Element(i, 2, PowerC);
+									double PowerC = PowBiasedMatrix[i, 6] * PowBiasedMatrix[i, 6] + PowBiasedMatrix[i, 7] * PowBiasedMatrix[i, 7];
+									PowerMatrix_Bin[i, 2] = PowerC;
 									switch (WaveNormalization.SelectedIndex) {
 										case -1:
 										case 0:
-											PowBiasedMatrix_Bin.set_Element(i, 2, Math.Sqrt(0.1 * PowerC));
+											PowBiasedMatrix_Bin[i, 2] = Math.Sqrt(0.1 * PowerC);
 											break;
 										
 										case 1:
-											PowBiasedMatrix_Bin.set_Element(i, 2, Math.Sqrt(PowerC));
+											PowBiasedMatrix_Bin[i, 2] = Math.Sqrt(PowerC);
 											if (i == 1) {Interaction.MsgBox("Warning: You have not selected the standard .w1p normalization!", MsgBoxStyle.Information, "PNAGrabber:MeasureStandard");
 }
 											break;
 										
 										case 2:
-											PowBiasedMatrix_Bin.set_Element(i, 2, Math.Sqrt(PowerC / 1000));
+											PowBiasedMatrix_Bin[i, 2] = Math.Sqrt(PowerC / 1000);
 											if (i == 1) {Interaction.MsgBox("Warning: You have not selected the standard .w1p normalization!", MsgBoxStyle.Information, "PNAGrabber:MeasureStandard");
 }
 											break;
 									}
-									PowBiasedMatrix_Bin.set_Element(i, 3, 0);
+									PowBiasedMatrix_Bin[i, 3] = 0;
 								}
 			//Write the power data file because this could be valuable info for high power apps
 								string PowBiasedDataFile = Path.GetDirectoryName(FileName) + @"\" + Path.GetFileNameWithoutExtension(FileName) + "_PM" + Path.GetExtension(FileName);
@@ -442,11 +442,11 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 						//We allow this if only the standard ports and CG port are used
 						if (P1 != "1" | P2 != "2" | P3 != "3" | P4 != "4") {
 							Interaction.MsgBox("Cannot measure " + Ext + " file in LSNA mode with port mapping unless all receivers can be measured at once. Operation aborted.", MsgBoxStyle.Exclamation, "PNA Grabber");
-							return;
+							StartRTdisp(); Monitor.Exit(biasIO_Flag); return;
 						}
 						if (PCG != "2") {
 							Interaction.MsgBox("Cannot measure " + Ext + " file in LSNA mode unless comb generator is on port 2 unless all receivers can be measured at once. Operation aborted.", MsgBoxStyle.Exclamation, "PNA Grabber");
-							return;
+							StartRTdisp(); Monitor.Exit(biasIO_Flag); return;
 						}
 						
 						string PM1W1P = "";
@@ -508,10 +508,11 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 							W2PSol.set_Vector(3, Local1M.get_Vector(3));
 							W2PSol.set_Vector(4, Local1M.get_Vector(4));
 							W2PSol.set_Vector(5, Local1M.get_Vector(5));
-							W2PSol.set_Vector(14, Local1M.get_Vector(14));
-							W2PSol.set_Vector(15, Local1M.get_Vector(15));
-							W2PSol.set_Vector(16, Local1M.get_Vector(16));
-							W2PSol.set_Vector(17, Local1M.get_Vector(17));
+							W2PSol.set_Vector(6, Local1M.get_Vector(6));
+							W2PSol.set_Vector(7, Local1M.get_Vector(7));
+							W2PSol.set_Vector(8, Local1M.get_Vector(8));
+							W2PSol.set_Vector(9, Local1M.get_Vector(9));
+							for (int k = 1; k <= 8; k++) { W2PSol.set_Vector(9 + k, Local2M.get_Vector(k)); }
 							W2PSol.Write(LocalFileName);
 							Application.DoEvents();
 							global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local1, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);

@@ -37,12 +37,12 @@ namespace PNAGrabber
 
 			if (Complex_Number_Class.modComplexFunctions.IsNumericInternational(NormFreq)) {
 				double Frequency = Complex_Number_Class.modComplexFunctions.ValInternational(NormFreq);
-				double Diff = DataIn.get_Element(DataIn.NRows, 1);
+				double Diff = DataIn[DataIn.NRows, 1];
 				int loopTo = DataIn.NRows;
 				for (int Index = 1; Index <= loopTo; Index++) {
-					if (Math.Abs(DataIn.get_Element(Index, 1) - Frequency) < Diff) {
+					if (Math.Abs(DataIn[Index, 1] - Frequency) < Diff) {
 						FundamentalSpotNumber = Index;
-						Diff = Math.Abs(DataIn.get_Element(Index, 1) - Frequency);
+						Diff = Math.Abs(DataIn[Index, 1] - Frequency);
 					}
 				}
 
@@ -92,19 +92,19 @@ namespace PNAGrabber
 					return;
 				}
 
-				FactAbsSum = Complex_Number_Class.modComplexFunctions.Arg(Complex_Number_Class.modComplexFunctions.toComplex(DataIn.get_Element(FundamentalSpotNumber, RefColumn), DataIn.get_Element(FundamentalSpotNumber, RefColumn + 1)));
+				FactAbsSum = Complex_Number_Class.modComplexFunctions.Arg(Complex_Number_Class.modComplexFunctions.toComplex(DataIn[FundamentalSpotNumber, RefColumn], DataIn[FundamentalSpotNumber, RefColumn + 1]));
 
 				int loopTo2 = DataIn.NRows;
 				for (II = 1; II <= loopTo2; II++) {
-					double A = FactAbsSum * DataIn.get_Element(II, 1) / DataIn.get_Element(FundamentalSpotNumber, 1);
+					double A = FactAbsSum * DataIn[II, 1] / DataIn[FundamentalSpotNumber, 1];
 					FactAbs = new Complex_Number_Class.Complex(Math.Cos(A), Math.Sin(A));
 					int SP = 2 + StartPt;
 					int loopTo3 = 2 + StartPt + 4 * NPorts - 2;
 					for (int PP = SP; PP <= loopTo3; PP += 2) {
-						Complex_Number_Class.Complex Tmp = new Complex_Number_Class.Complex(DataIn.get_Element(II, PP), DataIn.get_Element(II, PP + 1));
+						Complex_Number_Class.Complex Tmp = new Complex_Number_Class.Complex(DataIn[II, PP], DataIn[II, PP + 1]);
 						Tmp = Tmp / FactAbs;
-						DataIn.set_Element(II, PP, Tmp.Re);
-						DataIn.set_Element(II, PP + 1, Tmp.Im);
+						DataIn[II, PP] = Tmp.Re;
+						DataIn[II, PP + 1] = Tmp.Im;
 					}  // PP = SP To 2 + StartPt + 4 * NPorts - 2 Step 2
 				}  // II = 1 To DataIn.NRows
 			}  // PList = 1 To NPorts
@@ -138,10 +138,10 @@ namespace PNAGrabber
 
 			string TmpDataFile = global::PNAGrabber.My.MyProject.Computer.FileSystem.GetTempFileName();
 			if ((PowerMeterName ?? "") != "") {
-				myPNA.MeasurePNADataSegment(TmpDataFile, NRows1, TheStrings1, ECals[1], pRedBall: false, useMeasCal: true, includePower: true);
+				myPNA.MeasurePNADataSegment(TmpDataFile, NRows1, TheStrings1, ECals[1], WaitAfterMeasurement: false, IncludeFrequencies: true, PowerMeterMeasurement: true);
 			}
 			else {
-				myPNA.MeasurePNADataSegment(TmpDataFile, NRows, TheStrings, ECals[1], pRedBall: false, useMeasCal: true, includePower: false);
+				myPNA.MeasurePNADataSegment(TmpDataFile, NRows, TheStrings, ECals[1], WaitAfterMeasurement: false, IncludeFrequencies: true, PowerMeterMeasurement: false);
 			}
 
 			Complex_Number_Class.RealMatrix TmpMatrix = new Complex_Number_Class.RealMatrix(1, 1);
@@ -177,21 +177,21 @@ namespace PNAGrabber
 				PMPower.set_Vector(1, TmpMatrix.get_Vector(1));
 				int loopTo = TmpMatrix.NRows;
 				for (int Index = 1; Index <= loopTo; Index++) {
-					double TmpPow = TmpMatrix.get_Element(Index, 12) * TmpMatrix.get_Element(Index, 12) + TmpMatrix.get_Element(Index, 13) * TmpMatrix.get_Element(Index, 13);
-					PMPower.set_Element(Index, 2, TmpPow);
+					double TmpPow = TmpMatrix[Index, 12] * TmpMatrix[Index, 12] + TmpMatrix[Index, 13] * TmpMatrix[Index, 13];
+					PMPower[Index, 2] = TmpPow;
 					switch (WaveNormalization.SelectedIndex) {
 						case 0:
 						case -1:
-							PHONEY.set_Element(Index, 2, Math.Sqrt(0.1 * TmpPow));
+							PHONEY[Index, 2] = Math.Sqrt(0.1 * TmpPow);
 							break;
 
 						case 1:
-							PHONEY.set_Element(Index, 2, Math.Sqrt(TmpPow));
+							PHONEY[Index, 2] = Math.Sqrt(TmpPow);
 							Microsoft.VisualBasic.Interaction.MsgBox("Warning: You have not selected the standard .w1p normalization!", MsgBoxStyle.Information, "PNAGrabber:MeasAllLSNADataSegmentsSpecial");
 							break;
 
 						case 2:
-							PHONEY.set_Element(Index, 2, Math.Sqrt(TmpPow / 1000.0));
+							PHONEY[Index, 2] = Math.Sqrt(TmpPow / 1000.0);
 							Microsoft.VisualBasic.Interaction.MsgBox("Warning: You have not selected the standard .w1p normalization!", MsgBoxStyle.Information, "PNAGrabber:MeasAllLSNADataSegmentsSpecial");
 							break;
 					}
@@ -227,7 +227,7 @@ namespace PNAGrabber
 			myPNA.ExecutePNACommand1("SOUR:POW3:MODE ON", false);
 
 			string TmpDataFile2 = global::PNAGrabber.My.MyProject.Computer.FileSystem.GetTempFileName();
-			myPNA.MeasurePNADataSegment(TmpDataFile2, NRows, TheStrings, ECals[2], pRedBall: false, useMeasCal: true, includePower: false);
+			myPNA.MeasurePNADataSegment(TmpDataFile2, NRows, TheStrings, ECals[2], WaitAfterMeasurement: false, IncludeFrequencies: true, PowerMeterMeasurement: false);
 			TmpMatrix.Read(TmpDataFile2);
 			if (LSNAModeON.Checked) {
 				NormalizeLSNADataSegmentSpecial(ref TmpMatrix);
@@ -306,7 +306,7 @@ namespace PNAGrabber
 					Meas_List[2] = "b" + ThePorts[0].ToString() + "," + ThePorts[FromPList].ToString();
 
 					string TmpDataFile = global::PNAGrabber.My.MyProject.Computer.FileSystem.GetTempFileName();
-					myPNA.MeasurePNADataSegment(TmpDataFile, MeasC, Meas_List, ThevCal[FromPList], pRedBall: false, useMeasCal: true, includePower: false);
+					myPNA.MeasurePNADataSegment(TmpDataFile, MeasC, Meas_List, ThevCal[FromPList], WaitAfterMeasurement: false, IncludeFrequencies: true, PowerMeterMeasurement: false);
 					Complex_Number_Class.RealMatrix TmpMatrix = new Complex_Number_Class.RealMatrix(1, 1);
 					TmpMatrix.Read(TmpDataFile);
 					if (ToPList == 1 & FromPList == 1) {
@@ -350,25 +350,25 @@ namespace PNAGrabber
 		{
 			int loopTo = DataIn.NRows;
 			for (int Index = 1; Index <= loopTo; Index++) {
-				Complex_Number_Class.Complex A = new Complex_Number_Class.Complex(DataIn.get_Element(Index, 2), DataIn.get_Element(Index, 3));
-				Complex_Number_Class.Complex B = new Complex_Number_Class.Complex(DataIn.get_Element(Index, 4), DataIn.get_Element(Index, 5));
-				Complex_Number_Class.Complex C = new Complex_Number_Class.Complex(DataIn.get_Element(Index, 6), DataIn.get_Element(Index, 7));
-				Complex_Number_Class.Complex D = new Complex_Number_Class.Complex(DataIn.get_Element(Index, 8), DataIn.get_Element(Index, 9));
+				Complex_Number_Class.Complex A = new Complex_Number_Class.Complex(DataIn[Index, 2], DataIn[Index, 3]);
+				Complex_Number_Class.Complex B = new Complex_Number_Class.Complex(DataIn[Index, 4], DataIn[Index, 5]);
+				Complex_Number_Class.Complex C = new Complex_Number_Class.Complex(DataIn[Index, 6], DataIn[Index, 7]);
+				Complex_Number_Class.Complex D = new Complex_Number_Class.Complex(DataIn[Index, 8], DataIn[Index, 9]);
 
-				Complex_Number_Class.Complex CH = new Complex_Number_Class.Complex(DataIn.get_Element(Index, 10), DataIn.get_Element(Index, 11));
+				Complex_Number_Class.Complex CH = new Complex_Number_Class.Complex(DataIn[Index, 10], DataIn[Index, 11]);
 				CH = CH / Complex_Number_Class.modComplexFunctions.Abs(CH);
 				A = A / CH;
-				DataIn.set_Element(Index, 2, A.Re);
-				DataIn.set_Element(Index, 3, A.Im);
+				DataIn[Index, 2] = A.Re;
+				DataIn[Index, 3] = A.Im;
 				B = B / CH;
-				DataIn.set_Element(Index, 4, B.Re);
-				DataIn.set_Element(Index, 5, B.Im);
+				DataIn[Index, 4] = B.Re;
+				DataIn[Index, 5] = B.Im;
 				C = C / CH;
-				DataIn.set_Element(Index, 6, C.Re);
-				DataIn.set_Element(Index, 7, C.Im);
+				DataIn[Index, 6] = C.Re;
+				DataIn[Index, 7] = C.Im;
 				D = D / CH;
-				DataIn.set_Element(Index, 8, D.Re);
-				DataIn.set_Element(Index, 9, D.Im);
+				DataIn[Index, 8] = D.Re;
+				DataIn[Index, 9] = D.Im;
 			}
 		}
 
@@ -376,17 +376,17 @@ namespace PNAGrabber
 		{
 			int loopTo = DataIn.NRows;
 			for (int Index = 1; Index <= loopTo; Index++) {
-				Complex_Number_Class.Complex A = new Complex_Number_Class.Complex(DataIn.get_Element(Index, 2), DataIn.get_Element(Index, 3));
-				Complex_Number_Class.Complex B = new Complex_Number_Class.Complex(DataIn.get_Element(Index, 4), DataIn.get_Element(Index, 5));
-				Complex_Number_Class.Complex C = new Complex_Number_Class.Complex(DataIn.get_Element(Index, 6), DataIn.get_Element(Index, 7));
+				Complex_Number_Class.Complex A = new Complex_Number_Class.Complex(DataIn[Index, 2], DataIn[Index, 3]);
+				Complex_Number_Class.Complex B = new Complex_Number_Class.Complex(DataIn[Index, 4], DataIn[Index, 5]);
+				Complex_Number_Class.Complex C = new Complex_Number_Class.Complex(DataIn[Index, 6], DataIn[Index, 7]);
 
 				C = C / Complex_Number_Class.modComplexFunctions.Abs(C);
 				A = A / C;
-				DataIn.set_Element(Index, 2, A.Re);
-				DataIn.set_Element(Index, 3, A.Im);
+				DataIn[Index, 2] = A.Re;
+				DataIn[Index, 3] = A.Im;
 				B = B / C;
-				DataIn.set_Element(Index, 4, B.Re);
-				DataIn.set_Element(Index, 5, B.Im);
+				DataIn[Index, 4] = B.Re;
+				DataIn[Index, 5] = B.Im;
 			}
 		}
 
@@ -410,12 +410,12 @@ namespace PNAGrabber
 							StartIN = 4 + (CurGamPort - 1) * 4 + (FPort - 1) * 4 * DataIn.NPorts;
 							int loopTo2 = DataIn.NRows;
 							for (CurrentRow = 1; CurrentRow <= loopTo2; CurrentRow++) {
-								B = new Complex_Number_Class.Complex(DataIn.get_Element(CurrentRow, CurrentIn), DataIn.get_Element(CurrentRow, CurrentIn + 1));
-								A = new Complex_Number_Class.Complex(DataIn.get_Element(CurrentRow, StartIN), DataIn.get_Element(CurrentRow, StartIN + 1));
+								B = new Complex_Number_Class.Complex(DataIn[CurrentRow, CurrentIn], DataIn[CurrentRow, CurrentIn + 1]);
+								A = new Complex_Number_Class.Complex(DataIn[CurrentRow, StartIN], DataIn[CurrentRow, StartIN + 1]);
 								A = A / Complex_Number_Class.modComplexFunctions.Abs(A);
 								B = B / A;
-								DataOut.set_Element(CurrentRow, CurrentOut, B.Re);
-								DataOut.set_Element(CurrentRow, CurrentOut + 1, B.Im);
+								DataOut[CurrentRow, CurrentOut] = B.Re;
+								DataOut[CurrentRow, CurrentOut + 1] = B.Im;
 							}
 							CurrentOut += 2;
 						}
