@@ -813,7 +813,7 @@ namespace PNAGrabber
                     }
             }
             newname = DirectoryPath.Text + "\\" + newname;
-            MeasureStandard(newname, StandardNumber, e1f1, e1f2, e1f3, e1f4, e3f1, e3f2, e2f1, e2f2, e2f3, e2f4);
+            MeasureStandard(DirectoryPath.Text + @"\" + newname, StandardNumber, e1f1, e1f2, e1f3, e1f4, e3f1, e3f2, e2f1, e2f2, e2f3, e2f4);
             Enabled = true;
             RefreshScreen();
         }
