@@ -190,36 +190,36 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 					
 					if (MeasureAllReceiversAtOnce.Checked == true) {
 						//Need to make the master PNA channel into a dummy and the slaves able to be stimulated
-						My_PNA_Utility.ExecutePNACommand1("SENS:BWID " + (BW - 1) + BW_Unit);
+						My_PNA_Utility.ExecutePNACommand1("SENS:BWID " + (BW - 1) + BW_Unit, false);
 						My_PNA_Utility.ExecutePNACommand1("Diag:sweep_parm 'CH8',\'1\'");
 					}
 					
-					My_PNA_Utility.ExecutePNACommand1("SENS:BWID " + BW + BW_Unit);
+					My_PNA_Utility.ExecutePNACommand1("SENS:BWID " + BW + BW_Unit, false);
 				}
 				
 				//Check to see if we need to set the RF levels manually
 				if ((Microsoft.VisualBasic.Information.IsNumeric(PCal1) | Microsoft.VisualBasic.Information.IsNumeric(PCal2) | Microsoft.VisualBasic.Information.IsNumeric(PCal3) | Microsoft.VisualBasic.Information.IsNumeric(PCal4)) & (myDebugOn == false)) {
-					My_PNA_Utility.ExecutePNACommand1("SOUR:POW:COUPle OFF");
+					My_PNA_Utility.ExecutePNACommand1("SOUR:POW:COUPle OFF", false);
 					
 					if (Microsoft.VisualBasic.Information.IsNumeric(PCal1)) {
 						if (Microsoft.VisualBasic.Conversion.Val(PCal1) < -25 && Interaction.MsgBox("Warning! Setting source power levels below -25 dBm places attenuation in the receiver path that may be unaccounted for by the calibration. Continue?", MsgBoxStyle.YesNo, "PNA Grabber") == MsgBoxResult.No) { StartRTdisp(); Monitor.Exit(biasIO_Flag); return;
 }
-						My_PNA_Utility.ExecutePNACommand1("SOUR:POW1 " + PCal1);
+						My_PNA_Utility.ExecutePNACommand1("SOUR:POW1 " + PCal1, false);
 					}
 					if (Microsoft.VisualBasic.Information.IsNumeric(PCal2)) {
 						if (Microsoft.VisualBasic.Conversion.Val(PCal2) < -25 && Interaction.MsgBox("Warning! Setting source power levels below -25 dBm places attenuation in the receiver path that may be unaccounted for by the calibration. Continue?", MsgBoxStyle.YesNo, "PNA Grabber") == MsgBoxResult.No) { StartRTdisp(); Monitor.Exit(biasIO_Flag); return;
 }
-						My_PNA_Utility.ExecutePNACommand1("SOUR:POW2 " + PCal2);
+						My_PNA_Utility.ExecutePNACommand1("SOUR:POW2 " + PCal2, false);
 					}
 					if (Microsoft.VisualBasic.Information.IsNumeric(PCal3)) {
 						if (Microsoft.VisualBasic.Conversion.Val(PCal3) < -25 && Interaction.MsgBox("Warning! Setting source power levels below -25 dBm places attenuation in the receiver path that may be unaccounted for by the calibration. Continue?", MsgBoxStyle.YesNo, "PNA Grabber") == MsgBoxResult.No) { StartRTdisp(); Monitor.Exit(biasIO_Flag); return;
 }
-						My_PNA_Utility.ExecutePNACommand1("SOUR:POW3 " + PCal3);
+						My_PNA_Utility.ExecutePNACommand1("SOUR:POW3 " + PCal3, false);
 					}
 					if (Microsoft.VisualBasic.Information.IsNumeric(PCal4)) {
 						if (Microsoft.VisualBasic.Conversion.Val(PCal4) < -25 && Interaction.MsgBox("Warning! Setting source power levels below -25 dBm places attenuation in the receiver path that may be unaccounted for by the calibration. Continue?", MsgBoxStyle.YesNo, "PNA Grabber") == MsgBoxResult.No) { StartRTdisp(); Monitor.Exit(biasIO_Flag); return;
 }
-						My_PNA_Utility.ExecutePNACommand1("SOUR:POW4 " + PCal4);
+						My_PNA_Utility.ExecutePNACommand1("SOUR:POW4 " + PCal4, false);
 					}
 				}
 				
@@ -256,10 +256,10 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 					
 					case ".s1p":
 						//The source can be on either port for .s1p files
-						My_PNA_Utility.ExecutePNACommand1("SOUR:POW1:MODE AUTO");
-						My_PNA_Utility.ExecutePNACommand1("SOUR:POW2:MODE AUTO");
-						My_PNA_Utility.ExecutePNACommand1("SOUR:POW3:MODE AUTO");
-						My_PNA_Utility.ExecutePNACommand1("SOUR:POW4:MODE AUTO");
+						My_PNA_Utility.ExecutePNACommand1("SOUR:POW1:MODE AUTO", false);
+						My_PNA_Utility.ExecutePNACommand1("SOUR:POW2:MODE AUTO", false);
+						My_PNA_Utility.ExecutePNACommand1("SOUR:POW3:MODE AUTO", false);
+						My_PNA_Utility.ExecutePNACommand1("SOUR:POW4:MODE AUTO", false);
 						My_PNA_Utility.MeasurePNADataSegment(FileName, 1, new string[] {
 	"S" + P1 + P1}
 , ECal1, false, true);
@@ -267,10 +267,10 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 					
 					case ".s2p":
 					case ".raw":
-						My_PNA_Utility.ExecutePNACommand1("SOUR:POW1:MODE AUTO");
-						My_PNA_Utility.ExecutePNACommand1("SOUR:POW2:MODE AUTO");
-						My_PNA_Utility.ExecutePNACommand1("SOUR:POW3:MODE AUTO");
-						My_PNA_Utility.ExecutePNACommand1("SOUR:POW4:MODE AUTO");
+						My_PNA_Utility.ExecutePNACommand1("SOUR:POW1:MODE AUTO", false);
+						My_PNA_Utility.ExecutePNACommand1("SOUR:POW2:MODE AUTO", false);
+						My_PNA_Utility.ExecutePNACommand1("SOUR:POW3:MODE AUTO", false);
+						My_PNA_Utility.ExecutePNACommand1("SOUR:POW4:MODE AUTO", false);
 						switch (MeasurementType) {
 							
 							case 0:

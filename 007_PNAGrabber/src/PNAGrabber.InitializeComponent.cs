@@ -1281,6 +1281,12 @@ namespace PNAGrabber
             this.NormalizeTheFundamentalToolStripMenuItem.DropDownItems.AddRange(new ToolStripItem[] { this.NormFreq, this.FundPhaseNormSource1, this.FundPhaseNormSource2, this.FundPhaseNormSource3, this.FundPhaseNormSource4 });
             this.HelpToolStripMenuItem.DropDownItems.AddRange(new ToolStripItem[] { this.ContentsToolStripMenuItem, this.ADSExampleFilesToolStripMenuItem, this.toolStripSeparator5, this.AboutToolStripMenuItem });
             this.MenuStrip1.Items.AddRange(new ToolStripItem[] { this.FileToolStripMenuItem, this.OptionsToolStripMenuItem, this.HelpToolStripMenuItem });
+            this.GPIBAddress.Text = "16";
+            this.GPIBAverages.Text = "1";
+            this.PMName1.Text = "Device0";
+            this.PMName2.Text = "Device1";
+            this.PMName3.Text = "Device2";
+            this.PMName4.Text = "Device3";
             this.StatusStrip1.Items.Add(this.ToolStripStatusLabel1);
             this.ToolStripStatusLabel1.Text = "Ready";            // Form: menu on top, status bar at the bottom, the tabs in between.
             this.TabControl1.Dock = DockStyle.Fill;
