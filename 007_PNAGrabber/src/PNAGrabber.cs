@@ -362,7 +362,7 @@ namespace PNAGrabber
                 // queued control events drain before the suspension is lifted.
                 SuspendChangeHandler = true;
                 string[] SingleMenuOut=null;
-                ArchiveDoc = CustomFormControls.MenuModule.OpenMenuReturnArchive(this, MenuStrip1, MenuFile, true, "MenuItem", false, ref SingleMenuOut) ;
+                ArchiveDoc = CustomFormControls.MenuModule.OpenMenuReturnArchive(this, MenuStrip1, ref MenuFile, true, "MenuItem", false, null) ;
                 Application.DoEvents();
                 SuspendChangeHandler = false;
 
