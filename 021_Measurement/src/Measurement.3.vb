@@ -24,7 +24,8 @@ Partial Public Class Measurement
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub UpdateComboBox()
-        ' At least one main file must be listed, since Items(0) is read.
+        ' With no main file listed (an empty menu) there is nothing to choose from.
+        If flvMeasSParams.Items.Count = 0 Then Exit Sub
         Dim myExtension As String = Path.GetExtension(flvMeasSParams.Items(0).SubItems(1).Text.ToLower)
         ' ".s2p_binary" and ".s2p" give the same choices.
         myExtension = myExtension.Replace("_binary", "")
@@ -443,23 +444,23 @@ Partial Public Class Measurement
         Dim myTempMatrix = New RealMatrix(1, 1, "")
         myTempMatrix.Read(FileNameNoExt + "_S11_I.txt", Nothing)
         Dim myReturnMatrix = New RealMatrix(myTempMatrix.NRows, 9, ".txt")
-        myReturnMatrix.set_Vector(1, myTempMatrix.get_Vector(1))
-        myReturnMatrix.set_Vector(2, myTempMatrix.get_Vector(3) - myTempMatrix.get_Vector(2))
+        myReturnMatrix.Vector(1) = myTempMatrix.Vector(1)
+        myReturnMatrix.Vector(2) = myTempMatrix.Vector(3) - myTempMatrix.Vector(2)
 
         myTempMatrix.Read(FileNameNoExt + "_S11_Q.txt", Nothing)
-        myReturnMatrix.set_Vector(3, myTempMatrix.get_Vector(3) - myTempMatrix.get_Vector(2))
+        myReturnMatrix.Vector(3) = myTempMatrix.Vector(3) - myTempMatrix.Vector(2)
         myTempMatrix.Read(FileNameNoExt + "_S21_I.txt", Nothing)
-        myReturnMatrix.set_Vector(4, myTempMatrix.get_Vector(3) - myTempMatrix.get_Vector(2))
+        myReturnMatrix.Vector(4) = myTempMatrix.Vector(3) - myTempMatrix.Vector(2)
         myTempMatrix.Read(FileNameNoExt + "_S21_Q.txt", Nothing)
-        myReturnMatrix.set_Vector(5, myTempMatrix.get_Vector(3) - myTempMatrix.get_Vector(2))
+        myReturnMatrix.Vector(5) = myTempMatrix.Vector(3) - myTempMatrix.Vector(2)
         myTempMatrix.Read(FileNameNoExt + "_S12_I.txt", Nothing)
-        myReturnMatrix.set_Vector(6, myTempMatrix.get_Vector(3) - myTempMatrix.get_Vector(2))
+        myReturnMatrix.Vector(6) = myTempMatrix.Vector(3) - myTempMatrix.Vector(2)
         myTempMatrix.Read(FileNameNoExt + "_S12_Q.txt", Nothing)
-        myReturnMatrix.set_Vector(7, myTempMatrix.get_Vector(3) - myTempMatrix.get_Vector(2))
+        myReturnMatrix.Vector(7) = myTempMatrix.Vector(3) - myTempMatrix.Vector(2)
         myTempMatrix.Read(FileNameNoExt + "_S22_I.txt", Nothing)
-        myReturnMatrix.set_Vector(8, myTempMatrix.get_Vector(3) - myTempMatrix.get_Vector(2))
+        myReturnMatrix.Vector(8) = myTempMatrix.Vector(3) - myTempMatrix.Vector(2)
         myTempMatrix.Read(FileNameNoExt + "_S22_Q.txt", Nothing)
-        myReturnMatrix.set_Vector(9, myTempMatrix.get_Vector(3) - myTempMatrix.get_Vector(2))
+        myReturnMatrix.Vector(9) = myTempMatrix.Vector(3) - myTempMatrix.Vector(2)
         ' No separator is added here. For FileNameNoExt "C:\data\run" this writes
         ' "C:\data\runsigmaIQ.txt", beside "C:\data\run_S11_I.txt".
         myReturnMatrix.Write(FileNameNoExt + "sigmaIQ.txt", Nothing)
@@ -477,7 +478,7 @@ Partial Public Class Measurement
         SupressPlotting = False
     End Sub
 
-    Public Sub StuffCVFile(ByVal CVFileName As String, ByVal MechanismName As String, ByVal Mechanismdof As Double)
+    Public Sub StuffCVFile(ByVal CVFileName As String, ByVal MechanismName As String, Optional ByVal Mechanismdof As Double = 0.0)
         ' Plotting is suppressed while the file is added.
         SupressPlotting = True
         flvPerturbedSParams.AddToList(CVFileName, MechanismName, Mechanismdof, -1, True)

@@ -114,7 +114,7 @@ Partial Public Class Measurement
         Dim PerturbedSparams(Imax_cal_files) As Complex_Number_Class.RealMatrix
 
         Dim FN0 As String = flvMeasSParams.Items(0).SubItems(1).Text
-        Dim PCADir As String = System.IO.Path.GetDirectoryName(FN0) & " \ PCA_analysis"
+        Dim PCADir As String = System.IO.Path.GetDirectoryName(FN0) & "\PCA_analysis"
         If Not My.Computer.FileSystem.DirectoryExists(PCADir) Then
             My.Computer.FileSystem.CreateDirectory(PCADir)
         End If
@@ -136,7 +136,7 @@ Partial Public Class Measurement
             Dim TempMatrix1 As Complex_Number_Class.RealMatrix
             TempMatrix1 = Nothing
             ReadS(TempMatrix1, flvPerturbedSParams.Items(i - 1).SubItems(1))
-            PerturbedSparams(i).Fill(TempMatrix1)
+            PerturbedSparams(i) = TempMatrix1
         Next
 
         Dim PCAResults = CustomFormControls.AnalysisModule.PCA(PerturbedSparams, 1, True, True)

@@ -914,7 +914,7 @@ Partial Public Class Measurement
                             If IsNothing(myMDIFtemplate) Then
                                 AddCurveFP(cmatrix.Vector(1), dB(cvector), "Vector " & iVec.ToString, -1, -1, False, True)
                             Else
-                                Dim VectorName As String = myMDIFtemplate.BlockMatrix(MDIF_BolckNumber).getMatrixNames(iVec / 2)
+                                Dim VectorName As String = myMDIFtemplate.BlockMatrix(MDIF_BolckNumber).getMatrixNames(iVec)
                                 AddCurveFP(cmatrix.Vector(1), dB(cvector), VectorName, -1, -1, False, True)
                             End If
                         Next

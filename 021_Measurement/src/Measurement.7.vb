@@ -11,7 +11,6 @@ Partial Public Class Measurement
     ''' and symbol sequence for the other. AddCurveSmith cycles colours 1..9, while AddCurveFP
     ''' cycles 0..9 and symbols 0..8.
     ''' </summary>
-    Private NTypes As Integer
 #End Region
 
 #Region "PlotSmith"

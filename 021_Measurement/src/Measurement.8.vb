@@ -176,9 +176,9 @@ Partial Public Class Measurement
                             ' The X values are taken from the first curve only, so all curves are
                             ' assumed to share the same X points.
                             If i = 1 Then
-                                X.set_Element(j, 1, II.Item(j - 1).X)
+                                X.Element(j, 1) = II.Item(j - 1).X
                             End If
-                            X.set_Element(j, i + 1, II.Item(j - 1).Y)
+                            X.Element(j, i + 1) = II.Item(j - 1).Y
                         Next
                     Next
                     Call Write(X, FileName, Comments)
@@ -192,8 +192,8 @@ Partial Public Class Measurement
                     Dim II As IPointList
                     II = .CurveList.Item(0).Points
                     For j = 1 To Nvars
-                        X.set_Element(j, 1, II.Item(j - 1).X)
-                        X.set_Element(j, 2, II.Item(j - 1).Y)
+                        X.Element(j, 1) = II.Item(j - 1).X
+                        X.Element(j, 2) = II.Item(j - 1).Y
                     Next
                     Call Write(X, FileName, Comments)
                 End If
