@@ -326,6 +326,8 @@ Partial Public Class Measurement
         ' Plotting is held off while the lists are emptied and the form is reset.
         SupressPlotting = True
         NewMenu(Me, MenuStrip1, True, "MenuItem")
+        ' NewMenu empties the lists; the unperturbed slot that StuffMainFile fills is set up again.
+        flvMeasSParams.NameList = New String() {"Unperturbed"}
         ArchiveDoc = Nothing
 
         ChangesEnabled(True)
