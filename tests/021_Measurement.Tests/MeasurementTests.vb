@@ -4,6 +4,7 @@ Imports ZedGraph
 Imports Complex_Number_Class
 
 Public Class MeasurementTests
+    Implements IDisposable
     Private Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
     Private ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "Meas" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Nom, P1, P2 As String
@@ -16,6 +17,17 @@ Public Class MeasurementTests
     End Sub
 
     ''' <summary>Three frequencies; S21 = 0.9 - 0.02 f + dR + j(-0.1 + dI), the rest fixed.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each f In Application.OpenForms.Cast(Of Form).ToArray()
+            f.Close()
+        Next
+        Directory.Delete(Dir, True)
+        ' Without MONO_IOMAP the program's backslash paths name entries beside Dir.
+        For Each p In Directory.GetFileSystemEntries(Path.GetTempPath()).Where(Function(e) Path.GetFileName(e).StartsWith(Path.GetFileName(Dir) & "\"))
+            If Directory.Exists(p) Then Directory.Delete(p, True) Else File.Delete(p)
+        Next
+    End Sub
+
     Private Function S2P(name As String, dR As Double, dI As Double) As String
         Dim p = Path.Combine(Dir, name)
         File.WriteAllLines(p, {"# GHz S RI R 50"}.Concat(Enumerable.Range(1, 3).Select(
