@@ -284,7 +284,7 @@ Public Class FrameworkDriver
             End If
             ' Long messages are cut to 250 characters before being shown in the dialog.
             If myErrorMessage.Count > 250 Then
-                myErrorMessage = Left(myErrorMessage, 250) & vbCrLf & " ..."
+                myErrorMessage = Strings.Left(myErrorMessage, 250) & vbCrLf & " ..."
             End If
             If MsgBox(myErrorMessage, MsgBoxStyle.OkCancel + MsgBoxStyle.Information, "Continue anyway?") = vbCancel Then
                 myToolStripDelegate.Invoke("Exited with error.", 0, 100)
@@ -488,7 +488,7 @@ Public Class FrameworkDriver
                         If AllMechanismList(LoopNum).FatalError Then
                             Dim myErrorMessage As String = AllMechanismList(LoopNum).ErrorReport
                             If myErrorMessage.Count > 100 Then
-                                myErrorMessage = Left(myErrorMessage, 80) & vbCrLf & " ..."
+                                myErrorMessage = Strings.Left(myErrorMessage, 80) & vbCrLf & " ..."
                             End If
                             If MsgBox(myErrorMessage, MsgBoxStyle.OkCancel + MsgBoxStyle.Information, "Continue?") = vbCancel Then
                                 myToolStripDelegate.Invoke("Exited with error.", 0, 100)
@@ -589,7 +589,7 @@ Public Class FrameworkDriver
                     If AllMechanismList(LoopNum).FatalError Then
                         Dim myErrorMessage As String = AllMechanismList(LoopNum).ErrorReport
                         If myErrorMessage.Count > 100 Then
-                            myErrorMessage = Left(myErrorMessage, 80) & vbCrLf & " ..."
+                            myErrorMessage = Strings.Left(myErrorMessage, 80) & vbCrLf & " ..."
                         End If
                         If MsgBox(myErrorMessage, MsgBoxStyle.OkCancel + MsgBoxStyle.Information, "Continue?") = vbCancel Then
                             myToolStripDelegate.Invoke("Exited with error.", 0, 100)
@@ -840,7 +840,7 @@ Public Class FrameworkDriver
             System.Windows.Forms.Application.DoEvents()
             MsgBox("Errors reported when calculating perturbed results!", MsgBoxStyle.Exclamation, "Framework Driver")
             If FinalErrorMessage.Count > 100 Then
-                FinalErrorMessage = Left(FinalErrorMessage, 80) & vbCrLf & " ..."
+                FinalErrorMessage = Strings.Left(FinalErrorMessage, 80) & vbCrLf & " ..."
             End If
             MsgBox(FinalErrorMessage, MsgBoxStyle.Exclamation, "Framework Driver")
         End If

@@ -330,6 +330,14 @@ Public Class PostProcessorSupport
     End Property
 
     ''' <summary>
+    ''' Returns one result per output of the post processor (the model's getRealMatrix gives an
+    ''' Object array of RealMatrix), computed from the mechanism inputs and multiple-measurement inputs.
+    ''' </summary>
+    Public Function myBase1Result(ByVal MechanismList1 As Complex_Number_Class.MechanismList) As Object()
+        myBase1Result = myModel1.getRealMatrix(myModelInputs, MechanismList1, myMultipleModelInput)
+    End Function
+
+    ''' <summary>
     ''' The array is handed to the model as given, without copying here.
     ''' </summary>
     Public WriteOnly Property ResidualParameterValues() As Double()
