@@ -66,6 +66,9 @@ Partial Public Class PostProcessor
         Dim FrmwrkDriver As New FrameworkDriver(UpdateTcl, DLLPath, False, MenuFile)
         ' Run the simulation
         FrmwrkDriver.CalculatePostProcessorResult(MenuDoc, IO.Path.GetFileNameWithoutExtension(MenuFile))
+        ' The errors the run reported go to the error list, which is offered only when there are some.
+        ErrorReportTextBox.Text = FrmwrkDriver.ErrorReport
+        ViewErrorListToolStripMenuItem.Enabled = (ErrorReportTextBox.Text <> "")
     End Sub
 
     Private Sub AddUncertaintiesToCalibratedData(Optional ByVal XMLFileName As String = "C:\Data\UncertDemo\mTRL_LB_vnauncert_archive_Results\AddUncertaintyDemo.post_archive", Optional ByVal ResultsDirectory As String = "C:\Data\UncertDemo\mTRL_LB_vnauncert_archive_Results\AnritsuDemo", Optional ByVal CorrectedMeasurement As String = "C:\Data\UncertDemo\mTRL_LB_vnauncert_archive_Results\DUTs\THRULB_LB_Support\THRULB_LB_0.s2p_binary", Optional ByVal CorrectedMeasurementName As String = "Anritsu")

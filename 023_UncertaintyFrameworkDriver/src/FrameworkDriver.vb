@@ -830,6 +830,7 @@ Public Class FrameworkDriver
         If MechanismList1.ErrorReport <> "" Then
             FinalErrorMessage = FinalErrorMessage & vbCrLf & MechanismList1.ErrorReport
         End If
+        myErrorReport = myErrorReport & FinalErrorMessage
         If FinalErrorMessage = "" Then
             myToolStripDelegate.Invoke("Results in " & ResultsDirectory_Text & ".", 0, 100)
             If myFrequencyListOverride Then
@@ -946,6 +947,7 @@ Public Class FrameworkDriver
     ''' list.
     ''' </summary>
     Public Sub CalculatePostProcessorResult(ByRef doc As XmlDocument, ByVal CalculationName As String, Optional ByVal OptionalResultsDirectory As String = "", Optional ByVal OptionalEpsEffR As Double = 0.0#, Optional ByVal OptionalEpsEffI As Double = 0.0#, Optional ByVal OptionalNumberOfMonteCarloSimulations As Integer = -1)
+        myErrorReport = ""
         Dim RootElem = doc.DocumentElement
         Dim ControlElem As XmlElement = RootElem.SelectSingleNode("Controls/MultipleMeasurements")
         Dim DoMultipleMeasurementssList As Boolean = False

@@ -79,3 +79,16 @@ Partial Public Class FrameworkDriver
         Return myText & vbCrLf
     End Function
 End Class
+
+Partial Public Class FrameworkDriver
+    Private myErrorReport As String = ""
+    ''' <summary>
+    ''' The errors the mechanism lists reported in the last post-processor run ("" when none), for
+    ''' the program's error list.
+    ''' </summary>
+    Public ReadOnly Property ErrorReport() As String
+        Get
+            Return myErrorReport
+        End Get
+    End Property
+End Class
