@@ -141,7 +141,7 @@ Partial Public Module PostProcessorModule
                     FrequencyValues(kindex).y = FrequencyValuesInput(kk, 3)
                     If TimeTranslation <> 0 Then
                         Dim phasearray = New Complex_Number_Class.Complex
-                        phasearray = Exp(toComplex(0, Pi * 2 * (kk - 1) * deltaF * TimeTranslation))
+                        phasearray = modComplexFunctions.Exp(toComplex(0, Pi * 2 * (kk - 1) * deltaF * TimeTranslation))
                         Dim phase As New alglib.complex(phasearray.Re, phasearray.Im)
                         FrequencyValues(kindex) = phase * FrequencyValues(kindex)
                     End If
@@ -452,7 +452,7 @@ Partial Public Class Post_TimeToFrequency_FFT
                     If MechanismList1.FrequencyList(1, 1) <> 0.0 Then
                         Dim phasearray = New Complex_Number_Class.Complex
                         Dim phase As New Complex_Number_Class.Complex(1, 0)
-                        phasearray = Exp(toComplex(0, -2 * Pi * deltaT * MechanismList1.FrequencyList(1, 1)))
+                        phasearray = modComplexFunctions.Exp(toComplex(0, -2 * Pi * deltaT * MechanismList1.FrequencyList(1, 1)))
                         For kk As Integer = 1 To MinTimeRecord - 1
                             phase = phase * phasearray
                             Dim complexphase As New alglib.complex(phase.Re, phase.Im)
@@ -672,4 +672,15 @@ Partial Public Class Post_NormalizedPowers
     End Class 'Normalized powers
 
     
+    ''' <summary>
+    ''' Number of points of a transform whose sample spacings are Delta1 and Delta2 (a frequency step and
+    ''' a time step, in either order): N = 1/(Delta1*Delta2). Returns -1 when that is not within 0.001
+    ''' of an integer, marking grids that do not fit together.
+    ''' </summary>
+    Public Function Npad(ByVal Delta1 As Double, ByVal Delta2 As Double) As Integer
+        Dim N As Double = 1.0 / (Delta1 * Delta2)
+        If Double.IsNaN(N) OrElse Double.IsInfinity(N) OrElse Math.Abs(Math.Round(N) - N) > 0.001 Then Return -1
+        Return CInt(Math.Round(N))
+    End Function
+
 End Module 'PostProcessorModule
