@@ -24,9 +24,9 @@ Partial Public Module PostProcessorModule
         xmlPerm = nRoot.SelectSingleNode("Controls/ModelType")
         ModelType = Val(xmlPerm.GetAttribute("SelectedIndex"))
 
-        ' Default result: the dummy post processor ("No post processors are available in this
-        ' catagory"). Items of the lists that have no post processor of their own also get it.
-        myPostProcessorModel = New Post_Dummy()
+        ' Default result: a post processor that only reports that none is available. Items of the
+        ' lists that have no post processor of their own also get it.
+        myPostProcessorModel = New Post_NotAvailable()
 
         ' Only origin 0 exists in every group; an unset origin (-1) is treated like origin 0.
         If (ModelOrigin <> -1) AndAlso (ModelOrigin <> 0) Then Exit Function
@@ -77,7 +77,7 @@ Partial Public Module PostProcessorModule
                     Case 20 ' Estimate transmission-line capacitance from load
                         myPostProcessorModel = New Post_CapacitanceFit()
                     Case 21 ' Merge two .s2p error boxes into a .s4p calibration: no post processor holds it
-                        myPostProcessorModel = New Post_Dummy()
+                        myPostProcessorModel = New Post_NotAvailable()
                     Case 22 ' Cascade a .s4p adapter with a .s4p calibration
                         myPostProcessorModel = New Post_Cascade_S4Ps()
                     Case 23 ' Apply impedance transformation from frequency-dependent impedance to fixed impedance, or vice versa
@@ -87,9 +87,9 @@ Partial Public Module PostProcessorModule
                     Case 25 ' Calibrate source or HPR from .wnp file
                         myPostProcessorModel = New Post_Calibrate_source_from_wnp()
                     Case 26 ' Roll reference planes using known Z0 and Gamma: no post processor holds it
-                        myPostProcessorModel = New Post_Dummy()
+                        myPostProcessorModel = New Post_NotAvailable()
                     Case 27 ' Merge two .s4p calibrations into a single .s4p calibration: no post processor holds it
-                        myPostProcessorModel = New Post_Dummy()
+                        myPostProcessorModel = New Post_NotAvailable()
                     Case 28 ' Merge two .s1p files into a .s2p with zero transmission
                         myPostProcessorModel = New Post_s2p_from_two_s1ps()
                     Case 29 ' Internal coupling model
@@ -236,7 +236,7 @@ Partial Public Module PostProcessorModule
                     Case 4 ' Obsolete: MatLab Postprocessor
                         myPostProcessorModel = New Post_MatLab()
                     Case 5 ' Form differences and compare results: no post processor holds it
-                        myPostProcessorModel = New Post_Dummy()
+                        myPostProcessorModel = New Post_NotAvailable()
                     Case 6 ' Calculate Z0 from effective dielectric constant
                         myPostProcessorModel = New Post_Z0Gamma()
                     Case 7 ' Calculate R, L, C, G from Z0 and effective dielectric constant
@@ -251,10 +251,8 @@ Partial Public Module PostProcessorModule
                         myPostProcessorModel = New Post_wnp_to_vi()
                     Case 12 ' Wave (.w1p) and power from voltage and current
                         myPostProcessorModel = New Post_vi_to_w1p()
-                    Case 13 ' MatLab Postprocessor (one multiple-input measurement at a time)
+                    Case 13, 14 ' MatLab Postprocessor (one multiple-input measurement at a time / all at once)
                         myPostProcessorModel = New Post_MatLab_Improved()
-                    Case 14 ' MatLab Postprocessor (all multiple-input measurements at once)
-                        myPostProcessorModel = New Post_MatLab_Improved1()
                     Case 15 ' Estimate impedance of RWG from eps eff
                         myPostProcessorModel = New Post_RWBImpedance_withEpsEff()
                     Case 16 ' Test MDIF file
@@ -273,5 +271,115 @@ Partial Public Module PostProcessorModule
         End Select
 
     End Function
+
+    ''' <summary>
+    ''' Stands for a list item that no post processor holds: it asks for no inputs, and a run stops
+    ''' with an error that says so.
+    ''' </summary>
+    <Serializable()> _
+    Public Class Post_NotAvailable
+        Implements ICloneable
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Return Me.MemberwiseClone()
+        End Function
+        Public ReadOnly Property getAllMultipleMeasurementsAtOnce() As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+        Public ReadOnly Property getMultipleMeasurements() As String
+            Get
+                Return ""
+            End Get
+        End Property
+        Public ReadOnly Property getResetOnPullDownSelect() As Boolean()
+            Get
+                Return {False, False, False}
+            End Get
+        End Property
+        Public ReadOnly Property getNameList() As String()
+            Get
+                Return New String() {}
+            End Get
+        End Property
+        Public ReadOnly Property SetFileExtensions() As String()
+            Get
+                Return {".meas", ".meas_archive"}
+            End Get
+        End Property
+        Public ReadOnly Property setFrequencyList() As Integer
+            Get
+                Return -1
+            End Get
+        End Property
+        Public ReadOnly Property setTimeList() As Integer
+            Get
+                Return -1
+            End Get
+        End Property
+        Public ReadOnly Property getPullDownList1() As String()
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public ReadOnly Property getPullDownList2() As String()
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public ReadOnly Property getPullDownList3() As String()
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public WriteOnly Property setPullDownSelections() As Integer()
+            Set(ByVal Value As Integer())
+            End Set
+        End Property
+        Public ReadOnly Property getTextBoxDescription() As String
+            Get
+                Return ""
+            End Get
+        End Property
+        Public WriteOnly Property setTextBoxContents() As String
+            Set(ByVal Value As String)
+            End Set
+        End Property
+        Public ReadOnly Property getDescription() As String()
+            Get
+                Return {"No post processor is available for this item."}
+            End Get
+        End Property
+        Public ReadOnly Property getResultExtension() As String
+            Get
+                Return ".complex"
+            End Get
+        End Property
+        Public ReadOnly Property GetOutputNames() As String()
+            Get
+                Return {""}
+            End Get
+        End Property
+        Public ReadOnly Property getTitle() As String
+            Get
+                Return "No post processor available"
+            End Get
+        End Property
+        Public ReadOnly Property setConditionLocations As Integer()
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public ReadOnly Property setConditionNameList As String()
+            Get
+                Return Nothing
+            End Get
+        End Property
+        Public Function getRealMatrix(ByVal MechValues() As Object, ByVal MechanismList1 As MechanismList, ByVal MultipleModelInput() As Object) As Object()
+            MechanismList1.ErrorReport = "No post processor is available for this item."
+            MechanismList1.FatalError = True
+            Return {New RealMatrix(1, 3, ".complex")}
+        End Function
+    End Class
 
 End Module
