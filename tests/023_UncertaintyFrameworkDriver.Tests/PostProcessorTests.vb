@@ -35,6 +35,10 @@ Public Class PostProcessorTests
         Check(Path.Combine(Results, "Covariance", "tand_1.complex"), 1)
         Check(Path.Combine(Results, "MonteCarlo", "tand_1.complex"), 2)
         Check(Path.Combine(Results, "MonteCarlo", "tand_2.complex"), 3)
-        Assert.True(File.Exists(Results & "_tand.meas"))
+        ' The measurement (saved in the results directory) names those files and the mechanism.
+        Dim MeasDoc As New XmlDocument
+        MeasDoc.Load(Path.Combine(Results, "tand.meas"))
+        Assert.Equal("2", CType(MeasDoc.SelectSingleNode("//MonteCarloPerturbedSParams"), XmlElement).GetAttribute("Count"))
+        Assert.Equal("Mechanism1", CType(MeasDoc.SelectSingleNode("//PerturbedSParams/Item/SubItem[@Index='2']"), XmlElement).GetAttribute("Text"))
     End Sub
 End Class
