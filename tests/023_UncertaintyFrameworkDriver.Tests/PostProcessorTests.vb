@@ -41,4 +41,55 @@ Public Class PostProcessorTests
         Assert.Equal("2", CType(MeasDoc.SelectSingleNode("//MonteCarloPerturbedSParams"), XmlElement).GetAttribute("Count"))
         Assert.Equal("Mechanism1", CType(MeasDoc.SelectSingleNode("//PerturbedSParams/Item/SubItem[@Index='2']"), XmlElement).GetAttribute("Text"))
     End Sub
+
+    <Fact>
+    Public Sub VnaMergeTwoOnePortsGivesATwoPortWithZeroTransmission()
+        Dim d As String = NewDir("s2p")
+        Dim S11 As String = WriteMatrix(Path.Combine(d, "a.s1p"), 2, 3, Function(r, c) 0.1 * r + 0.01 * c)
+        Dim S22 As String = WriteMatrix(Path.Combine(d, "b.s1p"), 2, 3, Function(r, c) -0.2 * r + 0.03 * c)
+        ' VNA measurements, "Merge two .s1p files into a .s2p with zero transmission".
+        Dim Doc As XmlDocument = SavePost(Path.Combine(d, "merge.post"), 0, 28, {S11, S22})
+        Dim Results As String = Path.Combine(d, "Results")
+        RunPost(Doc, Results, "merge", 0)
+        Dim M As RealMatrix = ReadMatrix(Path.Combine(Results, "merge_0.s2p"))
+        Assert.Equal(9, M.NCols)
+        For r As Integer = 1 To 2
+            Assert.True(Near(0.1 * r + 0.02, M(r, 2)) And Near(0.1 * r + 0.03, M(r, 3)))
+            Assert.True(Near(-0.2 * r + 0.06, M(r, 8)) And Near(-0.2 * r + 0.09, M(r, 9)))
+            For c As Integer = 4 To 7
+                Assert.Equal(0.0, M(r, c))
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub GenericMergeAtFrequencyBreakpointFollowsTheBreakpointAndItsUncertainty()
+        Dim d As String = NewDir("merge")
+        Dim Low As String = WriteMatrix(Path.Combine(d, "low.s1p"), 4, 3, Function(r, c) 0.1)
+        Dim High As String = WriteMatrix(Path.Combine(d, "high.s1p"), 4, 3, Function(r, c) 0.9)
+        ' Breakpoint 2.5 GHz, a Gaussian error with standard deviation 1 GHz.
+        Dim Breakpoint As String = Path.Combine(d, "Breakpoint.parameter")
+        MenuModule.CreateBlankParameterMenu(Breakpoint)
+        Dim P As New XmlDocument
+        P.Load(Breakpoint)
+        CType(P.SelectSingleNode("//Controls/MechanismValue"), XmlElement).SetAttribute("ControlText", "2.5")
+        CType(P.SelectSingleNode("//Controls/DistributionLimits"), XmlElement).SetAttribute("ControlText", "1")
+        P.Save(Breakpoint)
+        ' Generic, "Merge high and low frequency data into a single file".
+        Dim Doc As XmlDocument = SavePost(Path.Combine(d, "bp.post"), 7, 2, {Low, High, Breakpoint})
+        Dim Results As String = Path.Combine(d, "Results")
+        RunPost(Doc, Results, "bp", 3)
+        ' Nominal: 1 and 2 GHz from the low file, 3 and 4 GHz from the high one; the breakpoint moved
+        ' up by one standard deviation takes 3 GHz from the low file too.
+        Dim Nominal As RealMatrix = ReadMatrix(Path.Combine(Results, "bp_0.s1p"))
+        Dim Sensitivity As RealMatrix = ReadMatrix(Path.Combine(Results, "Covariance", "bp_1.s1p"))
+        Assert.Equal({0.1, 0.1, 0.9, 0.9}, Enumerable.Range(1, 4).Select(Function(r) Nominal(r, 2)).ToArray)
+        Assert.Equal({0.1, 0.1, 0.1, 0.9}, Enumerable.Range(1, 4).Select(Function(r) Sensitivity(r, 2)).ToArray)
+        For i As Integer = 1 To 3
+            Dim MC As RealMatrix = ReadMatrix(Path.Combine(Results, "MonteCarlo", "bp_" & i.ToString & ".s1p"))
+            For r As Integer = 2 To 4
+                Assert.True(MC(r, 2) >= MC(r - 1, 2) And (MC(r, 2) = 0.1 Or MC(r, 2) = 0.9))
+            Next
+        Next
+    End Sub
 End Class
