@@ -273,24 +273,25 @@ Partial Public Module PostProcessorModule
         ReadOnly Property SetFileExtensions() As String()
             Get
                 'CHANGE according to your needs
-                ReDim SetFileExtensions(0 To 10 + 8 * 2)
-                SetFileExtensions(0) = ".s2p"
-                SetFileExtensions(1) = ".meas"
-                SetFileExtensions(2) = ".meas_archive"
-                SetFileExtensions(3) = ".model"
-                SetFileExtensions(4) = ".model_archive"
-                SetFileExtensions(5) = ".cascade"
-                SetFileExtensions(6) = ".cascade_archive"
-                SetFileExtensions(7) = ".parameter"
-                SetFileExtensions(8) = ".raw"
-                SetFileExtensions(9) = ".nrm"
-                SetFileExtensions(10) = ".sumofparameters"
+                Dim Extensions(0 To 10 + 8 * 2) As String
+                Extensions(0) = ".s2p"
+                Extensions(1) = ".meas"
+                Extensions(2) = ".meas_archive"
+                Extensions(3) = ".model"
+                Extensions(4) = ".model_archive"
+                Extensions(5) = ".cascade"
+                Extensions(6) = ".cascade_archive"
+                Extensions(7) = ".parameter"
+                Extensions(8) = ".raw"
+                Extensions(9) = ".nrm"
+                Extensions(10) = ".sumofparameters"
                 ' Each index writes the same .snp extension into two slots. Index 1 fills 11 and
                 ' 12, and index 8 fills 25 and 26, the last of the 27 slots.
                 For index As Integer = 1 To 8
-                    SetFileExtensions(2 * index + 9) = ".s" & index.ToString() & "p"
-                    SetFileExtensions(2 * index + 10) = ".s" & index.ToString() & "p"
+                    Extensions(2 * index + 9) = ".s" & index.ToString() & "p"
+                    Extensions(2 * index + 10) = ".s" & index.ToString() & "p"
                 Next index
+                Return Extensions
             End Get
         End Property
         Public Function getRealMatrix(ByVal MechValues() As Object, ByVal MechanismList1 As MechanismList, ByVal MultipleModelInput() As Object) As Object()
@@ -449,14 +450,15 @@ Partial Public Module PostProcessorModule
 
         ReadOnly Property getNameList() As String()
             Get
-                ' Assigning to the property name inside Get sets the returned array. It has 21
+                ' The returned array has 21
                 ' entries: index 0 is the count parameter and indexes 1 to 20 are the wave file
-                ' slots.
-                ReDim getNameList(20)
-                getNameList(0) = "Number of active wave files (.parameter)"
+                ' slots. (Indexing the property name inside Get would call the property itself.)
+                Dim Names(20) As String
+                Names(0) = "Number of active wave files (.parameter)"
                 For index As Integer = 1 To 20
-                    getNameList(index) = "Wave file " & index.ToString() & " (.wnp)"
+                    Names(index) = "Wave file " & index.ToString() & " (.wnp)"
                 Next index
+                Return Names
             End Get
         End Property
         ReadOnly Property SetFileExtensions() As String()
