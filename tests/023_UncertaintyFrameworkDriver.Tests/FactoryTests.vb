@@ -16,12 +16,15 @@ Public Class FactoryTests
     Public Sub EveryItemOfThePostProcessorListsReachesItsPostProcessor()
         Dim f As New PostProcessor.PostProcessor
         f.Show()
+        Dim ModelGroup As ComboBox = ControlOf(Of ComboBox)(f, "ModelGroup")
         Dim ModelType As ComboBox = ControlOf(Of ComboBox)(f, "ModelType")
         For g As Integer = 0 To Expected.Length - 1
-            f.StartNewMenu(g, 0)
+            ' Picked as a user does: the group, then each type of the group.
+            ModelGroup.SelectedIndex = g + 1
+            ModelGroup.SelectedIndex = g
             Assert.Equal(Expected(g).Length, ModelType.Items.Count)
             For t As Integer = 0 To Expected(g).Length - 1
-                f.StartNewMenu(g, t)
+                ModelType.SelectedIndex = t
                 Dim Doc As New XmlDocument
                 MenuModule.SaveMenu(f, f.Controls.OfType(Of MenuStrip).First, Nothing, "MenuItem", Doc)
                 Dim Model As Object = PostProcessorModule.myPostProcessorModel(Doc, "")
