@@ -305,7 +305,8 @@ Partial Public Class PostProcessor
         flvHorizFiles.NameList = NameList
 
         Dim DescriptionList() As String = MyModel1.getDescription()
-        ModelDescription.Lines = DescriptionList
+        ' Mono's TextBox.Lines throws on a Nothing line (the descriptions use Nothing for blank lines).
+        ModelDescription.Lines = Array.ConvertAll(DescriptionList, Function(Line) If(Line, ""))
         ' ModelName must be filled before CheckFrequencies runs, because an empty name blocks
         ' running.
         ModelName.Text = CStr(MyModel1.getTitle())
