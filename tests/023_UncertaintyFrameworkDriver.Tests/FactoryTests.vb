@@ -2,7 +2,8 @@
 ' that item.
 Public Class FactoryTests
     ' Per group (ModelGroup index), the class of each ModelType item in list order.
-    Private Shared ReadOnly Expected As String()() = {
+    Private Shared Function ExpectedClasses() As String()()
+        Return {
         New String() {"FitMeasuredData", "AddUncertainties", "CalibrationComparison", "SParamErrors", "ConvertToErrorBox", "AddUncertainties_Switch", "Interpolate", "AdjustCouplingCoef", "TranslateOnePortNISTsparams", "TranslateTwoPortNISTsparams", "RWBImpedanceNormalization", "RWBImpedanceNormalization_withEpsEff", "IBM_Open_Short", "Cyteto_TLineDeembed", "Run_ICCAP", "FitMeasuredDataBetter", "Run_ADS_Deembed", "Run_ADS_Improved", "Extract_w1p_from_wnp", "WnP_To_SnP_Improved", "CapacitanceFit", "NotAvailable", "Cascade_S4Ps", "ImpedanceNormalization", "Extract_s1p_from_snp", "Calibrate_source_from_wnp", "NotAvailable", "NotAvailable", "s2p_from_two_s1ps", "InternalCouplingModel", "InternalCouplingModel_MultiPort"},
         New String() {"AdapterRemoval", "AdapterRemoval_BP", "AdapterRemoval_STD"},
         New String() {"EpsilonRfomCPW_Telvidor", "TanD_From_Epsilon", "MUT_Song", "MUT_Taltaren", "TxLineParams_from_CPW"},
@@ -11,9 +12,11 @@ Public Class FactoryTests
         New String() {"SourceCalibratesReceiver", "ReceiverCalibratesSource", "FrequencyToTime", "TimeToFrequency", "EOSPowerNormalization", "FrequencyToTime_FFT", "TimeToFrequency_FFT", "SourceReceiverAdapterAddition", "SourceCalibratesReceiver_withAutoCor", "AgilentVSA_EVM", "TektronixFit", "EOS", "PELSALIO_EVM", "Modulated_Signal_Generator", "HeterodyneMismatchCorrection", "PulseParameters"},
         New String() {"NormalizedPowers", "IFFT_TimeDelayProfile", "FFT_TimeDelayProfile", "PairGain", "PDP", "AddUncertaintiesToReverb", "PDP_TemporalInput", "ThreeAntennaMethod_Gain", "ReceiverCalibratesRadiatingSource"},
         New String() {"FitMeasuredData", "Interpolate", "CombineFilesWithFrequencyBreakpoint", "FitMeasuredDataBetter", "MatLab", "NotAvailable", "Z0Gamma", "RLGC", "AddNewErrors", "BuildMatrix", "LinearFit", "wnp_to_vi", "vi_to_w1p", "MatLab_Improved", "MatLab_Improved", "RWBImpedance_withEpsEff", "ReadMDIF", "Z0_from_GammaRL", "CombineExperiments"}}
+    End Function
 
     <Fact>
     Public Sub EveryItemOfThePostProcessorListsReachesItsPostProcessor()
+        Dim Expected As String()() = ExpectedClasses()
         Dim f As New PostProcessor.PostProcessor
         f.Show()
         Dim ModelGroup As ComboBox = ControlOf(Of ComboBox)(f, "ModelGroup")
