@@ -347,18 +347,19 @@ Partial Public Module PostProcessorModule
         End Property
         Public ReadOnly Property GetOutputNames() As String()
             Get
+                Dim Names() As String = Nothing
                 'This is an optional property.
                 'Leave the subroutine in the class module but don't fill it in if
                 ' you want default naming
                 'Otherwise fill it in.
 
-                ReDim GetOutputNames(myNumberDUTs)
+                ReDim Names(myNumberDUTs)
                 ' Index 0 names the coupling solution and 1..N name the corrected DUTs, matching
                 ' the order of the array returned by CalibrateDUTs.
-                GetOutputNames(0) = "\CouplingCorrection"
+                Names(0) = "\CouplingCorrection"
                 If myNumberDUTs > 0 Then
                     For i = 1 To myNumberDUTs
-                        GetOutputNames(i) = "\CorrectedDUT" & i.ToString
+                        Names(i) = "\CorrectedDUT" & i.ToString
                     Next
 
                 End If
@@ -366,6 +367,7 @@ Partial Public Module PostProcessorModule
 
                 'Optional
                 'if you do not put in this routine,there is default behavior
+                GetOutputNames = Names
             End Get
 
         End Property

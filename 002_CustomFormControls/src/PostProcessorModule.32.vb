@@ -425,9 +425,11 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getDescription() As String()
             Get
-                getDescription = New String(2) {}
-                getDescription(0) = "This post processor normalizes an EOS waveform to the total energy in the pulse."
-                getDescription(2) = "Authored by Welvera Zalrano."
+                Dim Lines() As String = Nothing
+                Lines = New String(2) {}
+                Lines(0) = "This post processor normalizes an EOS waveform to the total energy in the pulse."
+                Lines(2) = "Authored by Welvera Zalrano."
+                getDescription = Lines
             End Get
         End Property
 
@@ -662,11 +664,13 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getDescription() As String()
             Get
-                getDescription = New String(4) {}
-                getDescription(0) = "This post processor uses the Agilent VSA software* or the Tektronix SignalVu software* to find the EVM of the input waveforms."
-                getDescription(1) = "The Agilent VSA Software results must be in trace D. The post-processor results are organized as follows: 1-EvmRms, 2-EvmPeak, 3-MagErrRms, 4-MagErrPeak, 5-PhaseErrRms, 6-PhaseErrPeak, 7-SigToNoise, 8-FreqErr (Hz), 9-IqOffset, 10-QuadErr, 11-IqGainImbalance"
-                getDescription(3) = "Written by Welvera Zalrano. "
-                getDescription(4) = "*PELSALIO does not endorse commercial products. Other products may work as well or better."
+                Dim Lines() As String = Nothing
+                Lines = New String(4) {}
+                Lines(0) = "This post processor uses the Agilent VSA software* or the Tektronix SignalVu software* to find the EVM of the input waveforms."
+                Lines(1) = "The Agilent VSA Software results must be in trace D. The post-processor results are organized as follows: 1-EvmRms, 2-EvmPeak, 3-MagErrRms, 4-MagErrPeak, 5-PhaseErrRms, 6-PhaseErrPeak, 7-SigToNoise, 8-FreqErr (Hz), 9-IqOffset, 10-QuadErr, 11-IqGainImbalance"
+                Lines(3) = "Written by Welvera Zalrano. "
+                Lines(4) = "*PELSALIO does not endorse commercial products. Other products may work as well or better."
+                getDescription = Lines
             End Get
         End Property
 

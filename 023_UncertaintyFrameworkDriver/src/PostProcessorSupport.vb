@@ -204,28 +204,32 @@ Public Class PostProcessorSupport
 
     Public ReadOnly Property getConditionLocations() As Integer()
         Get
+            Dim Locations() As Integer = Nothing
             ' Returns a copy so callers cannot change the stored array; an empty or missing list
             ' gives Nothing, not an empty array.
             getConditionLocations = Nothing
             If Not IsNothing(myConditionLocations) AndAlso myConditionLocations.Count > 0 Then
-                ReDim getConditionLocations(myConditionLocations.Count - 1)
+                ReDim Locations(myConditionLocations.Count - 1)
                 For i1 As Integer = 0 To myConditionLocations.Count - 1
-                    getConditionLocations(i1) = myConditionLocations(i1)
+                    Locations(i1) = myConditionLocations(i1)
                 Next i1
             End If
+            getConditionLocations = Locations
         End Get
     End Property
 
     Public ReadOnly Property getConditionNameList() As String()
         Get
+            Dim Names() As String = Nothing
             ' Same copy rule as getConditionLocations: Nothing when the list is empty.
             getConditionNameList = Nothing
             If Not IsNothing(myConditionNameList) AndAlso myConditionNameList.Count > 0 Then
-                ReDim getConditionNameList(myConditionNameList.Count - 1)
+                ReDim Names(myConditionNameList.Count - 1)
                 For i1 As Integer = 0 To myConditionNameList.Count - 1
-                    getConditionNameList(i1) = myConditionNameList(i1)
+                    Names(i1) = myConditionNameList(i1)
                 Next i1
             End If
+            getConditionNameList = Names
         End Get
     End Property
 
