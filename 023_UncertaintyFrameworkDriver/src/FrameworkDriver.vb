@@ -284,7 +284,7 @@ Public Class FrameworkDriver
             End If
             ' Long messages are cut to 250 characters before being shown in the dialog.
             If myErrorMessage.Count > 250 Then
-                myErrorMessage = Left(myErrorMessage, 250) & vbCrLf & " ..."
+                myErrorMessage = Strings.Left(myErrorMessage, 250) & vbCrLf & " ..."
             End If
             If MsgBox(myErrorMessage, MsgBoxStyle.OkCancel + MsgBoxStyle.Information, "Continue anyway?") = vbCancel Then
                 myToolStripDelegate.Invoke("Exited with error.", 0, 100)
@@ -488,7 +488,7 @@ Public Class FrameworkDriver
                         If AllMechanismList(LoopNum).FatalError Then
                             Dim myErrorMessage As String = AllMechanismList(LoopNum).ErrorReport
                             If myErrorMessage.Count > 100 Then
-                                myErrorMessage = Left(myErrorMessage, 80) & vbCrLf & " ..."
+                                myErrorMessage = Strings.Left(myErrorMessage, 80) & vbCrLf & " ..."
                             End If
                             If MsgBox(myErrorMessage, MsgBoxStyle.OkCancel + MsgBoxStyle.Information, "Continue?") = vbCancel Then
                                 myToolStripDelegate.Invoke("Exited with error.", 0, 100)
@@ -589,7 +589,7 @@ Public Class FrameworkDriver
                     If AllMechanismList(LoopNum).FatalError Then
                         Dim myErrorMessage As String = AllMechanismList(LoopNum).ErrorReport
                         If myErrorMessage.Count > 100 Then
-                            myErrorMessage = Left(myErrorMessage, 80) & vbCrLf & " ..."
+                            myErrorMessage = Strings.Left(myErrorMessage, 80) & vbCrLf & " ..."
                         End If
                         If MsgBox(myErrorMessage, MsgBoxStyle.OkCancel + MsgBoxStyle.Information, "Continue?") = vbCancel Then
                             myToolStripDelegate.Invoke("Exited with error.", 0, 100)
@@ -830,6 +830,7 @@ Public Class FrameworkDriver
         If MechanismList1.ErrorReport <> "" Then
             FinalErrorMessage = FinalErrorMessage & vbCrLf & MechanismList1.ErrorReport
         End If
+        myErrorReport = myErrorReport & FinalErrorMessage
         If FinalErrorMessage = "" Then
             myToolStripDelegate.Invoke("Results in " & ResultsDirectory_Text & ".", 0, 100)
             If myFrequencyListOverride Then
@@ -840,7 +841,7 @@ Public Class FrameworkDriver
             System.Windows.Forms.Application.DoEvents()
             MsgBox("Errors reported when calculating perturbed results!", MsgBoxStyle.Exclamation, "Framework Driver")
             If FinalErrorMessage.Count > 100 Then
-                FinalErrorMessage = Left(FinalErrorMessage, 80) & vbCrLf & " ..."
+                FinalErrorMessage = Strings.Left(FinalErrorMessage, 80) & vbCrLf & " ..."
             End If
             MsgBox(FinalErrorMessage, MsgBoxStyle.Exclamation, "Framework Driver")
         End If
@@ -946,6 +947,7 @@ Public Class FrameworkDriver
     ''' list.
     ''' </summary>
     Public Sub CalculatePostProcessorResult(ByRef doc As XmlDocument, ByVal CalculationName As String, Optional ByVal OptionalResultsDirectory As String = "", Optional ByVal OptionalEpsEffR As Double = 0.0#, Optional ByVal OptionalEpsEffI As Double = 0.0#, Optional ByVal OptionalNumberOfMonteCarloSimulations As Integer = -1)
+        myErrorReport = ""
         Dim RootElem = doc.DocumentElement
         Dim ControlElem As XmlElement = RootElem.SelectSingleNode("Controls/MultipleMeasurements")
         Dim DoMultipleMeasurementssList As Boolean = False
