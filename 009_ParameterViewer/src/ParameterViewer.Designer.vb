@@ -284,7 +284,7 @@ Partial Class ParameterViewer
         'Units
         '
         Me.Units.FormattingEnabled = True
-        Me.Units.Items.AddRange(New Object() {"Unitless", "cm", "mm", "um", "GHz", "pF", "nH", "ohm", "mho", "pF/cm", "ns", "ps"})
+        Me.Units.Items.AddRange(New Object() {"Unitless", "cm", "mm", "um", "GHz", "pF", "nH", "ohm", "mho", "pF/cm", "ns", "ps", "mV", "mA", "mW"})
         Me.Units.Location = New System.Drawing.Point(135, 16)
         Me.Units.Margin = New System.Windows.Forms.Padding(2)
         Me.Units.Name = "Units"
@@ -844,7 +844,7 @@ Partial Class ParameterViewer
         Me.FileSystemWatcher1.Filter = "*.parameter"
         Me.FileSystemWatcher1.IncludeSubdirectories = True
         Me.FileSystemWatcher1.NotifyFilter = System.IO.NotifyFilters.LastWrite
-        Me.FileSystemWatcher1.Path = "c:\"
+        Me.FileSystemWatcher1.Path = If(System.IO.Directory.Exists("c:\"), "c:\", System.Environment.GetFolderPath(System.Environment.SpecialFolder.UserProfile))
         Me.FileSystemWatcher1.SynchronizingObject = Me
         '
         'TableLayoutPanel1

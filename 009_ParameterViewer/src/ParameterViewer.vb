@@ -114,21 +114,21 @@ Public Class ParameterViewer
                 ' the menu file.
                 CurrentSaveDirectory = System.IO.Path.GetDirectoryName(SaveFileDialog1.FileName)
                 Dim SW As New System.IO.StreamWriter(SaveFileDialog1.FileName)
-                ' Each preamble line is padded with 15 commas to reach the 16 columns of the
+                ' Each preamble line is padded with 16 commas to reach the 17 columns of the
                 ' header row.
-                SW.WriteLine("PELSALIO Microwave Uncertainty Framework: Parameter Viewer,,,,,,,,,,,,,,,")
-                SW.WriteLine("File name: " & SaveFileDialog1.FileName & ",,,,,,,,,,,,,,,")
-                SW.WriteLine("Name,Location,Mean value,Dist limits,Dist type,Random,Optimize,Description,Numeric mean,Units,Conversion factor,Numeric distribution limit,Mechanism name,Upper Gaussian limit,Lower Gaussian limit,OverrideUniqueName")
+                SW.WriteLine("PELSALIO Microwave Uncertainty Framework: Parameter Viewer,,,,,,,,,,,,,,,,")
+                SW.WriteLine("File name: " & SaveFileDialog1.FileName & ",,,,,,,,,,,,,,,,")
+                SW.WriteLine("Name,Location,Mean value,Dist limits,Dist type,Deg. of freedom,Random,Optimize,Description,Numeric mean,Units,Conversion factor,Numeric distribution limit,Mechanism name,Upper Gaussian limit,Lower Gaussian limit,OverrideUniqueName")
                 SW.WriteLine("")
                 If Me.flvHorizFiles.Items.Count > 0 Then
                     For I As Integer = 0 To Me.flvHorizFiles.Items.Count - 1
                         Dim TextStr As String = ""
-                        ' Columns 0 to 14 each take a trailing comma and column 15 ends the row.
-                        ' That gives 16 fields and 15 commas per line, matching the header.
-                        For J As Integer = 0 To 14
+                        ' Columns 0 to 15 each take a trailing comma and column 16 ends the row.
+                        ' That gives 17 fields and 16 commas per line, matching the header.
+                        For J As Integer = 0 To 15
                             TextStr &= Me.flvHorizFiles.Items.Item(I).SubItems(J).Text & ","
                         Next
-                        TextStr &= Me.flvHorizFiles.Items.Item(I).SubItems(15).Text
+                        TextStr &= Me.flvHorizFiles.Items.Item(I).SubItems(16).Text
                         SW.WriteLine(TextStr)
                     Next
                 Else
@@ -243,7 +243,7 @@ Public Class ParameterViewer
             For I As Integer = 0 To flvHorizFiles.Items.Count - 1
                 ' A row matches when its Location column, SubItems(1), equals the changed path
                 ' ignoring case. The watcher reports LastWrite changes to .parameter files
-                ' anywhere under c:\.
+                ' anywhere under c:\ (under the user's folder where there is no c:\).
                 If flvHorizFiles.Items.Item(I).SubItems(1).Text.ToLower = FullPath.ToLower Then
                     flvHorizFiles.Items.Item(I).Remove()
                     If My.Computer.FileSystem.FileExists(FullPath) Then
@@ -261,7 +261,7 @@ Public Class ParameterViewer
         DescriptiveName.Text = TextBox1.Text
         MechanismValue.Text = TextBox2.Text
         ' The index is copied by position, so both lists must keep the same order. Units holds the
-        ' first 12 of ComboBox1's 15 entries.
+        ' same 15 entries as ComboBox1.
         Units.SelectedIndex = ComboBox1.SelectedIndex
         DistributionLimits.Text = TextBox3.Text
         ' DistributionType and ComboBox2 hold the same six entries in the same order.
