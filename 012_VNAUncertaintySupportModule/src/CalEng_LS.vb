@@ -142,10 +142,9 @@ Public Class CalEng_LS
                         ' Ideal thru: S11=S22=0 and S21=S12=1. The _thru columns T11/T31/T13/T33
                         ' hold the defined S-parameters and T12/T32/T14/T34 the measured ones;
                         ' TFromS converts them later.
-                        T11_thru.Vector(thr_cnt).Fill(toComplex(0, 0), 1, -1, 1, -1)
-                        T31_thru.Vector(thr_cnt).Fill(toComplex(1, 0), 1, -1, 1, -1)
-                        T13_thru.Vector(thr_cnt).Fill(toComplex(1, 0), 1, -1, 1, -1)
-                        T33_thru.Vector(thr_cnt).Fill(toComplex(0, 0), 1, -1, 1, -1)
+                        For f As Integer = 1 To T11_thru.NRows
+                            T11_thru(f, thr_cnt) = toComplex(0, 0) : T31_thru(f, thr_cnt) = toComplex(1, 0) : T13_thru(f, thr_cnt) = toComplex(1, 0) : T33_thru(f, thr_cnt) = toComplex(0, 0)
+                        Next
                         'Measured T-Parameters of thru
 
                         VNA_Meas = myCalibrationMeasurements(i - 1).getSParams(MechanismList1)

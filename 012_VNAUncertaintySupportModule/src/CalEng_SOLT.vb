@@ -303,7 +303,9 @@ Imports Complex_Number_Class
             ReciprocalStandCount = 0
             If HasReciprocalThru = True Then
                 For myStd = 1 To myCalibrationModels.Count ' For a 4-receiver instrument
-                    ' In this branch only Thru and Reciprocal thru advance the counter.
+                    ' Attenuators advance the counter too, as in the fill loop, so each thru reads its own
+                    ' stored data; only Thru and Reciprocal thru are used in this branch.
+                    If myIgnoreCalibrationModels(myStd - 1) = False And (myCalibrationStdTypes(myStd - 1) = "Attenuator (S21 only)" Or myCalibrationStdTypes(myStd - 1) = "Attenuator (S12 only)") Then ReciprocalStandCount += 1
                     If myIgnoreCalibrationModels(myStd - 1) = False And ((myCalibrationStdTypes(myStd - 1) = "Thru") Or myCalibrationStdTypes(myStd - 1) = "Reciprocal thru") Then
                         ReciprocalStandCount += 1
                         Dim Shared_Thru_S11_Num As New Complex(Numerical_thru(ReciprocalStandCount).Element(myFrequency, 4), Numerical_thru(ReciprocalStandCount).Element(myFrequency, 5))

@@ -8,7 +8,7 @@ Imports System.Windows.Forms
 ''' terms and isolation terms.
 ''' </summary>
 Public Class CalEng_StatistiCAL
-    Implements CalibrationEngine
+    Inherits CalibrationEngine : Implements CalibrationEngine1
 
     ''' <summary>
     ''' Description of the Calibration Engine
@@ -112,7 +112,7 @@ Public Class CalEng_StatistiCAL
     ''' yet, then opens that menu for editing. Process.Start with only a file name opens it with the
     ''' program associated with .scm files.
     ''' </summary>
-    Public Sub InitializeMenu(ByVal InitalizeDirectory As String, ByVal InitializeMenu As Integer, ByVal MechanismList1 As Complex_Number_Class.MechanismList) Implements CalibrationEngine.InitializeMenu
+    Public Sub InitializeMenu(ByVal InitalizeDirectory As String, ByVal InitializeMenu As Integer, ByVal MechanismList1 As Complex_Number_Class.MechanismList) Implements CalibrationEngine1.InitializeMenu
         If Not My.Computer.FileSystem.DirectoryExists(InitalizeDirectory) Then
             My.Computer.FileSystem.CreateDirectory(InitalizeDirectory)
         End If
@@ -157,11 +157,11 @@ Public Class CalEng_StatistiCAL
         ' This is a phase in degrees, -360 * f * delay, evaluated only at the first frequency
         ' point, with the frequency column taken in GHz. Example: 1 GHz and 3 cm give -360 * 1e9 *
         ' 1.0007e-10 = -36.03 degrees.
-        OffsetDelay = -360 * MechanismList1.FrequencyList.get_Element(1, 1) * 1000000000.0 * MechanismList1.FixtureLength1 * 0.01 / 299792458
+        OffsetDelay = -360 * MechanismList1.FrequencyList.Element(1, 1) * 1000000000.0 * MechanismList1.FixtureLength1 * 0.01 / 299792458
         MyLine = "0 0 0 1 " & OffsetDelay.ToString & " " & OffsetLength.ToString & " 1 " & OffsetDelay.ToString & " " & OffsetLength.ToString & " 0 0 0"
         StreamWriteMenu.WriteLine(MyLine)
         OffsetLength = MechanismList1.FixtureLength2 * 0.01 / 299792458 * 1000000000000.0 ' In ps
-        OffsetDelay = -360 * MechanismList1.FrequencyList.get_Element(1, 1) * 1000000000.0 * MechanismList1.FixtureLength2 * 0.01 / 299792458
+        OffsetDelay = -360 * MechanismList1.FrequencyList.Element(1, 1) * 1000000000.0 * MechanismList1.FixtureLength2 * 0.01 / 299792458
         MyLine = "0 0 0 1 " & OffsetDelay.ToString & " " & OffsetLength.ToString & " 1 " & OffsetDelay.ToString & " " & OffsetLength.ToString & " 0 0 0"
         StreamWriteMenu.WriteLine(MyLine)
         MyLine = ""
@@ -515,7 +515,7 @@ Public Class CalEng_StatistiCAL
                 Dim CalAddressTotal As String = myRootPath & "\" & myCalibrationModelNames(CalMeasurement - 1) & "_Meas" & CalMeasurement.ToString & ".s2p"
                 Dim RealMeas As RealMatrix = New RealMatrix(MechanismList1.FrequencyList.NRows, 9, ".s2p")
                 Dim MeasError As RealMatrix = New RealMatrix(MechanismList1.FrequencyList.NRows, 9, ".s2p")
-                MeasError.set_Vector(1, (MechanismList1.FrequencyList))
+                MeasError.Vector(1) = (MechanismList1.FrequencyList)
                 MeasError.InitializeAsSParams()
                 RealMeas = myCalibrationMeasurements(CalMeasurement - 1).getSParams(MechanismList1)
                 ' LineFound is set only by .w2p data, and it controls the dummy switch-terms entry
@@ -546,7 +546,7 @@ Public Class CalEng_StatistiCAL
                     MeasError.Calibrate(MechanismList1, InternalCrosstalkModel)
                     Dim CalibratedMeas As New RealMatrix(MechanismList1.FrequencyList.NRows, 9, ".s2p")
                     CalibratedMeas = (MeasError + (EquivalentDefinition(myCalibrationModels(CalMeasurement - 1), MechanismList1, -1, -1) - InitialModels(CalMeasurement - 1)))
-                    CalibratedMeas.set_Vector(1, MechanismList1.FrequencyList)
+                    CalibratedMeas.Vector(1) = MechanismList1.FrequencyList
                     CalibratedMeas.DataType = ".s2p"
                     MeasError = CalibratedMeas
                     MeasError.UnCalibrate(MechanismList1, InternalCrosstalkModel)
@@ -622,7 +622,7 @@ Public Class CalEng_StatistiCAL
                 CalibrationNotesArray(3) = "0"
                 Dim TempString As String = myRootPath & "\DummySwitch_Meas" & CalMeasurement.ToString & ".s2p"
                 Dim RealMeas As New RealMatrix(MechanismList1.FrequencyList.NRows, 9, ".s2p")
-                RealMeas.set_Vector(1, MechanismList1.FrequencyList)
+                RealMeas.Vector(1) = MechanismList1.FrequencyList
                 RealMeas.Write(TempString, Nothing)
                 StreamWriteLine += 1
                 StreamWriteMenu.WriteLine(TempString)
@@ -692,7 +692,7 @@ Public Class CalEng_StatistiCAL
     ''' Hides and quits the program, runs two rounds of collection and finalization, and then
     ''' releases the COM object.
     ''' </summary>
-    Sub CloseEngine() Implements CalibrationEngine.CloseEngine
+    Sub CloseEngine() Implements CalibrationEngine1.CloseEngine
         If Not StCal Is Nothing Then
             StCal.HideStatistiCAL()
             StCal.QuitStatistiCAL()
@@ -710,7 +710,7 @@ Public Class CalEng_StatistiCAL
     ''' reads back the switch and isolation terms, and stores the epsilon columns and the 4-port
     ''' solution in MechanismList1. Any exception ends the call with FatalError set.
     ''' </summary>
-    Sub RunCalibration(ByVal SimulationCount As Integer, ByVal myInitializeMenuFile As String, ByVal myRootPath As String, ByVal myFinalResultsPath As String, ByRef MechanismList1 As Complex_Number_Class.MechanismList) Implements CalibrationEngine.RunCalibration
+    Sub RunCalibration(ByVal SimulationCount As Integer, ByVal myInitializeMenuFile As String, ByVal myRootPath As String, ByVal myFinalResultsPath As String, ByRef MechanismList1 As Complex_Number_Class.MechanismList) Implements CalibrationEngine1.RunCalibration
         Dim MenuFileI As String
         Dim MenuFileO As String
         Dim MyNow As DateTime
@@ -824,9 +824,9 @@ Public Class CalEng_StatistiCAL
             SolutionArray = New RealMatrix(MechanismList1.FrequencyList.NRows, 41, ".solution")
             Read(SolutionArray, SolutionLocation, Nothing, True)
             ErrorCoefficientTermsArray = New RealMatrix(MechanismList1.FrequencyList.NRows, 3, "")
-            ErrorCoefficientTermsArray.set_Vector(1, (SolutionArray.get_Vector(1)))
-            ErrorCoefficientTermsArray.set_Vector(2, (SolutionArray.get_Vector(16)))
-            ErrorCoefficientTermsArray.set_Vector(3, (SolutionArray.get_Vector(17)))
+            ErrorCoefficientTermsArray.Vector(1) = (SolutionArray.Vector(1))
+            ErrorCoefficientTermsArray.Vector(2) = (SolutionArray.Vector(16))
+            ErrorCoefficientTermsArray.Vector(3) = (SolutionArray.Vector(17))
             MechanismList1.EpsEff = ErrorCoefficientTermsArray
 
             FourPortSolutionArray = New RealMatrix(MechanismList1.FrequencyList.NRows, 33, ".s4p")
@@ -836,24 +836,24 @@ Public Class CalEng_StatistiCAL
                 Dim TheSP1 As RealMatrix = New RealMatrix(MechanismList1.FrequencyList.NRows, 9, ".s2p")
                 Dim TheSolutionArray As RealMatrix = New RealMatrix(MechanismList1.FrequencyList.NRows, 41, ".solution")
                 Read(TheSolutionArray, SolutionLocation, Nothing, True)
-                TheSP1.set_Vector(1, (TheSolutionArray.get_Vector(1)))
-                TheSP1.set_Vector(2, (TheSolutionArray.get_Vector(2)))
-                TheSP1.set_Vector(3, (TheSolutionArray.get_Vector(3)))
-                TheSP1.set_Vector(8, (TheSolutionArray.get_Vector(4)))
-                TheSP1.set_Vector(9, (TheSolutionArray.get_Vector(5)))
-                TheSP1.set_Vector(4, (TheSolutionArray.get_Vector(6)))
-                TheSP1.set_Vector(5, (TheSolutionArray.get_Vector(7)))
-                TheSP1.set_Vector(6, (TheSolutionArray.get_Vector(6)))
-                TheSP1.set_Vector(7, (TheSolutionArray.get_Vector(7)))
+                TheSP1.Vector(1) = (TheSolutionArray.Vector(1))
+                TheSP1.Vector(2) = (TheSolutionArray.Vector(2))
+                TheSP1.Vector(3) = (TheSolutionArray.Vector(3))
+                TheSP1.Vector(8) = (TheSolutionArray.Vector(4))
+                TheSP1.Vector(9) = (TheSolutionArray.Vector(5))
+                TheSP1.Vector(4) = (TheSolutionArray.Vector(6))
+                TheSP1.Vector(5) = (TheSolutionArray.Vector(7))
+                TheSP1.Vector(6) = (TheSolutionArray.Vector(6))
+                TheSP1.Vector(7) = (TheSolutionArray.Vector(7))
                 Write(TheSP1, myFinalResultsPath & "\SP1.txt", Nothing)
-                TheSP1.set_Vector(2, (TheSolutionArray.get_Vector(8)))
-                TheSP1.set_Vector(3, (TheSolutionArray.get_Vector(9)))
-                TheSP1.set_Vector(8, (TheSolutionArray.get_Vector(10)))
-                TheSP1.set_Vector(9, (TheSolutionArray.get_Vector(11)))
-                TheSP1.set_Vector(4, (TheSolutionArray.get_Vector(12)))
-                TheSP1.set_Vector(5, (TheSolutionArray.get_Vector(13)))
-                TheSP1.set_Vector(6, (TheSolutionArray.get_Vector(12)))
-                TheSP1.set_Vector(7, (TheSolutionArray.get_Vector(13)))
+                TheSP1.Vector(2) = (TheSolutionArray.Vector(8))
+                TheSP1.Vector(3) = (TheSolutionArray.Vector(9))
+                TheSP1.Vector(8) = (TheSolutionArray.Vector(10))
+                TheSP1.Vector(9) = (TheSolutionArray.Vector(11))
+                TheSP1.Vector(4) = (TheSolutionArray.Vector(12))
+                TheSP1.Vector(5) = (TheSolutionArray.Vector(13))
+                TheSP1.Vector(6) = (TheSolutionArray.Vector(12))
+                TheSP1.Vector(7) = (TheSolutionArray.Vector(13))
                 Write(TheSP1, myFinalResultsPath & "\SP2.txt", Nothing)
                 MechanismList1.SP1 = myFinalResultsPath & "\SP1.txt"
                 MechanismList1.SP2 = myFinalResultsPath & "\SP2.txt"
@@ -864,29 +864,30 @@ Public Class CalEng_StatistiCAL
                 PreResultS4.Fill(MechanismList1.PreSolution)
                 For I = 1 To MechanismList1.FrequencyList.NRows
                     Dim ReflectRatio As Complex_Number_Class.Complex
-                    Dim ForwardToss As Complex_Number_Class.Complex = New Complex_Number_Class.Complex(ForwardS4.get_Element(I, 6), ForwardS4.get_Element(I, 7))
-                    Dim PreResult As Complex_Number_Class.Complex = New Complex_Number_Class.Complex(PreResultS4.get_Element(I, 6), PreResultS4.get_Element(I, 7))
+                    Dim ForwardToss As Complex_Number_Class.Complex = New Complex_Number_Class.Complex(ForwardS4.Element(I, 6), ForwardS4.Element(I, 7))
+                    Dim PreResult As Complex_Number_Class.Complex = New Complex_Number_Class.Complex(PreResultS4.Element(I, 6), PreResultS4.Element(I, 7))
                     Dim WrongForNow As Complex_Number_Class.Complex = New Complex_Number_Class.Complex(0, 0)
                     ReflectRatio = ForwardToss / PreResult
                     If ReflectRatio.Re < 0 Then
-                        ForwardS4.set_Element(I, 6, -ForwardS4.get_Element(I, 6))
-                        ForwardS4.set_Element(I, 7, -ForwardS4.get_Element(I, 7))
-                        ForwardS4.set_Element(I, 8, -ForwardS4.get_Element(I, 8))
-                        ForwardS4.set_Element(I, 9, -ForwardS4.get_Element(I, 9))
-                        ForwardS4.set_Element(I, 14, -ForwardS4.get_Element(I, 14))
-                        ForwardS4.set_Element(I, 15, -ForwardS4.get_Element(I, 15))
-                        ForwardS4.set_Element(I, 16, -ForwardS4.get_Element(I, 16))
-                        ForwardS4.set_Element(I, 17, -ForwardS4.get_Element(I, 17))
-                        ForwardS4.set_Element(I, 18, -ForwardS4.get_Element(I, 18))
-                        ForwardS4.set_Element(I, 19, -ForwardS4.get_Element(I, 19))
-                        ForwardS4.set_Element(I, 20, -ForwardS4.get_Element(I, 20))
-                        ForwardS4.set_Element(I, 21, -ForwardS4.get_Element(I, 21))
-                        ForwardS4.set_Element(I, 26, -ForwardS4.get_Element(I, 26))
-                        ForwardS4.set_Element(I, 27, -ForwardS4.get_Element(I, 27))
-                        ForwardS4.set_Element(I, 28, -ForwardS4.get_Element(I, 28))
-                        ForwardS4.set_Element(I, 29, -ForwardS4.get_Element(I, 29))
+                        ForwardS4.Element(I, 6) = -ForwardS4.Element(I, 6)
+                        ForwardS4.Element(I, 7) = -ForwardS4.Element(I, 7)
+                        ForwardS4.Element(I, 8) = -ForwardS4.Element(I, 8)
+                        ForwardS4.Element(I, 9) = -ForwardS4.Element(I, 9)
+                        ForwardS4.Element(I, 14) = -ForwardS4.Element(I, 14)
+                        ForwardS4.Element(I, 15) = -ForwardS4.Element(I, 15)
+                        ForwardS4.Element(I, 16) = -ForwardS4.Element(I, 16)
+                        ForwardS4.Element(I, 17) = -ForwardS4.Element(I, 17)
+                        ForwardS4.Element(I, 18) = -ForwardS4.Element(I, 18)
+                        ForwardS4.Element(I, 19) = -ForwardS4.Element(I, 19)
+                        ForwardS4.Element(I, 20) = -ForwardS4.Element(I, 20)
+                        ForwardS4.Element(I, 21) = -ForwardS4.Element(I, 21)
+                        ForwardS4.Element(I, 26) = -ForwardS4.Element(I, 26)
+                        ForwardS4.Element(I, 27) = -ForwardS4.Element(I, 27)
+                        ForwardS4.Element(I, 28) = -ForwardS4.Element(I, 28)
+                        ForwardS4.Element(I, 29) = -ForwardS4.Element(I, 29)
                     End If
                 Next
+                FourPortSolutionArray.Fill(ForwardS4)
             End If
             ' The solution from this run becomes the reference compared against in the next run.
             MechanismList1.PreSolution = FourPortSolutionArray

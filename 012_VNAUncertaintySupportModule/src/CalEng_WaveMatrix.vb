@@ -4,7 +4,7 @@
 ''' <remarks>There should be no error handler on this function.</remarks>
 <Serializable()> _
 Public Class CalEng_WaveMatrix
-    Implements CalibrationEngine
+    Inherits CalibrationEngine
 
     ''' <summary>
     ''' A new array is built on every call, so a caller that edits the returned lines cannot change
@@ -74,13 +74,13 @@ Public Class CalEng_WaveMatrix
         End Get
     End Property
 
-    Public Sub CloseEngine() Implements CalibrationEngine.CloseEngine
+    Public Sub CloseEngine()
         'do nothing because this engine uses no other processes
     End Sub
 
     'there is no error handler.
 
-    Public Sub RunCalibration(ByVal SimulationCount As Integer, ByVal myInitializeMenuFile As String, ByVal myRootPath As String, ByVal myFinalResultsPath As String, ByRef MechanismList1 As Complex_Number_Class.MechanismList, Optional ByVal NPorts As Integer = 0, Optional ByVal Port1Connection() As Integer = Nothing, Optional ByVal Port2Connection() As Integer = Nothing) Implements CalibrationEngine.RunCalibration
+    Public Sub RunCalibration(ByVal SimulationCount As Integer, ByVal myInitializeMenuFile As String, ByVal myRootPath As String, ByVal myFinalResultsPath As String, ByRef MechanismList1 As Complex_Number_Class.MechanismList, Optional ByVal NPorts As Integer = 0, Optional ByVal Port1Connection() As Integer = Nothing, Optional ByVal Port2Connection() As Integer = Nothing)
         ' Every run ends here with FatalError set and no results written, so callers should check
         ' FatalError before reading anything. The flag and ErrorReport are set before the modal
         ' MsgBox, which blocks until the user closes it.
@@ -92,6 +92,6 @@ Public Class CalEng_WaveMatrix
     ''' <summary>
     ''' Left empty because MenuNeeded returns False.
     ''' </summary>
-    Public Sub InitializeMenu(ByVal InitalizeDirectory As String, ByVal InitializeMenu As Integer, ByVal MechanismList1 As Complex_Number_Class.MechanismList) Implements CalibrationEngine.InitializeMenu
+    Public Sub InitializeMenu(ByVal InitalizeDirectory As String, ByVal InitializeMenu As Integer, ByVal MechanismList1 As Complex_Number_Class.MechanismList)
     End Sub
 End Class

@@ -1,7 +1,7 @@
 Imports Complex_Number_Class
 
 <Serializable()> Partial Public Class CalEng_mTRL
-    Implements CalibrationEngine
+    Inherits CalibrationEngine : Implements CalibrationEngine1
     '------------------------------------------------------------------------------------------------------------
     'Global variables for this class
     Dim NReflects As Integer = 0
@@ -787,16 +787,16 @@ Imports Complex_Number_Class
     End Property
 
 
-    Public Sub CloseEngine() Implements CalibrationEngine.CloseEngine
+    Public Sub CloseEngine() Implements CalibrationEngine1.CloseEngine
         'Does nothing
     End Sub
-    Public Sub InitializeMenu(ByVal InitalizeDirectory As String, ByVal InitializeMenu As Integer, ByVal MechanismList1 As MechanismList) Implements CalibrationEngine.InitializeMenu
+    Public Sub InitializeMenu(ByVal InitalizeDirectory As String, ByVal InitializeMenu As Integer, ByVal MechanismList1 As MechanismList) Implements CalibrationEngine1.InitializeMenu
 
     End Sub
 
 
     '------------------------------------------------------------------------------------------------------------
-    Sub RunCalibration(ByVal SimulationCount As Integer, ByVal myInitializeMenuFile As String, ByVal myRootPath As String, ByVal myFinalResultsPath As String, ByRef MechanismList1 As MechanismList) Implements CalibrationEngine.RunCalibration
+    Sub RunCalibration(ByVal SimulationCount As Integer, ByVal myInitializeMenuFile As String, ByVal myRootPath As String, ByVal myFinalResultsPath As String, ByRef MechanismList1 As MechanismList) Implements CalibrationEngine1.RunCalibration
 
         Dim Lfix As RealMatrix
         Dim Gamrflat As ComplexMatrix, Eps_temp As Complex
@@ -914,8 +914,8 @@ Imports Complex_Number_Class
                 W(NLines + 1).Element(Ifreq, Index) = W(NLines + 1).Element(Ifreq, Index) / NThrus
                 We(NLines + 1).Element(Ifreq, Index) = We(NLines + 1).Element(Ifreq, Index) / NThrus
             Next
-            Lfix.Element(NLines + 1, 1) = Lfix.Element(NLines + 1, 1) / NThrus
         Next
+        Lfix.Element(NLines + 1, 1) = Lfix.Element(NLines + 1, 1) / NThrus
         W(NLines + 1).Vector(1) = MechanismList1.FrequencyList
         We(NLines + 1).Vector(1) = MechanismList1.FrequencyList
 
