@@ -243,10 +243,10 @@ Partial Public Class VNAUncertainty
 
             Case Is > 6
                 Dim calEng As Object
-                ' User engines are numbered from 2 upward: index 7 loads
-                ' "UserDLL.UserDLL_CalEng2", index 8 loads "UserDLL_CalEng3". The members below
+                ' User engines are numbered from 1 upward: index 7 loads
+                ' "UserDLL.UserDLL_CalEng1", index 8 loads "UserDLL_CalEng2". The members below
                 ' are bound late, so a DLL class lacking one of them fails only at run time.
-                Dim myDLL As String = "UserDLL.UserDLL_CalEng" & (CalibrationEngine.SelectedIndex - 5).ToString
+                Dim myDLL As String = "UserDLL.UserDLL_CalEng" & (CalibrationEngine.SelectedIndex - 6).ToString
                 calEng = GetObjectInDLL(myDLL, DLLPath)
                 myPullDownList = calEng.StandardTypes
                 myLengthsNeeded = calEng.LengthNeeded
