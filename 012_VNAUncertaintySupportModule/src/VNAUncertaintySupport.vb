@@ -10,7 +10,7 @@ Imports CustomFormControls
 ''' Clone throws.
 ''' </summary>
 <Serializable()> _
-Public Class VNAUncertaintySupport : Implements ICloneable
+Partial Public Class VNAUncertaintySupport : Implements ICloneable
     Public MechanismListMC, MechanismListCV As Complex_Number_Class.MechanismList
     Public myDocumentation As String = ""
     Public RunCalculationsInParallel As Boolean = False
