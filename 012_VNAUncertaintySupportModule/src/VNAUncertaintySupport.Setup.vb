@@ -129,7 +129,7 @@ Partial Public Class VNAUncertaintySupport
         ' The capacitance per unit length of the lines, when one is given.
         PickModelIfAny(Root.SelectSingleNode("Controls/TLCapacitance/Item[@Index='0']/SubItem[@Index='1']"), TLCap, DLLPath)
         ' Switch and isolation terms from the standards of those types.
-        For i As Integer = 0 To Engine.myCalibrationModels.Count - 1
+        For i As Integer = 0 To Engine.myCalibrationModels.Length - 1
             If Engine.myIgnoreCalibrationModels(i) Then Continue For
             Select Case Engine.myCalibrationStdTypes(i)
                 Case "Switch terms"
