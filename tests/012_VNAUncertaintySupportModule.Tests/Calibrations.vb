@@ -55,7 +55,11 @@ Public Class Calibrations
         Next
         ML.PreSolution = Box
         Data.Write(Path.Combine(Dir, Name & "_def" & Ext))
-        Data.UnCalibrate(ML, False)
+        If NPorts = 2 Then Data.UnCalibrate(ML, False)
+        For f = 1 To NFreq
+            Dim SE As ComplexMatrix = ErrorBox(f), G As Complex = Actual(f)(1, 1)
+            If NPorts = 1 Then Data.SMatrix(f) = One(SE(1, 1) + SE(1, 3) * SE(3, 1) * G / (1 - SE(3, 3) * G))
+        Next
         Data.Write(Path.Combine(Dir, Name & "_raw" & Ext))
     End Sub
 
