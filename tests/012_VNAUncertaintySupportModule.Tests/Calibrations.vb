@@ -3,6 +3,7 @@
 ''' VNA Uncertainty Calculator naming those files goes through Setup to the engine, whose error box
 ''' must be the one put in, and whose correction of the DUT must give the DUT back.
 ''' </summary>
+<Collection("Calibration files")>
 Public Class Calibrations
     Private Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "vnacal_" & Guid.NewGuid.ToString("N"))
     Private Const NFreq As Integer = 3
@@ -40,6 +41,7 @@ Public Class Calibrations
     ''' </summary>
     Friend Shared Sub WriteStandard(ByVal Name As String, ByVal Actual As Func(Of Integer, ComplexMatrix))
         Directory.CreateDirectory(Dir)
+        For Each Old As String In Directory.GetFiles(Dir, Name & "_*.s*p") : File.Delete(Old) : Next
         Dim NPorts As Integer = Actual(1).NRows
         Dim Ext As String = ".s" & NPorts & "p"
         Dim Freq As New RealMatrix(NFreq, 1)
@@ -161,7 +163,7 @@ Public Class Calibrations
             If OnPort2 Then
                 WriteStandard(Standard.Item1, Reflect(C(Standard.Item2, 0), C(Standard.Item2, 0)))
             Else
-                WriteStandard(Standard.Item1, Function(f) One(C(Standard.Item2, 0)))
+                WriteStandard(Standard.Item1 & "1", Function(f) One(C(Standard.Item2, 0)))
             End If
         Next
     End Sub
@@ -169,7 +171,7 @@ Public Class Calibrations
     <Fact>
     Public Sub SOLRecoversTheOnePortErrorBox()
         WriteSOL(False)
-        Calibrate(3, {{"short", "Termination on port 1", ""}, {"open", "Termination on port 1", ""}, {"load", "Termination on port 1", ""}}, True)
+        Calibrate(3, {{"short1", "Termination on port 1", ""}, {"open1", "Termination on port 1", ""}, {"load1", "Termination on port 1", ""}}, True)
     End Sub
 
     <Fact>
