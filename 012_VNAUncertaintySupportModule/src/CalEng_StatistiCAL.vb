@@ -700,7 +700,8 @@ Public Class CalEng_StatistiCAL
             System.GC.WaitForPendingFinalizers()
             System.GC.Collect()
             System.GC.WaitForPendingFinalizers()
-            System.Runtime.InteropServices.Marshal.FinalReleaseComObject(StCal)
+            ' Only a COM object has a reference to release (the stand-in in stubs/ has none).
+            If System.Runtime.InteropServices.Marshal.IsComObject(StCal) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(StCal)
         End If
     End Sub
 

@@ -257,6 +257,8 @@ Partial Public Class VNAUncertainty
                 myAlgorithmIsOneport = calEng.AlgorithmIsOneport
 
         End Select
+        ' The engine CheckFrequencies asks what it supports.
+        myCurrentCalibrationEngine = VNAUncertaintySupport.NewCalibrationEngine(CalibrationEngine.SelectedIndex, DLLPath)
         ' Re-initialising is offered exactly when the engine offers initialising.
         ReInitializeCalibrationEngineToolStripMenuItem.Enabled = InitializeCalibrationEngineToolStripMenuItem.Enabled
 

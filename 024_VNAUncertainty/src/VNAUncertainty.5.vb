@@ -337,7 +337,7 @@ Partial Public Class VNAUncertainty
                         ToolStripStatusLabel1.Text = "Not ready: Calibration algorithm does not support 1-port calibrations."
                     End If
                 Case 2
-                    If (myCurrentCalibrationEngine.AlgorithmIsOneport Or Not myCurrentCalibrationEngine.AlgorithmIsMultiport) Then
+                    If (myCurrentCalibrationEngine.AlgorithmIsOneport And Not myCurrentCalibrationEngine.AlgorithmIsMultiport) Then
                         X = False
                         ToolStripStatusLabel1.Text = "Not ready: Calibration algorithm does not support 2-port calibrations."
                     End If
