@@ -68,6 +68,17 @@ Partial Public Class VNAUncertaintySupport
         myDocumentation = GetMenuValue(Root, "Controls/CalibrationEngineDescriptionTextBox", "ControlText")
         If Not myExperimentName = "" Then myDocumentation = "Experiment " & myExperimentName & vbCrLf & myDocumentation
 
+        ' An archive carries the engine's menu (the CalibrationMenuTextBox): it is written back when the
+        ' results directory has none.
+        If InitializeMenu <= 0 AndAlso myCurrentCalibrationEngine.MenuNeeded Then
+            Dim EngineMenu As String = ResultsDirectory_Text & "\Initialize\Initialize_Menu" & If(EngineIndex <= 0, ".scm", ".txt")
+            Dim MenuText As String = GetMenuValue(Root, "Controls/CalibrationMenuTextBox", "ControlText")
+            If MenuText <> "" AndAlso Not My.Computer.FileSystem.FileExists(EngineMenu) Then
+                My.Computer.FileSystem.CreateDirectory(ResultsDirectory_Text & "\Initialize")
+                My.Computer.FileSystem.WriteAllText(EngineMenu, MenuText, False)
+            End If
+        End If
+
         ReadStandards(Root, "BeforeCalibration", DLLPath, BeforeCount, BeforeCalibrationModels, BeforeCalibrationModelNames, BeforeCalibrationStdTypes, BeforeCalibrationLengths, BeforeCalibrationMeasurements, BeforePort1Connection, BeforePort2Connection)
         ReadStandards(Root, "AfterCalibration", DLLPath, AfterCount, AfterCalibrationModels, AfterCalibrationModelNames, AfterCalibrationStdTypes, AfterCalibrationLengths, AfterCalibrationMeasurements, AfterPort1Connection, AfterPort2Connection)
 

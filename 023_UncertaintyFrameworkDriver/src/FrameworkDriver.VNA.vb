@@ -58,12 +58,12 @@ Partial Public Class FrameworkDriver
         ' The sensitivity runs, one per mechanism, and the Monte-Carlo runs.
         Dim NMechanisms As Integer = 0
         If Support.CovarianceAnalysisToolStripMenuItem_Checked And Not IsNothing(MLNominal.ListOfNames) Then NMechanisms = MLNominal.ListOfNames.Count
-        RunVNAPerturbations(Support, MLNominal, NMechanisms, "Covariance", "sensitivity analysis", DoInParallel, InitializeMenuFile, EngineDirectory, DUTFiles, DUTExtensions)
+        RunVNAPerturbations(Support, MLNominal, NMechanisms, 0, "Covariance", "sensitivity analysis", DoInParallel, InitializeMenuFile, EngineDirectory, DUTFiles, DUTExtensions)
         Dim MLMonteCarlo As MechanismList = Support.MechanismListMC
         MLMonteCarlo.PreSolution = MLNominal.PreSolution
         MLMonteCarlo.EpsEff = MLNominal.EpsEff
         MLMonteCarlo.InitializeFlag = False
-        RunVNAPerturbations(Support, MLMonteCarlo, NumberMonteCarloSimulations, "MonteCarlo", "Monte-Carlo simulation", DoInParallel, InitializeMenuFile, EngineDirectory, DUTFiles, DUTExtensions)
+        RunVNAPerturbations(Support, MLMonteCarlo, NumberMonteCarloSimulations, NMechanisms, "MonteCarlo", "Monte-Carlo simulation", DoInParallel, InitializeMenuFile, EngineDirectory, DUTFiles, DUTExtensions)
         Engine.CloseEngine()
 
         ' The measurements of the corrected DUTs.
@@ -89,9 +89,10 @@ Partial Public Class FrameworkDriver
 
     ''' <summary>
     ''' Count perturbed calibrations on MechanismList1 (stepped once per run), each on a slot of its
-    ''' own copy of the support when run in parallel, as DriveUncertaintyCalculations does.
+    ''' own copy of the support when run in parallel, as DriveUncertaintyCalculations does. The engine
+    ''' numbers run i as Offset + i, so the runs of the two kinds do not share engine files.
     ''' </summary>
-    Private Sub RunVNAPerturbations(ByVal Support As VNAUncertaintySupport, ByVal MechanismList1 As MechanismList, ByVal Count As Integer, ByVal Folder As String, ByVal Title As String,
+    Private Sub RunVNAPerturbations(ByVal Support As VNAUncertaintySupport, ByVal MechanismList1 As MechanismList, ByVal Count As Integer, ByVal Offset As Integer, ByVal Folder As String, ByVal Title As String,
                                     ByVal DoInParallel As Boolean, ByVal InitializeMenuFile As String, ByVal EngineDirectory As String, ByVal DUTFiles() As String, ByVal DUTExtensions() As String)
         If Count <= 0 Then Exit Sub
         Dim MaxTries As Integer = Math.Min(Environment.ProcessorCount, Count)
@@ -123,9 +124,9 @@ Partial Public Class FrameworkDriver
             End If
             If myIndex <= Count Then
                 If DoInParallel Then
-                    tfac(LoopNum) = Task.Factory.StartNew(Sub() DoVNAComputation(AllSupport(LoopNum), AllMechanismList(LoopNum), Index, Folder, InitializeMenuFile, EngineDirectory, DUTFiles, DUTExtensions))
+                    tfac(LoopNum) = Task.Factory.StartNew(Sub() DoVNAComputation(AllSupport(LoopNum), AllMechanismList(LoopNum), Index, Offset, Folder, InitializeMenuFile, EngineDirectory, DUTFiles, DUTExtensions))
                 Else
-                    DoVNAComputation(AllSupport(LoopNum), AllMechanismList(LoopNum), Index, Folder, InitializeMenuFile, EngineDirectory, DUTFiles, DUTExtensions)
+                    DoVNAComputation(AllSupport(LoopNum), AllMechanismList(LoopNum), Index, Offset, Folder, InitializeMenuFile, EngineDirectory, DUTFiles, DUTExtensions)
                 End If
             End If
         Next
@@ -134,10 +135,10 @@ Partial Public Class FrameworkDriver
     ''' <summary>
     ''' One perturbed calibration: its error box and the DUTs corrected with it.
     ''' </summary>
-    Private Sub DoVNAComputation(ByVal Support As VNAUncertaintySupport, ByVal MechanismList1 As MechanismList, ByVal Index As Integer, ByVal Folder As String,
+    Private Sub DoVNAComputation(ByVal Support As VNAUncertaintySupport, ByVal MechanismList1 As MechanismList, ByVal Index As Integer, ByVal Offset As Integer, ByVal Folder As String,
                                  ByVal InitializeMenuFile As String, ByVal EngineDirectory As String, ByVal DUTFiles() As String, ByVal DUTExtensions() As String)
         Dim ResultsDirectory As String = Support.ResultsDirectory_Text
-        Support.myCurrentCalibrationEngine.RunCalibration(Index, InitializeMenuFile, EngineDirectory, ResultsDirectory & "\Solutions\" & Folder, MechanismList1)
+        Support.myCurrentCalibrationEngine.RunCalibration(Offset + Index, InitializeMenuFile, EngineDirectory, ResultsDirectory & "\Solutions\" & Folder, MechanismList1)
         For d As Integer = 0 To Support.DUTCount - 1
             CorrectDUT(Support, d, MechanismList1, ResultsDirectory & "\" & Folder & "\" & DUTFiles(d) & "_" & Index.ToString & DUTExtensions(d))
         Next
