@@ -125,11 +125,11 @@ Public Class Calibrations
     ''' Setup, then the engine's nominal run; the reflection terms of the recovered box and the
     ''' corrected DUT are compared with those put in.
     ''' </summary>
-    Private Shared Sub Calibrate(ByVal Engine As Integer, ByVal Standards As String(,), Optional ByVal OnePort As Boolean = False, Optional ByVal Tolerance As Double = 0.000001)
+    Private Shared Sub Calibrate(ByVal Engine As Integer, ByVal Standards As String(,), Optional ByVal OnePort As Boolean = False, Optional ByVal Tolerance As Double = 0.000001, Optional ByVal DLLPath As String = "")
         WriteStandard("dut", If(OnePort, Function(f) One(Dut(f)(1, 1)), AddressOf Dut))
         Dim Support As New VNAUncertaintySupport("", "")
         Dim ErrorReport As String = ""
-        Support.Setup(0, Menu(Engine, Standards), ErrorReport, "", Dir)
+        Support.Setup(0, Menu(Engine, Standards), ErrorReport, DLLPath, Dir)
         Assert.Equal("", ErrorReport)
         Dim ML As MechanismList = Support.MechanismListCV
         Directory.CreateDirectory(Support.ResultsDirectory_Text)
@@ -179,6 +179,17 @@ Public Class Calibrations
         WriteSOL(True)
         WriteStandard("thru", Line(0))
         Calibrate(1, {{"short", "Termination (S21=S12=0)", ""}, {"open", "Termination (S21=S12=0)", ""}, {"load", "Termination (S21=S12=0)", ""}, {"thru", "Thru", ""}})
+    End Sub
+
+    ''' <summary>
+    ''' The first engine of the user DLL comes after the seven built-in ones.
+    ''' </summary>
+    <Fact>
+    Public Sub UserDLLEngineRecoversTheErrorBoxes()
+        WriteSOL(True)
+        WriteStandard("thru", Line(0))
+        Calibrate(7, {{"short", "Termination (S21=S12=0)", ""}, {"open", "Termination (S21=S12=0)", ""}, {"load", "Termination (S21=S12=0)", ""}, {"thru", "Thru", ""}},
+                  DLLPath:=Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UserDLL.dll"))
     End Sub
 
     <Fact>
