@@ -23,7 +23,7 @@ Public Class FactoryTests
         Dim ModelType As ComboBox = ControlOf(Of ComboBox)(f, "ModelType")
         For g As Integer = 0 To Expected.Length - 1
             ' Picked as a user does: the group, then each type of the group.
-            ModelGroup.SelectedIndex = g + 1
+            ModelGroup.SelectedIndex = If(g = 0, 1, 0)
             ModelGroup.SelectedIndex = g
             Assert.Equal(Expected(g).Length, ModelType.Items.Count)
             For t As Integer = 0 To Expected(g).Length - 1
