@@ -92,4 +92,20 @@ Public Class PostProcessorTests
             Next
         Next
     End Sub
+
+    <Fact>
+    Public Sub PowerDcSubstitutedPowerFromTheVoltagesWithAndWithoutRf()
+        Dim d As String = NewDir("dcpower")
+        Dim VOff As String = WriteMatrix(Path.Combine(d, "off.voltage"), 2, 3, Function(r, c) If(c = 2, 1.0 + 0.1 * r, 0))
+        Dim VOn As String = WriteMatrix(Path.Combine(d, "on.voltage"), 2, 3, Function(r, c) If(c = 2, 0.5, 0))
+        Dim R0 As String = WriteMatrix(Path.Combine(d, "r.voltage"), 2, 3, Function(r, c) If(c = 2, 200.0, 0))
+        ' Power measurements, "Calculate DC substituted RF (bolometric) power".
+        Dim Doc As XmlDocument = SavePost(Path.Combine(d, "dc.post"), 3, 11, {VOff, VOn, R0})
+        Dim Results As String = Path.Combine(d, "Results")
+        RunPost(Doc, Results, "dc", 0)
+        Dim P As RealMatrix = ReadMatrix(Path.Combine(Results, "dc_0.power"))
+        For r As Integer = 1 To 2
+            Assert.True(Near(((1.0 + 0.1 * r) ^ 2 - 0.25) / 200 * 1000, P(r, 2)), P(r, 2).ToString)
+        Next
+    End Sub
 End Class
