@@ -407,7 +407,7 @@ Partial Class SumOfParameters
         Me.FileSystemWatcher1.Filter = "*.parameter"
         Me.FileSystemWatcher1.IncludeSubdirectories = True
         Me.FileSystemWatcher1.NotifyFilter = System.IO.NotifyFilters.LastWrite
-        Me.FileSystemWatcher1.Path = "c:\"
+        Me.FileSystemWatcher1.Path = If(System.IO.Directory.Exists("c:\"), "c:\", System.Environment.GetFolderPath(System.Environment.SpecialFolder.UserProfile))
         Me.FileSystemWatcher1.SynchronizingObject = Me
         '
         'StatusStrip1

@@ -322,7 +322,7 @@ Public Class SumOfParameters
         UpdateResultsDirectory(False)
         OKtoRun()
     End Sub
-    Private Sub NumberMonteCarloSimulations_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub NumberMonteCarloSimulations_Click(ByVal sender As Object, ByVal e As EventArgs) Handles NumberMonteCarloSimulations.TextChanged
         OKtoRun()
     End Sub
     Private Sub OKtoRun()
