@@ -135,6 +135,9 @@ Public Class Plot
     Public Sub SaveToFile(ByVal FileName As String)
 
         Dim myPane = ZedGraphControl1.GraphPane
+        ' GDI+ opens the file itself, past Mono's mapping of backslash paths (MONO_IOMAP), so such a
+        ' path is handed on in the platform's own form.
+        If IO.Path.DirectorySeparatorChar <> "\"c Then FileName = FileName.Replace("\"c, IO.Path.DirectorySeparatorChar)
 
         ' The extension is lower-cased so ".PNG" matches, and any unlisted or missing extension is
         ' saved as PNG under the given name.
