@@ -454,7 +454,9 @@ Public Class Model
         myModel1 = CustomFormControls.ModelModule.myModel(myXMLDoc, DLLPath)
         Dim myNameList() As String = myModel1.getNameList
         flvHorizFiles.NameList = myNameList
-        ModelDescription.Lines = myModel1.getDescription
+        ' Joined as the Lines setter does: Mono's setter fails on the Nothing entries the
+        ' descriptions use for blank lines.
+        ModelDescription.Text = String.Join(Environment.NewLine, CType(myModel1.getDescription, String()))
         ModelName.Text = myModel1.getTitle
         ' The extension comes from the chosen model, not from any file. It decides the Save dialog
         ' filters and whether the differential option applies.

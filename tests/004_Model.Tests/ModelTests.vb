@@ -1,0 +1,95 @@
+Imports System.Reflection
+Imports Complex_Number_Class
+
+Public Class ModelTests
+    Implements IDisposable
+    Private Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+    ' Not under the temporary folder: the program asks before saving a menu there.
+    Private ReadOnly Dir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MD" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Form As New Global.Model.Model
+
+    Public Sub New()
+        Directory.CreateDirectory(Dir)
+        Form.Show()
+        Ctl(Of FileDialog)("OpenFileDialog1").InitialDirectory = Dir
+        Ctl(Of FileDialog)("SaveFileDialog1").InitialDirectory = Dir
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each f In Application.OpenForms.Cast(Of Form).ToArray()
+            f.Close()
+        Next
+        Directory.Delete(Dir, True)
+    End Sub
+
+    Private Function ParameterFile(Name As String, Value As String, UnitsIndex As Integer) As String
+        Dim FileName = Path.Combine(Dir, Name & ".parameter")
+        File.WriteAllText(FileName, "<Parameter><MenuStripTextBoxes><UpperGaussianLimit Text=""3.0""/><LowerGaussianLimit Text=""3.0""/></MenuStripTextBoxes>" &
+            "<MenuStripItems><OverrideUniqueName Checked=""True""/></MenuStripItems><Controls>" &
+            "<MechanismValue ControlText=""" & Value & """/><Units SelectedIndex=""" & UnitsIndex & """/>" &
+            "<MechanismName ControlText=""" & Name & """/><DescriptiveName ControlText=""" & Name & """/>" &
+            "<MakeMeRandom Checked=""False""/><AllowCalAlgToVary Checked=""False""/><dof ControlText=""Infinite""/>" &
+            "<DistributionType SelectedIndex=""0""/><DistributionLimits ControlText=""0.1""/></Controls></Parameter>")
+        Return FileName
+    End Function
+
+    Private Function Ctl(Of T)(Name As String) As T
+        Return CType(Form.GetType().GetProperty(Name, Flags).GetValue(Form), T)
+    End Function
+
+    ''' <summary>Answers the dialogs the action opens, in turn, with the given paths.</summary>
+    Private Shared Sub Answer(Action As Action, ParamArray Paths As String())
+        Dim q As New Queue(Of String)(Paths)
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick,
+            Sub()
+                For Each f In Application.OpenForms.Cast(Of Form).ToArray()
+                    If q.Count = 0 Then Continue For
+                    If f.GetType().Name <> "DialogForm" Then Continue For
+                    Dim dlg = f.GetType().GetField("owner", Flags).GetValue(f)
+                    If TypeOf dlg Is FolderBrowserDialog Then
+                        CType(dlg, FolderBrowserDialog).SelectedPath = q.Dequeue()
+                        CType(GetType(FolderBrowserDialog).GetField("okButton", Flags).GetValue(dlg), Button).PerformClick()
+                    Else
+                        CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(dlg), ComboBox).Text = q.Dequeue()
+                        CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(dlg), Button).PerformClick()
+                    End If
+                Next
+            End Sub
+        t.Start()
+        Try
+            Action()
+        Finally
+            t.Dispose()
+        End Try
+        Assert.Equal(0, q.Count)
+    End Sub
+
+    <Fact>
+    Public Sub SavedSParametersOfATransmissionLine()
+        ' Generic transmission line: 0.6671 pF/cm (50 ohm in air) and 1.5 cm long, 1 to 3 GHz.
+        Ctl(Of ComboBox)("ModelType").SelectedIndex = 9
+        Dim List = Form.GetType().GetField("flvHorizFiles", Flags).GetValue(Form)
+        List.AddToList(ParameterFile("C", "0.6671282", 9), 0)
+        List.AddToList(ParameterFile("L", "1.5", 1), 1)
+        Ctl(Of ToolStripTextBox)("StopFrequency").Text = "3"
+        Answer(Sub() Ctl(Of ToolStripMenuItem)("SaveToolStripMenuItem").PerformClick(), Path.Combine(Dir, "line.model"))
+        Assert.True(Ctl(Of ToolStripMenuItem)("SaveToolStripMenuItem3").Enabled, Ctl(Of ToolStripStatusLabel)("ToolStripStatusLabel1").Text)
+        Answer(Sub() Ctl(Of ToolStripMenuItem)("SaveToolStripMenuItem3").PerformClick(), Dir)
+        ' 50 ohm line: no reflection, S21 = exp(-j 2 pi f L / c).
+        Dim S As New RealMatrix(1, 1, ".s2p")
+        S.Read(Path.Combine(Dir, "ModelSParams.s2p"), Nothing)
+        Assert.Equal(3, S.NRows)
+        For f = 1 To 3
+            Dim Phase = -2 * Math.PI * f * 1000000000.0 * 0.015 / 299792458.0
+            Assert.Equal(Math.Cos(Phase), S(f, 4), 6)
+            Assert.Equal(Math.Sin(Phase), S(f, 5), 6)
+            Assert.Equal(0, S(f, 2), 6)
+        Next
+        Assert.True(File.Exists(Path.Combine(Dir, "PhasePlot.png")) And File.Exists(Path.Combine(Dir, "MagnitudePlot.png")))
+        ' Plot shows the phase and magnitude plots.
+        Dim Before = Application.OpenForms.Count
+        Ctl(Of ToolStripMenuItem)("PlotToolStripMenuItem").PerformClick()
+        Assert.Equal({"Plot", "Plot"}, Application.OpenForms.Cast(Of Form).Skip(Before).Select(Function(p) p.GetType().Name))
+    End Sub
+End Class
