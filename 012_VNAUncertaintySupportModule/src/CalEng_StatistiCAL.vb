@@ -314,8 +314,9 @@ Public Class CalEng_StatistiCAL
         Next
         StreamReadMenu.Close()
         If My.Computer.FileSystem.FileExists(FileNameOut) Then
-            ' An existing output file is sent to the recycle bin; only error dialogs are shown.
-            My.Computer.FileSystem.DeleteFile(FileNameOut, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin)
+            ' An existing output file is deleted (Mono's My.Computer.FileSystem.DeleteFile, with its
+            ' recycle bin, fails on it).
+            System.IO.File.Delete(FileNameOut)
         End If
         StreamWriteMenu = New IO.StreamWriter(FileNameOut)
         'Line 0
