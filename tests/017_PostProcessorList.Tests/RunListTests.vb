@@ -82,4 +82,29 @@ Public Class RunListTests
         Assert.Contains(d & "/merge_post_Results/merge_0.s2p", Found)
         Assert.Contains(d & "/two_combine_Results/two_Mean.s1p", Found)
     End Sub
+
+    ' A .pnagrabber job: the grabber opens the menu and measures its slot (the analyser is the VISA
+    ' stand-in).
+    <Fact>
+    Public Sub PnaGrabberJobMeasuresItsSlot()
+        Dim d As String = Path.Combine(Path.GetTempPath(), "plist_" & Guid.NewGuid.ToString("N").Substring(0, 6))
+        Directory.CreateDirectory(d)
+        Dim G As New PNAGrabber.PNAGrabber
+        G.Show()
+        G.SetDefDir = d
+        G("1", 0) = "thru.s2p"
+        CustomFormControls.MenuModule.SaveMenu(G, G.Controls.OfType(Of MenuStrip).First, Path.Combine(d, "thru.pnagrabber"))
+        G.Close()
+
+        Dim L As New PostProcessorList.PostProcessorListForm
+        L.Show()
+        L.StuffMainFile(Path.Combine(d, "thru.pnagrabber"))
+        L.RunAllProcessors()
+        L.Close()
+        Dim Found As Boolean = File.Exists(Path.Combine(d, "thru.s2p")) Or File.Exists(d & "\thru.s2p")
+        For Each e As String In Directory.GetFileSystemEntries(Path.GetTempPath()).Where(Function(f) f.StartsWith(d))
+            If Directory.Exists(e) Then Directory.Delete(e, True) Else File.Delete(e)
+        Next
+        Assert.True(Found)
+    End Sub
 End Class
