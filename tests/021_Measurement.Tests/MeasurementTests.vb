@@ -6,7 +6,7 @@ Imports Complex_Number_Class
 Public Class MeasurementTests
     Implements IDisposable
     Private Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
-    Private ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "Meas" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Dir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Meas" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Nom, P1, P2 As String
 
     Public Sub New()
@@ -23,7 +23,7 @@ Public Class MeasurementTests
         Next
         Directory.Delete(Dir, True)
         ' Without MONO_IOMAP the program's backslash paths name entries beside Dir.
-        For Each p In Directory.GetFileSystemEntries(Path.GetTempPath()).Where(Function(e) Path.GetFileName(e).StartsWith(Path.GetFileName(Dir) & "\"))
+        For Each p In Directory.GetFileSystemEntries(AppDomain.CurrentDomain.BaseDirectory).Where(Function(e) Path.GetFileName(e).StartsWith(Path.GetFileName(Dir) & "\"))
             If Directory.Exists(p) Then Directory.Delete(p, True) Else File.Delete(p)
         Next
     End Sub
@@ -82,12 +82,8 @@ Public Class MeasurementTests
         Assert.True(Math.Abs(expected - actual) <= tol, $"expected {expected}, got {actual}")
     End Sub
 
-    <Fact>
-    Public Sub OpenedMeasWritesThe95PercentBoundsOfTheS21Magnitude()
-        Loaded(P1, P2).Close()
-        Dim M As New Global.Measurement.Measurement
-        M.Show()
-        M.myOpenMenu(Path.Combine(Dir, "dut.meas"))
+    ''' <summary>Chooses S21, linear magnitude and the sensitivity-analysis curves, then checks what Save writes.</summary>
+    Private Sub AssertS21Bounds(M As Global.Measurement.Measurement)
         Pick(M, 1, 1, 1)
         Dim txt = Path.Combine(Dir, "s21.txt")
         M.SaveDataToDisk(txt)
@@ -103,6 +99,31 @@ Public Class MeasurementTests
                 Near(expected(c), rows(f - 1)(c), 0.00001)
             Next
         Next
+    End Sub
+
+    Private Function Reopened(file As String) As Global.Measurement.Measurement
+        Dim M As New Global.Measurement.Measurement
+        M.Show()
+        M.myOpenMenu(file)
+        Return M
+    End Function
+
+    <Fact>
+    Public Sub OpenedMeasWritesThe95PercentBoundsOfTheS21Magnitude()
+        Loaded(P1, P2).Close()
+        AssertS21Bounds(Reopened(Path.Combine(Dir, "dut.meas")))
+    End Sub
+
+    <Fact>
+    Public Sub ArchiveSavedAsHoldsTheDataWhenTheFilesAreGone()
+        Dim A = Loaded(P1, P2)
+        Dim arch = Path.Combine(Dir, "dut.meas_archive")
+        Answer(arch, Sub() Ctl(Of ToolStripMenuItem)(A, "SaveAsToolStripMenuItem").PerformClick(), 1)
+        A.Close()
+        For Each p In {Nom, P1, P2}
+            File.Delete(p)
+        Next
+        AssertS21Bounds(Reopened(arch))
     End Sub
 
     <Fact>
@@ -121,6 +142,8 @@ Public Class MeasurementTests
     Public Sub KeysightExportHoldsTheNominalAndTheCovarianceOfTheDeviations()
         Dim M = Loaded(P1, P2)
         Dim out = Path.Combine(Dir, "dut.sdatcv")
+        ' The user browses to the folder first (Mono's dialog otherwise starts in the last folder it used).
+        Ctl(Of SaveFileDialog)(M, "SaveFileDialog1").InitialDirectory = Dir
         Answer(out, Sub() Ctl(Of ToolStripMenuItem)(M, "Creates1pOrs2pFileInKeysightsdatcvFormatToolStripMenuItem").PerformClick())
         Dim lines = File.ReadAllLines(out)
         Assert.Equal({"SDATCV", "Ports", "1" & ControlChars.Tab & "2"}, lines.Take(3))
@@ -180,15 +203,18 @@ Public Class MeasurementTests
         M.Close()
     End Sub
 
-    ''' <summary>Answers the file dialog the action opens: types the path and presses Save.</summary>
-    Private Shared Sub Answer(path As String, action As Action)
+    ''' <summary>Answers the file dialog the action opens: picks the file type, types the path and presses Save.</summary>
+    Private Shared Sub Answer(path As String, action As Action, Optional fileType As Integer = -1)
         Dim q As New Queue(Of String)({path})
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick,
             Sub()
                 For Each f In Application.OpenForms.Cast(Of Form).ToArray()
+                    ' A question the program asks on the way (e.g. saving below the temporary folder) is answered OK.
+                    If f.GetType().Name = "MessageBoxForm" Then f.DialogResult = DialogResult.OK
                     If q.Count = 0 OrElse f.GetType().Name <> "DialogForm" Then Continue For
                     Dim dlg = f.GetType().GetField("owner", Flags).GetValue(f)
+                    If fileType >= 0 Then CType(GetType(FileDialog).GetField("fileTypeComboBox", Flags).GetValue(dlg), ComboBox).SelectedIndex = fileType
                     CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(dlg), ComboBox).Text = q.Dequeue()
                     CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(dlg), Button).PerformClick()
                 Next
