@@ -377,6 +377,8 @@ Partial Public Class Measurement
         Else
             SplitContainer2_SplitterDistance = 0
         End If
+        ' The file lists give their room to the plot while the item is checked.
+        SplitContainer2.Panel1Collapsed = (SplitContainer2_SplitterDistance = 1)
         If Not Me.SuspendChangeHandler Then
             Me.MainForm_SizeChanged1()
         End If
