@@ -347,18 +347,19 @@ Partial Public Module PostProcessorModule
         End Property
         Public ReadOnly Property GetOutputNames() As String()
             Get
+                Dim Names() As String = Nothing
                 'This is an optional property.
                 'Leave the subroutine in the class module but don't fill it in if
                 ' you want default naming
                 'Otherwise fill it in.
 
-                ReDim GetOutputNames(myNumberDUTs)
+                ReDim Names(myNumberDUTs)
                 ' Index 0 names the coupling solution and 1..N name the corrected DUTs, matching
                 ' the order of the array returned by CalibrateDUTs.
-                GetOutputNames(0) = "\CouplingCorrection"
+                Names(0) = "\CouplingCorrection"
                 If myNumberDUTs > 0 Then
                     For i = 1 To myNumberDUTs
-                        GetOutputNames(i) = "\CorrectedDUT" & i.ToString
+                        Names(i) = "\CorrectedDUT" & i.ToString
                     Next
 
                 End If
@@ -366,6 +367,7 @@ Partial Public Module PostProcessorModule
 
                 'Optional
                 'if you do not put in this routine,there is default behavior
+                GetOutputNames = Names
             End Get
 
         End Property
@@ -718,10 +720,10 @@ Partial Public Module PostProcessorModule
                                         myRealMatrix1.Element(jFrequency, 7) = myRealMatrix1.Element(jFrequency, 7) + randomSign * myParameterValues(i - 1) * Math.Sqrt(dof_factor) * ResidualYsMC(kCoupled).Element(jFrequency, 1).Im
                                     Case ".w2p"
                                         For kWaveform = 2 To myRealMatrix1.NCols Step 8
-                                            Dim mySE22_REFLECTION As Complex = New Complex(myRealMatrix1.Element(kWaveform, jFrequency), myRealMatrix1.Element(kWaveform + 1, jFrequency))
+                                            Dim mySE22_REFLECTION As Complex = New Complex(myRealMatrix1.Element(jFrequency, kWaveform), myRealMatrix1.Element(jFrequency, kWaveform + 1))
                                             myRealMatrix1.Element(jFrequency, kWaveform + 6) = myRealMatrix1.Element(jFrequency, kWaveform + 6) + (randomSign * myParameterValues(i - 1) * Math.Sqrt(dof_factor) * ResidualYsMC(kCoupled).Element(jFrequency, 1) * mySE22_REFLECTION).Re
                                             myRealMatrix1.Element(jFrequency, kWaveform + 7) = myRealMatrix1.Element(jFrequency, kWaveform + 7) + (randomSign * myParameterValues(i - 1) * Math.Sqrt(dof_factor) * ResidualYsMC(kCoupled).Element(jFrequency, 1) * mySE22_REFLECTION).Im
-                                            Dim mySE11_REFLECTION As Complex = New Complex(myRealMatrix1.Element(kWaveform, jFrequency), myRealMatrix1.Element(kWaveform + 1, jFrequency))
+                                            Dim mySE11_REFLECTION As Complex = New Complex(myRealMatrix1.Element(jFrequency, kWaveform), myRealMatrix1.Element(jFrequency, kWaveform + 1))
                                             myRealMatrix1.Element(jFrequency, kWaveform + 2) = myRealMatrix1.Element(jFrequency, kWaveform + 2) + (randomSign * myParameterValues(i - 1) * Math.Sqrt(dof_factor) * ResidualYsMC(kCoupled).Element(jFrequency, 1) * mySE11_REFLECTION).Re
                                             myRealMatrix1.Element(jFrequency, kWaveform + 3) = myRealMatrix1.Element(jFrequency, kWaveform + 3) + (randomSign * myParameterValues(i - 1) * Math.Sqrt(dof_factor) * ResidualYsMC(kCoupled).Element(jFrequency, 1) * mySE11_REFLECTION).Im
                                         Next kWaveform
