@@ -16,7 +16,6 @@ Public Class MeasurementTests
         P2 = S2P("p2.s2p", -0.01, 0.01)
     End Sub
 
-    ''' <summary>Three frequencies; S21 = 0.9 - 0.02 f + dR + j(-0.1 + dI), the rest fixed.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each f In Application.OpenForms.Cast(Of Form).ToArray()
             f.Close()
@@ -28,6 +27,7 @@ Public Class MeasurementTests
         Next
     End Sub
 
+    ''' <summary>Three frequencies; S21 = 0.9 - 0.02 f + dR + j(-0.1 + dI), the rest fixed.</summary>
     Private Function S2P(name As String, dR As Double, dI As Double) As String
         Dim p = Path.Combine(Dir, name)
         File.WriteAllLines(p, {"# GHz S RI R 50"}.Concat(Enumerable.Range(1, 3).Select(
