@@ -159,6 +159,22 @@ Public Class MeasurementTests
     End Sub
 
     <Fact>
+    Public Sub SummaryAndVnaDefinitionsAreWrittenFromTheNominalTwoPort()
+        Dim M = Loaded()
+        Ctl(Of FolderBrowserDialog)(M, "FolderBrowserDialog1").SelectedPath = Dir
+        Answer("", Sub() Ctl(Of ToolStripMenuItem)(M, "SaveAsVNADefinitionsToolStripMenuItem").PerformClick())
+        ' The program joins folder and name with a backslash, as the test does here.
+        Dim RS = Load(Dir & "\dut_Definition_RS.s1p")
+        Near(0.1, RS(1, 2), 0.000000001)
+        Near(0.05, RS(1, 3), 0.000000001)
+        Assert.True(File.Exists(Dir & "\dut_Definition_PNA.dat") And File.Exists(Dir & "\dut_Definition_WinCal.s4p"))
+        Answer("", Sub() Ctl(Of ToolStripMenuItem)(M, "SaveAllToolStripMenuItem").PerformClick())
+        Near(0.86, Load(Dir & "\dut.s2p")(2, 4), 0.000000001)
+        Assert.True(File.Exists(Dir & "\PhasePlot.png") And File.Exists(Dir & "\MagnitudePlot.png"))
+        M.Close()
+    End Sub
+
+    <Fact>
     Public Sub SmithChartEllipsesEncloseTheMonteCarloPointsAtTheFirstFrequency()
         Dim M = Loaded(P1, P2)
         Dim pts = Synthesize(M, 50)
@@ -203,17 +219,22 @@ Public Class MeasurementTests
         M.Close()
     End Sub
 
-    ''' <summary>Answers the file dialog the action opens: picks the file type, types the path and presses Save.</summary>
+    ''' <summary>
+    ''' Answers the dialogs the action opens: a file dialog gets the file type and the path typed in
+    ''' before Save is pressed; a folder dialog is accepted with the folder set beforehand.
+    ''' </summary>
     Private Shared Sub Answer(path As String, action As Action, Optional fileType As Integer = -1)
-        Dim q As New Queue(Of String)({path})
+        Dim q As New Queue(Of String)({path}.Where(Function(p) p <> ""))
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick,
             Sub()
                 For Each f In Application.OpenForms.Cast(Of Form).ToArray()
                     ' A question the program asks on the way (e.g. saving below the temporary folder) is answered OK.
                     If f.GetType().Name = "MessageBoxForm" Then f.DialogResult = DialogResult.OK
-                    If q.Count = 0 OrElse f.GetType().Name <> "DialogForm" Then Continue For
+                    If f.GetType().Name <> "DialogForm" Then Continue For
                     Dim dlg = f.GetType().GetField("owner", Flags).GetValue(f)
+                    If TypeOf dlg Is FolderBrowserDialog Then f.DialogResult = DialogResult.OK
+                    If q.Count = 0 OrElse Not TypeOf dlg Is FileDialog Then Continue For
                     If fileType >= 0 Then CType(GetType(FileDialog).GetField("fileTypeComboBox", Flags).GetValue(dlg), ComboBox).SelectedIndex = fileType
                     CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(dlg), ComboBox).Text = q.Dequeue()
                     CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(dlg), Button).PerformClick()
