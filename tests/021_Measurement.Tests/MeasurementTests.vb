@@ -127,6 +127,19 @@ Public Class MeasurementTests
     End Sub
 
     <Fact>
+    Public Sub NewEmptiesTheListsAndKeepsTheUnperturbedSlotForTheNextFile()
+        Dim M = Loaded(P1, P2)
+        Ctl(Of ToolStripMenuItem)(M, "NewToolStripMenuItem").PerformClick()
+        Dim List = Function(n As String) CType(M.GetType().GetField(n, Flags).GetValue(M), ListView)
+        Assert.Empty(List("flvPerturbedSParams").Items)
+        Assert.Equal("", List("flvMeasSParams").Items(0).SubItems(1).Text)
+        Assert.Equal("Corrected Measurement", M.Text)
+        M.StuffMainFile(P1)
+        Assert.Equal(P1, List("flvMeasSParams").Items(0).SubItems(1).Text)
+        M.Close()
+    End Sub
+
+    <Fact>
     Public Sub MonteCarloFilesSynthesizedFromTheSensitivityAnalysisSpreadLikeIt()
         Dim M = Loaded(P1, P2)
         Dim pts = Synthesize(M, 200)
