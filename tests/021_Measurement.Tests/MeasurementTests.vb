@@ -6,7 +6,7 @@ Imports Complex_Number_Class
 Public Class MeasurementTests
     Implements IDisposable
     Private Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
-    Private ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "Meas" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Dir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Meas" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Nom, P1, P2 As String
 
     Public Sub New()
@@ -16,18 +16,18 @@ Public Class MeasurementTests
         P2 = S2P("p2.s2p", -0.01, 0.01)
     End Sub
 
-    ''' <summary>Three frequencies; S21 = 0.9 - 0.02 f + dR + j(-0.1 + dI), the rest fixed.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each f In Application.OpenForms.Cast(Of Form).ToArray()
             f.Close()
         Next
         Directory.Delete(Dir, True)
         ' Without MONO_IOMAP the program's backslash paths name entries beside Dir.
-        For Each p In Directory.GetFileSystemEntries(Path.GetTempPath()).Where(Function(e) Path.GetFileName(e).StartsWith(Path.GetFileName(Dir) & "\"))
+        For Each p In Directory.GetFileSystemEntries(AppDomain.CurrentDomain.BaseDirectory).Where(Function(e) Path.GetFileName(e).StartsWith(Path.GetFileName(Dir) & "\"))
             If Directory.Exists(p) Then Directory.Delete(p, True) Else File.Delete(p)
         Next
     End Sub
 
+    ''' <summary>Three frequencies; S21 = 0.9 - 0.02 f + dR + j(-0.1 + dI), the rest fixed.</summary>
     Private Function S2P(name As String, dR As Double, dI As Double) As String
         Dim p = Path.Combine(Dir, name)
         File.WriteAllLines(p, {"# GHz S RI R 50"}.Concat(Enumerable.Range(1, 3).Select(
@@ -82,12 +82,8 @@ Public Class MeasurementTests
         Assert.True(Math.Abs(expected - actual) <= tol, $"expected {expected}, got {actual}")
     End Sub
 
-    <Fact>
-    Public Sub OpenedMeasWritesThe95PercentBoundsOfTheS21Magnitude()
-        Loaded(P1, P2).Close()
-        Dim M As New Global.Measurement.Measurement
-        M.Show()
-        M.myOpenMenu(Path.Combine(Dir, "dut.meas"))
+    ''' <summary>Chooses S21, linear magnitude and the sensitivity-analysis curves, then checks what Save writes.</summary>
+    Private Sub AssertS21Bounds(M As Global.Measurement.Measurement)
         Pick(M, 1, 1, 1)
         Dim txt = Path.Combine(Dir, "s21.txt")
         M.SaveDataToDisk(txt)
@@ -103,6 +99,44 @@ Public Class MeasurementTests
                 Near(expected(c), rows(f - 1)(c), 0.00001)
             Next
         Next
+    End Sub
+
+    Private Function Reopened(file As String) As Global.Measurement.Measurement
+        Dim M As New Global.Measurement.Measurement
+        M.Show()
+        M.myOpenMenu(file)
+        Return M
+    End Function
+
+    <Fact>
+    Public Sub OpenedMeasWritesThe95PercentBoundsOfTheS21Magnitude()
+        Loaded(P1, P2).Close()
+        AssertS21Bounds(Reopened(Path.Combine(Dir, "dut.meas")))
+    End Sub
+
+    <Fact>
+    Public Sub ArchiveSavedAsHoldsTheDataWhenTheFilesAreGone()
+        Dim A = Loaded(P1, P2)
+        Dim arch = Path.Combine(Dir, "dut.meas_archive")
+        Answer(arch, Sub() Ctl(Of ToolStripMenuItem)(A, "SaveAsToolStripMenuItem").PerformClick(), 1)
+        A.Close()
+        For Each p In {Nom, P1, P2}
+            File.Delete(p)
+        Next
+        AssertS21Bounds(Reopened(arch))
+    End Sub
+
+    <Fact>
+    Public Sub NewEmptiesTheListsAndKeepsTheUnperturbedSlotForTheNextFile()
+        Dim M = Loaded(P1, P2)
+        Ctl(Of ToolStripMenuItem)(M, "NewToolStripMenuItem").PerformClick()
+        Dim List = Function(n As String) CType(M.GetType().GetField(n, Flags).GetValue(M), ListView)
+        Assert.Empty(List("flvPerturbedSParams").Items)
+        Assert.Equal("", List("flvMeasSParams").Items(0).SubItems(1).Text)
+        Assert.Equal("Corrected Measurement", M.Text)
+        M.StuffMainFile(P1)
+        Assert.Equal(P1, List("flvMeasSParams").Items(0).SubItems(1).Text)
+        M.Close()
     End Sub
 
     <Fact>
@@ -121,6 +155,8 @@ Public Class MeasurementTests
     Public Sub KeysightExportHoldsTheNominalAndTheCovarianceOfTheDeviations()
         Dim M = Loaded(P1, P2)
         Dim out = Path.Combine(Dir, "dut.sdatcv")
+        ' The user browses to the folder first (Mono's dialog otherwise starts in the last folder it used).
+        Ctl(Of SaveFileDialog)(M, "SaveFileDialog1").InitialDirectory = Dir
         Answer(out, Sub() Ctl(Of ToolStripMenuItem)(M, "Creates1pOrs2pFileInKeysightsdatcvFormatToolStripMenuItem").PerformClick())
         Dim lines = File.ReadAllLines(out)
         Assert.Equal({"SDATCV", "Ports", "1" & ControlChars.Tab & "2"}, lines.Take(3))
@@ -132,6 +168,22 @@ Public Class MeasurementTests
         Near(0.02 ^ 2 + 0.01 ^ 2, row(9 + 16 + 2), 0.000000001)
         Near(-0.01 * 0.01, row(9 + 16 + 3), 0.000000001)
         Near(0.01 ^ 2, row(9 + 24 + 3), 0.000000001)
+        M.Close()
+    End Sub
+
+    <Fact>
+    Public Sub SummaryAndVnaDefinitionsAreWrittenFromTheNominalTwoPort()
+        Dim M = Loaded()
+        Ctl(Of FolderBrowserDialog)(M, "FolderBrowserDialog1").SelectedPath = Dir
+        Answer("", Sub() Ctl(Of ToolStripMenuItem)(M, "SaveAsVNADefinitionsToolStripMenuItem").PerformClick())
+        ' The program joins folder and name with a backslash, as the test does here.
+        Dim RS = Load(Dir & "\dut_Definition_RS.s1p")
+        Near(0.1, RS(1, 2), 0.000000001)
+        Near(0.05, RS(1, 3), 0.000000001)
+        Assert.True(File.Exists(Dir & "\dut_Definition_PNA.dat") And File.Exists(Dir & "\dut_Definition_WinCal.s4p"))
+        Answer("", Sub() Ctl(Of ToolStripMenuItem)(M, "SaveAllToolStripMenuItem").PerformClick())
+        Near(0.86, Load(Dir & "\dut.s2p")(2, 4), 0.000000001)
+        Assert.True(File.Exists(Dir & "\PhasePlot.png") And File.Exists(Dir & "\MagnitudePlot.png"))
         M.Close()
     End Sub
 
@@ -180,15 +232,23 @@ Public Class MeasurementTests
         M.Close()
     End Sub
 
-    ''' <summary>Answers the file dialog the action opens: types the path and presses Save.</summary>
-    Private Shared Sub Answer(path As String, action As Action)
-        Dim q As New Queue(Of String)({path})
+    ''' <summary>
+    ''' Answers the dialogs the action opens: a file dialog gets the file type and the path typed in
+    ''' before Save is pressed; a folder dialog is accepted with the folder set beforehand.
+    ''' </summary>
+    Private Shared Sub Answer(path As String, action As Action, Optional fileType As Integer = -1)
+        Dim q As New Queue(Of String)({path}.Where(Function(p) p <> ""))
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick,
             Sub()
                 For Each f In Application.OpenForms.Cast(Of Form).ToArray()
-                    If q.Count = 0 OrElse f.GetType().Name <> "DialogForm" Then Continue For
+                    ' A question the program asks on the way (e.g. saving below the temporary folder) is answered OK.
+                    If f.GetType().Name = "MessageBoxForm" Then f.DialogResult = DialogResult.OK
+                    If f.GetType().Name <> "DialogForm" Then Continue For
                     Dim dlg = f.GetType().GetField("owner", Flags).GetValue(f)
+                    If TypeOf dlg Is FolderBrowserDialog Then f.DialogResult = DialogResult.OK
+                    If q.Count = 0 OrElse Not TypeOf dlg Is FileDialog Then Continue For
+                    If fileType >= 0 Then CType(GetType(FileDialog).GetField("fileTypeComboBox", Flags).GetValue(dlg), ComboBox).SelectedIndex = fileType
                     CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(dlg), ComboBox).Text = q.Dequeue()
                     CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(dlg), Button).PerformClick()
                 Next
