@@ -284,7 +284,7 @@ Partial Class TBC
         Me.Binary.CheckOnClick = True
         Me.Binary.Name = "Binary"
         Me.Binary.Size = New System.Drawing.Size(299, 22)
-        Me.Binary.Tag = "NewMenuItem"
+        Me.Binary.Tag = "MenuItem"
         Me.Binary.Text = "Save output files in binary format"
         Me.Binary.ToolTipText = "Files are saved in a binary format when checked." & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "The keyword ""_binary"" is app" & _
             "ended to the file extension." & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "Binary format files are faster to read, but are no" & _

@@ -2539,7 +2539,7 @@ Partial Class VNAUncertainty
         Me.Binary.CheckOnClick = True
         Me.Binary.Name = "Binary"
         Me.Binary.Size = New System.Drawing.Size(417, 22)
-        Me.Binary.Tag = "NewMenuItem"
+        Me.Binary.Tag = "MenuItem"
         Me.Binary.Text = "Save output files in binary format"
         Me.Binary.ToolTipText = "Files are saved in a binary format when checked." & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "The keyword ""_binary"" is appended to th" & _
             "e file extension." & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "Binary format files are faster to read, but a" & _
