@@ -97,13 +97,8 @@ Partial Public Class VNAUncertaintySupport
         Next
 
         ' The standards the engine works with.
-        Dim UseAfter As Boolean = (BeforeCount = 0)
         Dim Engine As Object = myCurrentCalibrationEngine
-        If UseAfter Then
-            SetEngineStandards(Engine, AfterCount, AfterCalibrationModels, AfterCalibrationModelNames, AfterCalibrationStdTypes, AfterCalibrationLengths, AfterCalibrationMeasurements)
-        Else
-            SetEngineStandards(Engine, BeforeCount, BeforeCalibrationModels, BeforeCalibrationModelNames, BeforeCalibrationStdTypes, BeforeCalibrationLengths, BeforeCalibrationMeasurements)
-        End If
+        UseStandards(0)
         Engine.InternalCrosstalkModel = GetMenuValue(Root, "MenuStripItems/UseConventionalCrosstalkModel", "Checked") = "False"
 
         ' The frequencies: those of the first measurement read from a file (DUTs first).
@@ -127,14 +122,19 @@ Partial Public Class VNAUncertaintySupport
         Dim Interpolation As Integer = CInt(Val(GetMenuValue(Root, "MenuStripComboBoxes/MagnitudePhaseInterpolationMethod", "SelectedIndex")))
         If Interpolation < 0 Then Interpolation = 0
         Dim SecondTier As Boolean = GetMenuValue(Root, "MenuStripItems/SecondtierCalibration", "Checked") = "True"
+        ' Both calibrations in the uncertainty: the sensitivity run of the mechanism "AfterCalibration" and every
+        ' other Monte-Carlo run use the after calibration's standards (MechanismList.BeforeAfterSwitch, RunCalibration).
+        Dim BeforeAndAfter As Boolean = GetMenuValue(Root, "MenuStripItems/PerformBothBeforeAndAfterCalibrationsToolStripMenuItem", "Checked") = "True" And
+            GetMenuValue(Root, "MenuStripItems/IncludeBothBeforeAndAfterInUncertaintyToolStripMenuItem", "Checked") = "True"
         For Each MonteCarlo As Boolean In {True, False}
             Dim ML As New MechanismList(FrequencyList, EpsEffR, EpsEffI, MonteCarlo, myExperimentName, Interpolation, False, ReadNumber(Root, "ReferencePlaneTrans", 0.0), SecondTier,
                                        ReadNumber(Root, "FixtureLength1", 0.0), ReadNumber(Root, "FixtureLength2", 0.0), ReadNumber(Root, "EPS_TRACK_FREQ", 0.0), CInt(ReadNumber(Root, "EPS_NUMBER_FREQ", 5)), ReadNumber(Root, "SIGN_TOL", 0.001))
             ML.DLLPath = DLLPath
             ML.SaveDirectory = ResultsDirectory_Text
             ML.CalibrationEngineWillForceValues = Engine.WillForceValues
+            If BeforeAndAfter Then ML.AddName("AfterCalibration")
             MechanismListModule.ExternalReadInMechanismsFromXML(Root, ML)
-            ML.BeforeAfterSwitchLock = True
+            ML.BeforeAfterSwitchLock = Not BeforeAndAfter
             If MonteCarlo Then MechanismListMC = ML Else MechanismListCV = ML
         Next
         ' The capacitance per unit length of the lines, when one is given.
@@ -162,6 +162,34 @@ Partial Public Class VNAUncertaintySupport
             Engine.InitializeMenu(ResultsDirectory_Text & "\Initialize", InitializeMenu, MechanismListCV)
         End If
     End Sub
+
+    ''' <summary>
+    ''' The engine's run for MechanismList1 with the standards of the calibration its BeforeAfterSwitch
+    ''' names; the multiport engine (WaveMatrix) is also given the number of ports and the standards' port connections.
+    ''' </summary>
+    Public Sub RunCalibration(ByVal SimulationCount As Integer, ByVal myInitializeMenuFile As String, ByVal myRootPath As String, ByVal myFinalResultsPath As String, ByRef MechanismList1 As MechanismList)
+        Dim UseAfter As Boolean = UseStandards(MechanismList1.BeforeAfterSwitch)
+        If TypeOf myCurrentCalibrationEngine Is CalEng_WaveMatrix Then
+            myCurrentCalibrationEngine.RunCalibration(SimulationCount, myInitializeMenuFile, myRootPath, myFinalResultsPath, MechanismList1, NumberOfPorts,
+                                                      If(UseAfter, AfterPort1Connection, BeforePort1Connection), If(UseAfter, AfterPort2Connection, BeforePort2Connection))
+        Else
+            myCurrentCalibrationEngine.RunCalibration(SimulationCount, myInitializeMenuFile, myRootPath, myFinalResultsPath, MechanismList1)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Hands the engine the standards of the before calibration, or of the after calibration when
+    ''' BeforeAfterSwitch is 1 or the before list is empty; True for the after calibration.
+    ''' </summary>
+    Private Function UseStandards(ByVal BeforeAfterSwitch As Integer) As Boolean
+        Dim UseAfter As Boolean = BeforeCount = 0 Or (BeforeAfterSwitch = 1 And AfterCount > 0)
+        If UseAfter Then
+            SetEngineStandards(myCurrentCalibrationEngine, AfterCount, AfterCalibrationModels, AfterCalibrationModelNames, AfterCalibrationStdTypes, AfterCalibrationLengths, AfterCalibrationMeasurements)
+        Else
+            SetEngineStandards(myCurrentCalibrationEngine, BeforeCount, BeforeCalibrationModels, BeforeCalibrationModelNames, BeforeCalibrationStdTypes, BeforeCalibrationLengths, BeforeCalibrationMeasurements)
+        End If
+        Return UseAfter
+    End Function
 
     ''' <summary>
     ''' One list of standards: SubItems 1 definition, 2 standard type, 4 length, 6 measurement,

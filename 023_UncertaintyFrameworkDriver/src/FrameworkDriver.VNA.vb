@@ -33,7 +33,7 @@ Partial Public Class FrameworkDriver
         Dim MLNominal As MechanismList = Support.MechanismListCV
         MLNominal.InitializeFlag = True
         myToolStripDelegate.Invoke("Calculating the nominal calibration.", 0, 100)
-        Engine.RunCalibration(0, InitializeMenuFile, EngineDirectory, ResultsDirectory & "\Solutions", MLNominal)
+        Support.RunCalibration(0, InitializeMenuFile, EngineDirectory, ResultsDirectory & "\Solutions", MLNominal)
         If MLNominal.FatalError Then
             ErrorReport = MLNominal.ErrorReport
             Engine.CloseEngine()
@@ -41,16 +41,18 @@ Partial Public Class FrameworkDriver
             Exit Sub
         End If
         MLNominal.PreSolution.Write(ResultsDirectory & "\Solutions\ErrorBox_0" & MLNominal.PreSolution.DataType)
-        ' DUT d is written as DUTFiles(d) & "_" & index & DUTExtensions(d).
-        Dim DUTFiles(Support.DUTCount - 1), DUTExtensions(Support.DUTCount - 1) As String
-        Dim Perturbation(Support.DUTCount - 1) As MeasurementCreation
-        For d As Integer = 0 To Support.DUTCount - 1
-            DUTFiles(d) = Support.DUTMeasurementNames(d) & Support.DUTSuffix
-            DUTExtensions(d) = CType(Support.DUTMeasurements(d).getSParams(MLNominal), RealMatrix).DataType.Replace("_binary", "")
+        ' DUT d is written as DUTFiles(d) & "_" & index & DUTExtensions(d); the mean of the corrected DUTs,
+        ' when asked for, comes after them as "Mean".
+        Dim NDUTs As Integer = Support.DUTCount + If(Support.FormAverageOfDUTMeasurementsToolStripMenuItem_Checked, 1, 0)
+        Dim DUTFiles(NDUTs - 1), DUTExtensions(NDUTs - 1) As String
+        Dim Perturbation(NDUTs - 1) As MeasurementCreation
+        For d As Integer = 0 To NDUTs - 1
+            DUTFiles(d) = If(d < Support.DUTCount, Support.DUTMeasurementNames(d), "Mean") & Support.DUTSuffix
+            DUTExtensions(d) = CType(Support.DUTMeasurements(Math.Min(d, Support.DUTCount - 1)).getSParams(MLNominal), RealMatrix).DataType.Replace("_binary", "")
             Dim FileName As String = ResultsDirectory & "\" & DUTFiles(d) & "_0" & DUTExtensions(d)
             CorrectDUT(Support, d, MLNominal, FileName)
             Perturbation(d) = New MeasurementCreation()
-            Perturbation(d).StartNewMenu("VNAUncertainty", My.Application.Info.Version.ToString, myMenuFile, Support.DUTMeasurementPaths(d))
+            Perturbation(d).StartNewMenu("VNAUncertainty", My.Application.Info.Version.ToString, myMenuFile, If(d < Support.DUTCount, Support.DUTMeasurementPaths(d), ""))
             Perturbation(d).StuffMainFile(FileName)
         Next
         MLNominal.InitializeFlag = False
@@ -68,7 +70,7 @@ Partial Public Class FrameworkDriver
 
         ' The measurements of the corrected DUTs.
         myToolStripDelegate.Invoke("Creating measurements.", 0, 100)
-        For d As Integer = 0 To Support.DUTCount - 1
+        For d As Integer = 0 To NDUTs - 1
             For k As Integer = 1 To NMechanisms
                 Perturbation(d).StuffCVFile(ResultsDirectory & "\Covariance\" & DUTFiles(d) & "_" & k.ToString & DUTExtensions(d), MLNominal.ListOfNames(k - 1), MLNominal.ListOfdofs(k - 1))
             Next
@@ -138,8 +140,8 @@ Partial Public Class FrameworkDriver
     Private Sub DoVNAComputation(ByVal Support As VNAUncertaintySupport, ByVal MechanismList1 As MechanismList, ByVal Index As Integer, ByVal Offset As Integer, ByVal Folder As String,
                                  ByVal InitializeMenuFile As String, ByVal EngineDirectory As String, ByVal DUTFiles() As String, ByVal DUTExtensions() As String)
         Dim ResultsDirectory As String = Support.ResultsDirectory_Text
-        Support.myCurrentCalibrationEngine.RunCalibration(Offset + Index, InitializeMenuFile, EngineDirectory, ResultsDirectory & "\Solutions\" & Folder, MechanismList1)
-        For d As Integer = 0 To Support.DUTCount - 1
+        Support.RunCalibration(Offset + Index, InitializeMenuFile, EngineDirectory, ResultsDirectory & "\Solutions\" & Folder, MechanismList1)
+        For d As Integer = 0 To DUTFiles.Length - 1
             CorrectDUT(Support, d, MechanismList1, ResultsDirectory & "\" & Folder & "\" & DUTFiles(d) & "_" & Index.ToString & DUTExtensions(d))
         Next
     End Sub
@@ -148,8 +150,22 @@ Partial Public Class FrameworkDriver
     ''' Writes DUT d corrected with the error box of MechanismList1 to FileName.
     ''' </summary>
     Private Sub CorrectDUT(ByVal Support As VNAUncertaintySupport, ByVal d As Integer, ByVal MechanismList1 As MechanismList, ByVal FileName As String)
+        CorrectedDUT(Support, d, MechanismList1).Write(FileName)
+    End Sub
+
+    ''' <summary>
+    ''' DUT d corrected with the error box of MechanismList1; d = DUTCount gives the mean of the corrected DUTs.
+    ''' </summary>
+    Private Function CorrectedDUT(ByVal Support As VNAUncertaintySupport, ByVal d As Integer, ByVal MechanismList1 As MechanismList) As RealMatrix
+        If d = Support.DUTCount Then
+            Dim Sum As RealMatrix = CorrectedDUT(Support, 0, MechanismList1)
+            For i As Integer = 1 To Support.DUTCount - 1
+                Sum = Sum + CorrectedDUT(Support, i, MechanismList1)
+            Next
+            Return Sum / Support.DUTCount
+        End If
         Dim Raw As RealMatrix = Support.DUTMeasurements(d).getSParams(MechanismList1)
         Raw.Calibrate(MechanismList1, Support.myCurrentCalibrationEngine.InternalCrosstalkModel)
-        Raw.Write(FileName)
-    End Sub
+        Return Raw
+    End Function
 End Class
