@@ -82,10 +82,25 @@ Public Class Calibrations
     End Function
 
     ''' <summary>
-    ''' The calculator's menu: engine, standards (name, type, length file) and the DUT "dut".
+    ''' The calculator's menu: engine, standards (name, type, length file), those of the after
+    ''' calibration if any, and the DUTs (default "dut").
     ''' </summary>
-    Friend Shared Function Menu(ByVal Engine As Integer, ByVal Standards As String(,), Optional ByVal Extra As String = "") As XmlDocument
+    Friend Shared Function Menu(ByVal Engine As Integer, ByVal Standards As String(,), Optional ByVal Extra As String = "", Optional ByVal After As String(,) = Nothing, Optional ByVal Duts As String() = Nothing) As XmlDocument
         Dim Doc As New XmlDocument
+        If Duts Is Nothing Then Duts = {"dut"}
+        Dim DutItems As String = ""
+        For i = 0 To Duts.Length - 1
+            DutItems &= "<Item Index=""" & i & """ Text=""" & Duts(i) & """ Count=""2""><SubItem Index=""0"" Text=""" & Duts(i) & """/><SubItem Index=""1"" Text=""" & FileOf(Duts(i) & "_raw") & """/></Item>"
+        Next
+        Doc.LoadXml("<VNAUncertaintyCalculator><MenuStripTextBoxes><ResultsDirectory Text=""" & Path.Combine(Dir, "Results" & Engine) & """/><NumberMonteCarloSimulations Text=""2""/></MenuStripTextBoxes>" &
+                    "<MenuStripComboBoxes/><MenuStripItems>" & Extra & "</MenuStripItems><Controls><CalibrationEngine SelectedIndex=""" & Engine & """/><VNANumberOfPorts SelectedIndex=""0""/>" &
+                    StandardList("BeforeCalibration", Standards) & If(After Is Nothing, "", StandardList("AfterCalibration", After)) &
+                    "<DUTMeasurements Count=""" & Duts.Length & """>" & DutItems & "</DUTMeasurements></Controls></VNAUncertaintyCalculator>")
+        CustomFormControls.MenuModule.ExpandXMLMenu(Doc)
+        Return Doc
+    End Function
+
+    Private Shared Function StandardList(ByVal Name As String, ByVal Standards As String(,)) As String
         Dim Items As String = ""
         For i = 0 To Standards.GetLength(0) - 1
             Dim Length As String = ""
@@ -97,12 +112,7 @@ Public Class Calibrations
             Next
             Items &= "</Item>"
         Next
-        Doc.LoadXml("<VNAUncertaintyCalculator><MenuStripTextBoxes><ResultsDirectory Text=""" & Path.Combine(Dir, "Results" & Engine) & """/><NumberMonteCarloSimulations Text=""2""/></MenuStripTextBoxes>" &
-                    "<MenuStripComboBoxes/><MenuStripItems>" & Extra & "</MenuStripItems><Controls><CalibrationEngine SelectedIndex=""" & Engine & """/><VNANumberOfPorts SelectedIndex=""0""/>" &
-                    "<BeforeCalibration Count=""" & Standards.GetLength(0) & """>" & Items & "</BeforeCalibration>" &
-                    "<DUTMeasurements Count=""1""><Item Index=""0"" Text=""dut"" Count=""2""><SubItem Index=""0"" Text=""dut""/><SubItem Index=""1"" Text=""" & FileOf("dut_raw") & """/></Item></DUTMeasurements></Controls></VNAUncertaintyCalculator>")
-        CustomFormControls.MenuModule.ExpandXMLMenu(Doc)
-        Return Doc
+        Return "<" & Name & " Count=""" & Standards.GetLength(0) & """>" & Items & "</" & Name & ">"
     End Function
 
     Friend Shared Function Dut(ByVal f As Integer) As ComplexMatrix
