@@ -12,7 +12,7 @@ Partial Public Class FrameworkDriver
     ''' runs of the engine, each followed by the corrections of the DUTs with the resulting error box.
     ''' The corrected DUTs are written as &lt;Results&gt;\&lt;DUT&gt;_0.ext, Covariance\&lt;DUT&gt;_k.ext and
     ''' MonteCarlo\&lt;DUT&gt;_i.ext, the error boxes under Solutions, and one &lt;DUT&gt;.meas per DUT
-    ''' gathers them. StatistiCAL (engine 0) is never run in parallel. Problems come back in ErrorReport.
+    ''' gathers them; the mean of the corrected DUTs, when the menu asks for it, is one more as Mean. StatistiCAL (engine 0) is never run in parallel. Problems come back in ErrorReport.
     ''' </summary>
     Public Sub RunVNACalibrationParallel(ByVal InitializeMenu As Integer, ByRef ErrorReport As String, ByVal StartupPath As String, ByVal Support As VNAUncertaintySupport)
         Dim Engine As Object = Support.myCurrentCalibrationEngine
