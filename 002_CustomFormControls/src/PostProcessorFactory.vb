@@ -24,9 +24,9 @@ Partial Public Module PostProcessorModule
         xmlPerm = nRoot.SelectSingleNode("Controls/ModelType")
         ModelType = Val(xmlPerm.GetAttribute("SelectedIndex"))
 
-        ' Default result: a post processor that only reports that none is available. Items of the
-        ' lists that have no post processor of their own also get it.
-        myPostProcessorModel = New Post_NotAvailable()
+        ' Default result, as ModelModule.myModel does: the first item of the first group, so a path
+        ' that matches no case still returns a post processor rather than Nothing.
+        myPostProcessorModel = New Post_FitMeasuredData()
 
         ' Only origin 0 exists in every group; an unset origin (-1) is treated like origin 0.
         If (ModelOrigin <> -1) AndAlso (ModelOrigin <> 0) Then Exit Function
@@ -76,8 +76,8 @@ Partial Public Module PostProcessorModule
                         myPostProcessorModel = New Post_WnP_To_SnP_Improved()
                     Case 20 ' Estimate transmission-line capacitance from load
                         myPostProcessorModel = New Post_CapacitanceFit()
-                    Case 21 ' Merge two .s2p error boxes into a .s4p calibration: no post processor holds it
-                        myPostProcessorModel = New Post_NotAvailable()
+                    Case 21 ' Merge two .s2p error boxes into a .s4p calibration
+                        myPostProcessorModel = New Post_Merge_s2p_ErrorBoxes_into_s4p()
                     Case 22 ' Cascade a .s4p adapter with a .s4p calibration
                         myPostProcessorModel = New Post_Cascade_S4Ps()
                     Case 23 ' Apply impedance transformation from frequency-dependent impedance to fixed impedance, or vice versa
@@ -86,10 +86,10 @@ Partial Public Module PostProcessorModule
                         myPostProcessorModel = New Post_Extract_s1p_from_snp()
                     Case 25 ' Calibrate source or HPR from .wnp file
                         myPostProcessorModel = New Post_Calibrate_source_from_wnp()
-                    Case 26 ' Roll reference planes using known Z0 and Gamma: no post processor holds it
-                        myPostProcessorModel = New Post_NotAvailable()
-                    Case 27 ' Merge two .s4p calibrations into a single .s4p calibration: no post processor holds it
-                        myPostProcessorModel = New Post_NotAvailable()
+                    Case 26 ' Roll reference planes using known Z0 and Gamma
+                        myPostProcessorModel = New Post_RollReferencePlanes()
+                    Case 27 ' Merge two .s4p calibrations into a single .s4p calibration
+                        myPostProcessorModel = New Post_Merge_s4p_Calibrations()
                     Case 28 ' Merge two .s1p files into a .s2p with zero transmission
                         myPostProcessorModel = New Post_s2p_from_two_s1ps()
                     Case 29 ' Internal coupling model
@@ -235,8 +235,8 @@ Partial Public Module PostProcessorModule
                         myPostProcessorModel = New Post_FitMeasuredDataBetter()
                     Case 4 ' Obsolete: MatLab Postprocessor
                         myPostProcessorModel = New Post_MatLab()
-                    Case 5 ' Form differences and compare results: no post processor holds it
-                        myPostProcessorModel = New Post_NotAvailable()
+                    Case 5 ' Form differences and compare results
+                        myPostProcessorModel = New Post_FormDifferences()
                     Case 6 ' Calculate Z0 from effective dielectric constant
                         myPostProcessorModel = New Post_Z0Gamma()
                     Case 7 ' Calculate R, L, C, G from Z0 and effective dielectric constant
@@ -271,115 +271,5 @@ Partial Public Module PostProcessorModule
         End Select
 
     End Function
-
-    ''' <summary>
-    ''' Stands for a list item that no post processor holds: it asks for no inputs, and a run stops
-    ''' with an error that says so.
-    ''' </summary>
-    <Serializable()> _
-    Public Class Post_NotAvailable
-        Implements ICloneable
-        Public Function Clone() As Object Implements ICloneable.Clone
-            Return Me.MemberwiseClone()
-        End Function
-        Public ReadOnly Property getAllMultipleMeasurementsAtOnce() As Boolean
-            Get
-                Return False
-            End Get
-        End Property
-        Public ReadOnly Property getMultipleMeasurements() As String
-            Get
-                Return ""
-            End Get
-        End Property
-        Public ReadOnly Property getResetOnPullDownSelect() As Boolean()
-            Get
-                Return {False, False, False}
-            End Get
-        End Property
-        Public ReadOnly Property getNameList() As String()
-            Get
-                Return New String() {}
-            End Get
-        End Property
-        Public ReadOnly Property SetFileExtensions() As String()
-            Get
-                Return {".meas", ".meas_archive"}
-            End Get
-        End Property
-        Public ReadOnly Property setFrequencyList() As Integer
-            Get
-                Return -1
-            End Get
-        End Property
-        Public ReadOnly Property setTimeList() As Integer
-            Get
-                Return -1
-            End Get
-        End Property
-        Public ReadOnly Property getPullDownList1() As String()
-            Get
-                Return Nothing
-            End Get
-        End Property
-        Public ReadOnly Property getPullDownList2() As String()
-            Get
-                Return Nothing
-            End Get
-        End Property
-        Public ReadOnly Property getPullDownList3() As String()
-            Get
-                Return Nothing
-            End Get
-        End Property
-        Public WriteOnly Property setPullDownSelections() As Integer()
-            Set(ByVal Value As Integer())
-            End Set
-        End Property
-        Public ReadOnly Property getTextBoxDescription() As String
-            Get
-                Return ""
-            End Get
-        End Property
-        Public WriteOnly Property setTextBoxContents() As String
-            Set(ByVal Value As String)
-            End Set
-        End Property
-        Public ReadOnly Property getDescription() As String()
-            Get
-                Return {"No post processor is available for this item."}
-            End Get
-        End Property
-        Public ReadOnly Property getResultExtension() As String
-            Get
-                Return ".complex"
-            End Get
-        End Property
-        Public ReadOnly Property GetOutputNames() As String()
-            Get
-                Return {""}
-            End Get
-        End Property
-        Public ReadOnly Property getTitle() As String
-            Get
-                Return "No post processor available"
-            End Get
-        End Property
-        Public ReadOnly Property setConditionLocations As Integer()
-            Get
-                Return Nothing
-            End Get
-        End Property
-        Public ReadOnly Property setConditionNameList As String()
-            Get
-                Return Nothing
-            End Get
-        End Property
-        Public Function getRealMatrix(ByVal MechValues() As Object, ByVal MechanismList1 As MechanismList, ByVal MultipleModelInput() As Object) As Object()
-            MechanismList1.ErrorReport = "No post processor is available for this item."
-            MechanismList1.FatalError = True
-            Return {New RealMatrix(1, 3, ".complex")}
-        End Function
-    End Class
 
 End Module
