@@ -27,7 +27,7 @@ Public Class MorePostTests
     End Function
 
     <Fact>
-    Public Sub VnaMergeTwoErrorBoxesGivesTheCalibrationTheConversionSplitsBackIntoThem()
+    Public Sub VnaMergeTwoErrorBoxesPutsThemWhereTheConversionToErrorBoxesReadsThem()
         Dim d As String = NewDir("eb")
         Dim A As String = WriteMatrix(Path.Combine(d, "a.s2p"), 2, 9, Function(r, c) 0.1 * r + 0.01 * c)
         Dim B As String = WriteMatrix(Path.Combine(d, "b.s2p"), 2, 9, Function(r, c) -0.2 * r + 0.03 * c)
