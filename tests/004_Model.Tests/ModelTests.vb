@@ -37,34 +37,6 @@ Public Class ModelTests
         Return CType(Form.GetType().GetProperty(Name, Flags).GetValue(Form), T)
     End Function
 
-    ''' <summary>Answers the dialogs the action opens, in turn, with the given paths.</summary>
-    Private Shared Sub Answer(Action As Action, ParamArray Paths As String())
-        Dim q As New Queue(Of String)(Paths)
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick,
-            Sub()
-                For Each f In Application.OpenForms.Cast(Of Form).ToArray()
-                    If q.Count = 0 Then Continue For
-                    If f.GetType().Name <> "DialogForm" Then Continue For
-                    Dim dlg = f.GetType().GetField("owner", Flags).GetValue(f)
-                    If TypeOf dlg Is FolderBrowserDialog Then
-                        CType(dlg, FolderBrowserDialog).SelectedPath = q.Dequeue()
-                        CType(GetType(FolderBrowserDialog).GetField("okButton", Flags).GetValue(dlg), Button).PerformClick()
-                    Else
-                        CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(dlg), ComboBox).Text = q.Dequeue()
-                        CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(dlg), Button).PerformClick()
-                    End If
-                Next
-            End Sub
-        t.Start()
-        Try
-            Action()
-        Finally
-            t.Dispose()
-        End Try
-        Assert.Equal(0, q.Count)
-    End Sub
-
     <Fact>
     Public Sub SavedSParametersOfATransmissionLine()
         ' Generic transmission line: 0.6671 pF/cm (50 ohm in air) and 1.5 cm long, 1 to 3 GHz.
@@ -73,9 +45,9 @@ Public Class ModelTests
         List.AddToList(ParameterFile("C", "0.6671282", 9), 0)
         List.AddToList(ParameterFile("L", "1.5", 1), 1)
         Ctl(Of ToolStripTextBox)("StopFrequency").Text = "3"
-        Answer(Sub() Ctl(Of ToolStripMenuItem)("SaveToolStripMenuItem").PerformClick(), Path.Combine(Dir, "line.model"))
+        Answer({Path.Combine(Dir, "line.model")}, Sub() Ctl(Of ToolStripMenuItem)("SaveToolStripMenuItem").PerformClick())
         Assert.True(Ctl(Of ToolStripMenuItem)("SaveToolStripMenuItem3").Enabled, Ctl(Of ToolStripStatusLabel)("ToolStripStatusLabel1").Text)
-        Answer(Sub() Ctl(Of ToolStripMenuItem)("SaveToolStripMenuItem3").PerformClick(), Dir)
+        Answer({Dir}, Sub() Ctl(Of ToolStripMenuItem)("SaveToolStripMenuItem3").PerformClick())
         ' 50 ohm line: no reflection, S21 = exp(-j 2 pi f L / c).
         Dim S As New RealMatrix(1, 1, ".s2p")
         S.Read(Path.Combine(Dir, "ModelSParams.s2p"), Nothing)

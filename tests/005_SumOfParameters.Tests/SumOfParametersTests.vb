@@ -15,7 +15,7 @@ Public Class SumOfParametersTests
         Ctl(Of FileDialog)("OpenFileDialog1").InitialDirectory = Dir
         Ctl(Of FileDialog)("SaveFileDialog1").InitialDirectory = Dir
         For Each p In {ParameterFile("a", "2.5", 2), ParameterFile("b", "4", 1)}
-            Answer(p, Sub() Item("AddFilesToolStripMenuItem").PerformClick())
+            Answer({p}, Sub() Item("AddFilesToolStripMenuItem").PerformClick())
         Next
         Ctl(Of TextBox)("TextExpression").Text = "{a}+2*{b}"
     End Sub
@@ -44,38 +44,10 @@ Public Class SumOfParametersTests
         Return Ctl(Of ToolStripMenuItem)(Name)
     End Function
 
-    ''' <summary>Answers the file dialog the action opens (types the path and presses Open/Save) and
-    ''' closes each message box, returning the texts of the message boxes.</summary>
-    Private Shared Function Answer(FileName As String, Action As Action) As List(Of String)
-        Dim Messages As New List(Of String)
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick,
-            Sub()
-                For Each f In Application.OpenForms.Cast(Of Form).ToArray()
-                    If f.GetType().Name = "DialogForm" AndAlso FileName IsNot Nothing Then
-                        Dim dlg = f.GetType().GetField("owner", Flags).GetValue(f)
-                        CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(dlg), ComboBox).Text = FileName
-                        FileName = Nothing
-                        CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(dlg), Button).PerformClick()
-                    ElseIf f.GetType().Name = "MessageBoxForm" Then
-                        Messages.Add(CStr(f.GetType().GetField("msgbox_text", Flags).GetValue(f)))
-                        f.Close()
-                    End If
-                Next
-            End Sub
-        t.Start()
-        Try
-            Action()
-        Finally
-            t.Dispose()
-        End Try
-        Assert.Null(FileName)
-        Return Messages
-    End Function
-
     <Fact>
     Public Sub TestExpressionShowsTheNominalValue()
-        Dim Messages = Answer(Nothing, Sub() Item("TestExpressionToolStripMenuItem").PerformClick())
+        Dim Messages As New List(Of String)
+        Answer({}, Sub() Item("TestExpressionToolStripMenuItem").PerformClick(), messages:=Messages)
         ' 2.5 mm + 2 * 4 cm in metres.
         Assert.Equal({"Nominal value of the expression is " & (0.0025 + 2 * 0.04).ToString}, Messages)
     End Sub
@@ -83,7 +55,8 @@ Public Class SumOfParametersTests
     <Fact>
     Public Sub CreateResultWritesTheNominalAndSensitivityFiles()
         Ctl(Of ToolStripTextBox)("NumberMonteCarloSimulations").Text = "3"
-        Dim Messages = Answer(Path.Combine(Dir, "sum.sumofparameters"),
+        Dim Messages As New List(Of String)
+        Answer({Path.Combine(Dir, "sum.sumofparameters")},
             Sub()
                 Try
                     Item("CreateResultWithUncertaintiesToolStripMenuItem").PerformClick()
@@ -91,7 +64,7 @@ Public Class SumOfParametersTests
                     ' The run ends by opening the .meas with the program the desktop associates with
                     ' it, which a headless Mono has not got.
                 End Try
-            End Sub)
+            End Sub, messages:=Messages)
         Assert.Empty(Messages)
         ' Nominal {a}+2*{b}, then each parameter moved by its rectangular limit over sqrt(3).
         Dim Results = Path.Combine(Dir, "sum_sumofparameters_Results")

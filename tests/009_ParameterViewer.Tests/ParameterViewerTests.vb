@@ -14,30 +14,6 @@ Public Class ParameterViewerTests
         Return FileName
     End Function
 
-    ''' <summary>Answers the file dialog the action opens: picks the filter, types the path and presses Save.</summary>
-    Friend Shared Sub Answer(FileName As String, FilterIndex As Integer, Action As Action)
-        Dim Answered As Boolean = False
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick,
-            Sub()
-                For Each f In Application.OpenForms.Cast(Of Form).ToArray()
-                    If Answered OrElse f.GetType().Name <> "DialogForm" Then Continue For
-                    Answered = True
-                    Dim dlg = f.GetType().GetField("owner", Flags).GetValue(f)
-                    CType(GetType(FileDialog).GetField("fileTypeComboBox", Flags).GetValue(dlg), ComboBox).SelectedIndex = FilterIndex - 1
-                    CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(dlg), ComboBox).Text = FileName
-                    CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(dlg), Button).PerformClick()
-                Next
-            End Sub
-        t.Start()
-        Try
-            Action()
-        Finally
-            t.Dispose()
-        End Try
-        Assert.True(Answered)
-    End Sub
-
     <Fact>
     Public Sub SaveAsCsvExportsOneRowPerParameter()
         Dim Dir = Path.Combine(Path.GetTempPath(), "PV" & Guid.NewGuid().ToString("N"))
@@ -49,7 +25,7 @@ Public Class ParameterViewerTests
                 Viewer.AddFileToParameterViewer(ParameterFile(Dir, "Bias", "40", 12))
                 Dim CsvFile = Path.Combine(Dir, "summary.csv")
                 Dim SaveAs = CType(Viewer.GetType().GetProperty("SaveAsToolStripMenuItem", Flags).GetValue(Viewer), ToolStripMenuItem)
-                Answer(CsvFile, 2, Sub() SaveAs.PerformClick())
+                Answer({CsvFile}, Sub() SaveAs.PerformClick(), 2)
                 Dim Csv = File.ReadAllLines(CsvFile)
                 Dim Header = Csv(2).Split(","c)
                 Dim Rows = Csv.Skip(4).Select(Function(l) l.Split(","c)).ToArray()

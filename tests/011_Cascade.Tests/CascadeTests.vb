@@ -26,34 +26,6 @@ Public Class CascadeTests
         Return CType(Form.GetType().GetProperty(Name, Flags).GetValue(Form), T)
     End Function
 
-    ''' <summary>Answers the dialogs the action opens, in turn, with the given paths.</summary>
-    Private Shared Sub Answer(Action As Action, ParamArray Paths As String())
-        Dim q As New Queue(Of String)(Paths)
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick,
-            Sub()
-                For Each f In Application.OpenForms.Cast(Of Form).ToArray()
-                    If q.Count = 0 Then Continue For
-                    If f.GetType().Name <> "DialogForm" Then Continue For
-                    Dim dlg = f.GetType().GetField("owner", Flags).GetValue(f)
-                    If TypeOf dlg Is FolderBrowserDialog Then
-                        CType(dlg, FolderBrowserDialog).SelectedPath = q.Dequeue()
-                        CType(GetType(FolderBrowserDialog).GetField("okButton", Flags).GetValue(dlg), Button).PerformClick()
-                    Else
-                        CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(dlg), ComboBox).Text = q.Dequeue()
-                        CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(dlg), Button).PerformClick()
-                    End If
-                Next
-            End Sub
-        t.Start()
-        Try
-            Action()
-        Finally
-            t.Dispose()
-        End Try
-        Assert.Equal(0, q.Count)
-    End Sub
-
     <Fact>
     Public Sub SavedCascadeOfAnS2pAndAShortModel()
         ' A two-port (S11 = 0.1, S21 = S12 = 0.9 j, S22 = 0.2 at 1 to 3 GHz) ended by the Short model.
@@ -69,9 +41,9 @@ Public Class CascadeTests
         List.AddToList(Path.Combine(Dir, "short.model"), -1)
         Ctl(Of Control)("CascadeName").Text = "dut with short"
         Ctl(Of ToolStripTextBox)("StopFrequency").Text = "3"
-        Answer(Sub() Ctl(Of ToolStripMenuItem)("SaveToolStripMenuItem").PerformClick(), Path.Combine(Dir, "dut.cascade"))
+        Answer({Path.Combine(Dir, "dut.cascade")}, Sub() Ctl(Of ToolStripMenuItem)("SaveToolStripMenuItem").PerformClick())
         Assert.True(Ctl(Of ToolStripMenuItem)("SaveSPToolStripMenuItem").Enabled, Ctl(Of ToolStripStatusLabel)("ToolStripStatusLabel1").Text)
-        Answer(Sub() Ctl(Of ToolStripMenuItem)("SaveAsDefinitionsToolStripMenuItem").PerformClick(), Dir)
+        Answer({Dir}, Sub() Ctl(Of ToolStripMenuItem)("SaveAsDefinitionsToolStripMenuItem").PerformClick())
         ' S11 = 0.1 + S21 S12 (-1) / (1 + S22) = 0.775; the short closes port 2.
         Dim Read = Function(Name As String, Ext As String)
                        Dim M As New RealMatrix(1, 1, Ext)

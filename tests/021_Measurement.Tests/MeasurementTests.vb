@@ -118,7 +118,7 @@ Public Class MeasurementTests
     Public Sub ArchiveSavedAsHoldsTheDataWhenTheFilesAreGone()
         Dim A = Loaded(P1, P2)
         Dim arch = Path.Combine(Dir, "dut.meas_archive")
-        Answer(arch, Sub() Ctl(Of ToolStripMenuItem)(A, "SaveAsToolStripMenuItem").PerformClick(), 1)
+        Answer({arch}, Sub() Ctl(Of ToolStripMenuItem)(A, "SaveAsToolStripMenuItem").PerformClick(), 2)
         A.Close()
         For Each p In {Nom, P1, P2}
             File.Delete(p)
@@ -157,7 +157,7 @@ Public Class MeasurementTests
         Dim out = Path.Combine(Dir, "dut.sdatcv")
         ' The user browses to the folder first (Mono's dialog otherwise starts in the last folder it used).
         Ctl(Of SaveFileDialog)(M, "SaveFileDialog1").InitialDirectory = Dir
-        Answer(out, Sub() Ctl(Of ToolStripMenuItem)(M, "Creates1pOrs2pFileInKeysightsdatcvFormatToolStripMenuItem").PerformClick())
+        Answer({out}, Sub() Ctl(Of ToolStripMenuItem)(M, "Creates1pOrs2pFileInKeysightsdatcvFormatToolStripMenuItem").PerformClick())
         Dim lines = File.ReadAllLines(out)
         Assert.Equal({"SDATCV", "Ports", "1" & ControlChars.Tab & "2"}, lines.Take(3))
         Dim row = lines(6).Split(ControlChars.Tab).Select(Function(v) Double.Parse(v)).ToArray()
@@ -174,14 +174,13 @@ Public Class MeasurementTests
     <Fact>
     Public Sub SummaryAndVnaDefinitionsAreWrittenFromTheNominalTwoPort()
         Dim M = Loaded()
-        Ctl(Of FolderBrowserDialog)(M, "FolderBrowserDialog1").SelectedPath = Dir
-        Answer("", Sub() Ctl(Of ToolStripMenuItem)(M, "SaveAsVNADefinitionsToolStripMenuItem").PerformClick())
+        Answer({Dir}, Sub() Ctl(Of ToolStripMenuItem)(M, "SaveAsVNADefinitionsToolStripMenuItem").PerformClick())
         ' The program joins folder and name with a backslash, as the test does here.
         Dim RS = Load(Dir & "\dut_Definition_RS.s1p")
         Near(0.1, RS(1, 2), 0.000000001)
         Near(0.05, RS(1, 3), 0.000000001)
         Assert.True(File.Exists(Dir & "\dut_Definition_PNA.dat") And File.Exists(Dir & "\dut_Definition_WinCal.s4p"))
-        Answer("", Sub() Ctl(Of ToolStripMenuItem)(M, "SaveAllToolStripMenuItem").PerformClick())
+        Answer({Dir}, Sub() Ctl(Of ToolStripMenuItem)(M, "SaveAllToolStripMenuItem").PerformClick())
         Near(0.86, Load(Dir & "\dut.s2p")(2, 4), 0.000000001)
         Assert.True(File.Exists(Dir & "\PhasePlot.png") And File.Exists(Dir & "\MagnitudePlot.png"))
         M.Close()
@@ -230,35 +229,5 @@ Public Class MeasurementTests
         Assert.Equal("Monte-Carlo pdf estimate", h.Label.Text)
         Near(1, Enumerable.Range(0, 20).Sum(Function(i) h.Points(i).Y) * (h.Points(1).X - h.Points(0).X), 0.000000001)
         M.Close()
-    End Sub
-
-    ''' <summary>
-    ''' Answers the dialogs the action opens: a file dialog gets the file type and the path typed in
-    ''' before Save is pressed; a folder dialog is accepted with the folder set beforehand.
-    ''' </summary>
-    Private Shared Sub Answer(path As String, action As Action, Optional fileType As Integer = -1)
-        Dim q As New Queue(Of String)({path}.Where(Function(p) p <> ""))
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick,
-            Sub()
-                For Each f In Application.OpenForms.Cast(Of Form).ToArray()
-                    ' A question the program asks on the way (e.g. saving below the temporary folder) is answered OK.
-                    If f.GetType().Name = "MessageBoxForm" Then f.DialogResult = DialogResult.OK
-                    If f.GetType().Name <> "DialogForm" Then Continue For
-                    Dim dlg = f.GetType().GetField("owner", Flags).GetValue(f)
-                    If TypeOf dlg Is FolderBrowserDialog Then f.DialogResult = DialogResult.OK
-                    If q.Count = 0 OrElse Not TypeOf dlg Is FileDialog Then Continue For
-                    If fileType >= 0 Then CType(GetType(FileDialog).GetField("fileTypeComboBox", Flags).GetValue(dlg), ComboBox).SelectedIndex = fileType
-                    CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(dlg), ComboBox).Text = q.Dequeue()
-                    CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(dlg), Button).PerformClick()
-                Next
-            End Sub
-        t.Start()
-        Try
-            action()
-        Finally
-            t.Dispose()
-        End Try
-        Assert.Equal(0, q.Count)
     End Sub
 End Class
