@@ -59,4 +59,9 @@ Friend Module DialogAnswers
             If f IsNot form Then f.Close()
         Next
     End Sub
+
+    ''' <summary>A control or menu item of the form by its name.</summary>
+    Function Item(Of T)(form As Form, name As String) As T
+        Return CType(form.GetType().GetProperty(name, Flags Or BindingFlags.Public).GetValue(form), T)
+    End Function
 End Module
