@@ -20,6 +20,8 @@ Public Class GroupTests
         ' Noise, "Add noise to existing measurements and models.": real and imaginary parts, all pairs.
         Dim Doc As XmlDocument = SavePost(Path.Combine(d, "noise.post"), 4, 0, {Gen, Meas}, Pull1:=0)
         CType(Doc.DocumentElement.SelectSingleNode("Controls/ComboBox2"), XmlElement).SetAttribute("SelectedIndex", "1")
+        ' The program runs this post processor on one thread only.
+        CType(Doc.DocumentElement.SelectSingleNode("MenuStripItems/RunCalculationsInParallel"), XmlElement).SetAttribute("Checked", "False")
         Dim Results As String = Path.Combine(d, "Results")
         RunPost(Doc, Results, "noise", 2)
         ' The nominal result is the measurement; the sensitivity result adds the generator's value
@@ -33,9 +35,11 @@ Public Class GroupTests
                 Assert.True(Near(0.1 * r + 0.01 * col + 0.35, Sensitivity(r, col)), $"row {r} col {col}: {Sensitivity(r, col)}")
             Next
         Next
-        ' Each Monte-Carlo element gets its own draw around the measurement.
-        Dim MC As RealMatrix = ReadMatrix(Path.Combine(Results, "MonteCarlo", "noise_1.s2p"))
-        Assert.NotEqual(MC(1, 2) - (0.1 + 0.02), MC(1, 3) - (0.1 + 0.03))
+        ' Each Monte-Carlo element, in each simulation, gets its own draw.
+        Dim MC1 As RealMatrix = ReadMatrix(Path.Combine(Results, "MonteCarlo", "noise_1.s2p"))
+        Dim MC2 As RealMatrix = ReadMatrix(Path.Combine(Results, "MonteCarlo", "noise_2.s2p"))
+        Assert.NotEqual(MC1(1, 2) - (0.1 + 0.02), MC1(1, 3) - (0.1 + 0.03))
+        Assert.NotEqual(MC1(1, 2), MC2(1, 2))
     End Sub
 
     <Fact>
