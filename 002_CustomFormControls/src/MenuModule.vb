@@ -518,4 +518,30 @@ Public Module MenuModule
         Doc.Save(FileName)
     End Sub
 #End Region
+
+#Region "Check on click"
+    ''' <summary>
+    ''' Lets a click tick and untick every CheckOnClick item of the form's menus that has a sub-menu
+    ''' of its own: Mono's ToolStripMenuItem raises Click for such an item but leaves Checked as it was.
+    ''' Where the runtime ticks such an item itself (a test item with a sub-menu is ticked by a click)
+    ''' nothing is added, so the click does not toggle twice.
+    ''' </summary>
+    Public Sub CheckOnClickWithSubMenus(ByVal Form1 As Form)
+        Dim Probe As New ToolStripMenuItem("", Nothing, New ToolStripMenuItem)
+        Probe.CheckOnClick = True
+        Probe.PerformClick()
+        If Probe.Checked Then Return
+        For Each Strip As Control In AllControls(Form1)
+            If Not TypeOf Strip Is ToolStrip Then Continue For
+            For Each Item As ToolStripItem In AllMenuItems(CType(Strip, ToolStrip).Items)
+                Dim MenuItem As ToolStripMenuItem = TryCast(Item, ToolStripMenuItem)
+                If MenuItem IsNot Nothing AndAlso MenuItem.CheckOnClick AndAlso MenuItem.HasDropDownItems Then AddHandler MenuItem.Click, AddressOf ToggleChecked
+            Next
+        Next
+    End Sub
+
+    Private Sub ToggleChecked(ByVal sender As Object, ByVal e As EventArgs)
+        CType(sender, ToolStripMenuItem).Checked = Not CType(sender, ToolStripMenuItem).Checked
+    End Sub
+#End Region
 End Module

@@ -34,6 +34,7 @@ Public Class Model
     Dim myTempFileName(0) As String
     Dim myTempFileElement(0) As XmlNode
     Private Sub ExplorerStyleViewer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        CustomFormControls.MenuModule.CheckOnClickWithSubMenus(Me)
         'Load file lists
         DLLPath = Application.StartupPath & "\UserDLL.dll"
         Dim CallbackDelegate1 As MakeDelegate = AddressOf CallWhenNewFileAdded

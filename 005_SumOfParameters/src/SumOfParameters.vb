@@ -5,6 +5,7 @@ Public Class SumOfParameters
     ''' </summary>
     Private SuspendChangeHandler As Boolean = True
     Private Sub ExplorerStyleViewer_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        CustomFormControls.MenuModule.CheckOnClickWithSubMenus(Me)
         Dim myCallback As New CustomFormControls.MakeDelegate(AddressOf CallWhenNewFileAdded)
         'set help file name
         HelpProvider1.HelpNamespace = Application.StartupPath & "\PELSALIO Microwave Uncertainty Framework.chm"

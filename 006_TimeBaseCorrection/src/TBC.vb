@@ -51,6 +51,7 @@ Public Class TBC
     ''' given on the command line.
     ''' </summary>
     Private Sub ExplorerStyleViewer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        CustomFormControls.MenuModule.CheckOnClickWithSubMenus(Me)
         'This form takes a list of scope measurements and auxiliary measurements, corrects them, and lists the corrected waveforms to be combined.
         Dim MyCallBack As MakeDelegate = AddressOf CallWhenNewFileAdded
 

@@ -46,6 +46,7 @@ namespace PNAGrabber
             myU2722A = null;
 			//This call is required by the Windows Form Designer.
 			InitializeComponent();
+			MenuModule.CheckOnClickWithSubMenus(this);
 		}
 
         //**********************************************************************

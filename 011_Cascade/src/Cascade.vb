@@ -27,6 +27,7 @@ Public Class Cascade
     Private myTempFileName(0) As String
     Private myTempFileElement(0) As Xml.XmlNode
     Private Sub ExplorerStyleViewer_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        CustomFormControls.MenuModule.CheckOnClickWithSubMenus(Me)
         'Set up the association between the menu and the plot function
         DLLPath = Application.StartupPath + "\UserDLL.dll"
         Dim CallBackDelegate As New CustomFormControls.MakeDelegate(AddressOf CallWhenNewFileAdded)

@@ -29,6 +29,7 @@ Public Class Combine
     Dim flvIdeal As FLV_FixedDetailsList = Nothing 'File view list with just mean file
 
     Private Sub ExplorerStyleViewer_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        CustomFormControls.MenuModule.CheckOnClickWithSubMenus(Me)
         Dim NewFileHandler As New MakeDelegate(AddressOf CallWhenNewFileAdded)
         HelpProvider1.HelpNamespace = Application.StartupPath & "\PELSALIO Microwave Uncertainty Framework.chm"
 

@@ -9,6 +9,7 @@ Partial Public Class PostProcessor
     Inherits System.Windows.Forms.Form
 
     Private Sub ExplorerStyleViewer_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        CustomFormControls.MenuModule.CheckOnClickWithSubMenus(Me)
         ' Help is looked up next to the executable, not in the current directory.
         HelpProvider1.HelpNamespace = Application.StartupPath + "\PELSALIO Microwave Uncertainty Framework.chm"
 

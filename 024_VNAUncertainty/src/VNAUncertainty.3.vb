@@ -10,6 +10,7 @@ Partial Public Class VNAUncertainty
     ''' updates after it.
     ''' </summary>
     Private Sub ExplorerStyleViewer_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        CustomFormControls.MenuModule.CheckOnClickWithSubMenus(Me)
 
         ' Get the path of the DLL
 
