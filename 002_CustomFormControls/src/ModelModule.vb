@@ -401,7 +401,7 @@ Partial Module ModelModule
         ' Infinity and alpha 0; a negative value gives NaN.
         sigma = 58000000
         mu_Const = (4 * Math.PI * 1.0E-07)
-        eps_Const = 8.8854E-12
+        eps_Const = 8.854187817E-12
         freq = FGHz * 1.0E+09 '(* convert GHz to Hz    *)
 
         ' alpha_c holds the surface resistance Rs = sqrt(omega*mu/(2*sigma/Loss_Val)) in ohms.

@@ -64,4 +64,27 @@ Public Class ModelTests
         Ctl(Of ToolStripMenuItem)("PlotToolStripMenuItem").PerformClick()
         Assert.Equal({"Plot", "Plot"}, Application.OpenForms.Cast(Of Form).Skip(Before).Select(Function(p) p.GetType().Name))
     End Sub
+
+    <Fact>
+    Public Sub SectionOfWaveguideLosesAsTheTE10Formula()
+        ' Copper WR-90, 1 m of line at 8 GHz.
+        Ctl(Of ComboBox)("ModelGroup").SelectedIndex = 2
+        Ctl(Of ComboBox)("ModelType").SelectedIndex = 6
+        Dim List = Form.GetType().GetField("flvHorizFiles", Flags).GetValue(Form)
+        List.AddToList(ParameterFile("a", "22.86", 2), 0)
+        List.AddToList(ParameterFile("b", "10.16", 2), 1)
+        List.AddToList(ParameterFile("L", "1000", 2), 2)
+        List.AddToList(ParameterFile("Cu", "1", 0), 3)
+        Ctl(Of ToolStripTextBox)("StartFrequency").Text = "8"
+        Ctl(Of ToolStripTextBox)("StopFrequency").Text = "9"
+        Answer({Path.Combine(Dir, "wr90.model")}, Sub() Ctl(Of ToolStripMenuItem)("SaveToolStripMenuItem").PerformClick())
+        Answer({Dir}, Sub() Ctl(Of ToolStripMenuItem)("SaveToolStripMenuItem3").PerformClick())
+        Dim S As New RealMatrix(1, 1, ".s2p")
+        S.Read(Path.Combine(Dir, "ModelSParams.s2p"), Nothing)
+        ' TE10 conductor loss: Rs / (b eta sqrt(1 - (fc/f)^2)) * (1 + 2b/a (fc/f)^2).
+        Dim Mu = 4.0E-7 * Math.PI, c = 299792458.0, a = 0.02286, b = 0.01016, f = 8.0E+9
+        Dim Ratio = (c / (2 * a) / f) ^ 2, Rs = Math.Sqrt(Math.PI * f * Mu / 58000000.0)
+        Dim Alpha = Rs / (b * Mu * c * Math.Sqrt(1 - Ratio)) * (1 + 2 * b / a * Ratio)
+        Assert.Equal(Alpha * 20 / Math.Log(10), -20 * Math.Log10(Math.Sqrt(S(1, 4) ^ 2 + S(1, 5) ^ 2)), 5)
+    End Sub
 End Class
