@@ -272,6 +272,8 @@ Public Module MenuModule
     Private Sub SetComboBox(ByVal Box As ComboBox, ByVal Elem As XmlElement)
         Dim Index As Integer = -2
         If Elem.HasAttribute("SelectedIndex") Then Index = CInt(Val(Elem.GetAttribute("SelectedIndex")))
+        ' Mono keeps the old index when only the Text is set, so a saved -1 is set as the index too.
+        If Index = -1 Then Box.SelectedIndex = -1
         If Index >= 0 AndAlso Index < Box.Items.Count Then
             Box.SelectedIndex = Index
         ElseIf Box.DropDownStyle <> ComboBoxStyle.DropDownList Then
