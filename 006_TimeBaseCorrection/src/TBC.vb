@@ -403,15 +403,22 @@ Public Class TBC
 
     Private Sub StartNewMenu1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewToolStripMenuItem.Click
         'Start a new menu.
+        Dim AuxNames() As String = flvAuxMeasurements.NameList
+        SuspendChangeHandler = True
         NewMenu(Me, MenuStrip1, True, "MenuItem")
-        Me.Text = "Time-Base Distortion"
+        ' NewMenu copies a new form that has not loaded, so it empties all three lists; the aux
+        ' slots and the channel are set again as Load sets them.
+        flvAuxMeasurements.NameList = AuxNames
+        ComboBox_MeasCol.SelectedIndex = 2
+        SuspendChangeHandler = False
+        Me.Text = "Time-Base Correction"
         MenuFile = ""
-        ' This clears only the combined-files list, removing from the end. The scope and aux lists
-        ' are left as NewMenu sets them.
         While flvPerturbedSParams.Items.Count > 0
             flvPerturbedSParams.Items.RemoveAt(flvPerturbedSParams.Items.Count - 1)
         End While
         ArchiveDoc = Nothing
+        RefreshScreen()
+        AllOKToRun()
         Application.DoEvents()
     End Sub
 
