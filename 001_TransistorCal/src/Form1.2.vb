@@ -115,11 +115,11 @@ Partial Public Class Form1
             Case 3
                 myMechanism.FileS = TextTotal_SolVectDUT.Text
             Case 2
-                Dim idx As Integer = InStrRev(TextTotal_Gardaren2PortDir.Text, "\")
+                Dim idx As Integer = Math.Max(InStrRev(TextTotal_Gardaren2PortDir.Text, "\"), InStrRev(TextTotal_Gardaren2PortDir.Text, "/"))
                 ' The sample prefix is the last path segment with its final 11 characters dropped,
                 ' so a 15-character folder name gives a 4-character prefix. A segment shorter than
-                ' 11 characters makes the length negative, and Mid throws. If there is no
-                ' backslash, InStrRev returns 0 and the whole text is used.
+                ' 11 characters makes the length negative, and Mid throws. The segment starts after
+                ' the last "\" or "/"; with neither, the whole text is used.
                 Dim sample As String = Mid(TextTotal_Gardaren2PortDir.Text, idx + 1, Len(TextTotal_Gardaren2PortDir.Text) - idx - 11)
                 myMechanism.FileS = TextTotal_Gardaren2PortDir.Text & "\" & sample & "0.txt"
         End Select
@@ -470,7 +470,7 @@ Partial Public Class Form1
                     myMechanism.ClearErrors()
                 Next i
             Case 2
-                Dim idx As Integer = InStrRev(TextTotal_Gardaren2PortDir.Text, "\")
+                Dim idx As Integer = Math.Max(InStrRev(TextTotal_Gardaren2PortDir.Text, "\"), InStrRev(TextTotal_Gardaren2PortDir.Text, "/"))
                 Dim sample As String = Mid(TextTotal_Gardaren2PortDir.Text, idx + 1, Len(TextTotal_Gardaren2PortDir.Text) - idx - 11)
 
                 ' Base calibration 

@@ -118,6 +118,8 @@ Partial Public Class Form1
     Private Sub CovarianceMatricesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CovarianceMatricesToolStripMenuItem.Click
         Dim FileLocation As String 'Identifies the temporary results directory.
 
+        ' The covariance of the last calculation is formed from the Jsigma matrices it left in the temporary folder.
+        WriteCovariance(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData + "\Temp", True, True)
         ' The binary covariance matrix is offered first in every case. Only the text form can be
         ' missing, and it gets its own message.
         SaveDataFile("Covariance matrix (Binary)", "Covariance.bin", "")
@@ -215,10 +217,6 @@ Partial Public Class Form1
     'Standalone reads in a set of Jsigma matrices on disk and forms a covariance matrix for the uncertainty assessment phase.
     'The text form of the covariance matrix is not usually available because it is too large.  This program can be used to create it on demand.
     Private Sub CovarianceMatrixToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextFormatToolStripMenuItem.Click, BinaryFormatToolStripMenuItem.Click
-        Dim i, j, k As Integer
-        Dim JSigma, JSigmaBD As RealMatrix
-        Dim Covariance, JSigmaSampBD As RealMatrix ' Large matrices (stored to and read from temporary files)
-
         ToolStripStatusLabel1.Text = "Waiting for user to select folder."
         ' DoEvents lets the status label repaint before the form is disabled and the long reads
         ' start.
@@ -233,22 +231,35 @@ Partial Public Class Form1
             Me.Enabled = True
             Exit Sub
         End If
+        ' The menu items' ToString returns their Text, so a caption containing "Binary" writes binary, any other text.
+        WriteCovariance(FolderBrowserDialog1.SelectedPath, InStr(sender.ToString, "Binary") > 0, InStr(sender.ToString, "Binary") = 0)
+        Me.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' Forms Covariance = JsigmaBD + Jsigma·Jsigmaᵀ from Freq.txt, JsigmaBD.txt and Jsigma.txt of Folder
+    ''' and writes it there as Covariance.bin and/or Covariance.txt (Results ▸ Save ▸ Covariance matrices forms both in the temporary results folder).
+    ''' </summary>
+    Private Sub WriteCovariance(ByVal Folder As String, ByVal Binary As Boolean, ByVal Text As Boolean)
+        Dim i, j, k As Integer
+        Dim JSigma, JSigmaBD As RealMatrix
+        Dim Covariance, JSigmaSampBD As RealMatrix ' Large matrices (stored to and read from temporary files)
 
         ToolStripStatusLabel1.Text = "Reading JSigma matrices."
         My.Application.DoEvents()
         JSigma = New RealMatrix(1, 1, "")
         JSigmaSampBD = New RealMatrix(1, 1, "")
         'First read the frequency 
-        Read(Freq, FolderBrowserDialog1.SelectedPath & "\" & "Freq.txt", Nothing, True)
+        Read(Freq, Folder & "\" & "Freq.txt", Nothing, True)
 
         ' The frequency count comes only from the row count of Freq.txt. The matrix sizes below
         ' are built from it, so Freq.txt must match the Jsigma files.
         NFreq = Freq.NRows
 
         'Then the diagonal JsigmaBD
-        Read(JSigmaSampBD, FolderBrowserDialog1.SelectedPath & "\" & "JsigmaBD.txt", Nothing, True)
+        Read(JSigmaSampBD, Folder & "\" & "JsigmaBD.txt", Nothing, True)
         'Then the full Jsigma
-        Read(JSigma, FolderBrowserDialog1.SelectedPath & "\" & "Jsigma.txt", Nothing, True)
+        Read(JSigma, Folder & "\" & "Jsigma.txt", Nothing, True)
 
         ToolStripStatusLabel1.Text = "Forming diagonal part of covariance matrix."
         My.Application.DoEvents()
@@ -284,26 +295,23 @@ Partial Public Class Form1
         ' the sum.
         Covariance = JSigmaBD + JSigma * Transpose(JSigma)
 
-        ' The menu items' ToString returns their Text, so the output format depends on whether the
-        ' clicked item's caption contains "Binary". Any other caption, including a renamed binary
-        ' item, writes text.
-        If InStr(sender.ToString, "Binary") > 0 Then
+        If Binary Then
             'Write the covariance matrix to disk in binary format
             'and name and store covariance in the results directory
             ToolStripStatusLabel1.Text = "Saving covariance matrix to disk in binary format."
             My.Application.DoEvents()
-            WriteBinary(Covariance, FolderBrowserDialog1.SelectedPath & "\" & "Covariance.bin")
-            ToolStripStatusLabel1.Text = "Covariance matrix saved as " & FolderBrowserDialog1.SelectedPath & "\" & "Covariance.bin"
-        Else
+            WriteBinary(Covariance, Folder & "\" & "Covariance.bin")
+            ToolStripStatusLabel1.Text = "Covariance matrix saved as " & Folder & "\" & "Covariance.bin"
+        End If
+        If Text Then
             'Write the covariance matrix to disk in text format
             'and name and store covariance in the results directory
             ToolStripStatusLabel1.Text = "Saving covariance matrix to disk in text format."
             My.Application.DoEvents()
-            modComplexFunctions.Write(Covariance, FolderBrowserDialog1.SelectedPath & "\" & "Covariance.txt", Nothing)
-            ToolStripStatusLabel1.Text = "Covariance matrix saved as " & FolderBrowserDialog1.SelectedPath & "\" & "Covariance.txt"
+            modComplexFunctions.Write(Covariance, Folder & "\" & "Covariance.txt", Nothing)
+            ToolStripStatusLabel1.Text = "Covariance matrix saved as " & Folder & "\" & "Covariance.txt"
         End If
         My.Application.DoEvents()
-        Me.Enabled = True
     End Sub
 
     'Find and switch the isolation terms after first-tier calibration

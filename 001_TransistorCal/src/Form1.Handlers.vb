@@ -56,8 +56,9 @@ Partial Public Class Form1
         OpenFileDialog1.FileName = ""
         If My.Computer.FileSystem.DirectoryExists(CurrentSaveDirectory) Then OpenFileDialog1.InitialDirectory = CurrentSaveDirectory
         If OpenFileDialog1.ShowDialog() = DialogResult.Cancel Then Exit Sub
+        ' A file that is not a menu shows its message and leaves the form, title and menu file as they were.
+        If CustomFormControls.MenuModule.OpenMenuReturnArchive(Me, MenuStrip1, OpenFileDialog1.FileName, True, "MenuItem", False, Nothing) Is Nothing Then Exit Sub
         MenuFile = OpenFileDialog1.FileName
-        CustomFormControls.MenuModule.OpenMenuReturnArchive(Me, MenuStrip1, MenuFile, True, "MenuItem", False, Nothing)
         ShowMenuFile()
         RefreshForm()
     End Sub

@@ -835,34 +835,10 @@ Partial Public Class Measurement
             ReadS(xmatrix, flvMeasSParams.Items(0).SubItems(1))
             Dim ymatrix As New RealMatrix(xmatrix.NRows, 1)
             Dim zvector As New ComplexMatrix(xmatrix.NRows, 1)
-            Dim smatrix As New RealMatrix(xmatrix.NRows, 3)
-            Dim ColIndex As Integer = -1
-
-            '''A. Find the column of the selected parameter
-            Select Case filex
-                Case ".complex"
-                    If SParamSelectComboBox.SelectedIndex >= 0 Then ColIndex = 2 + 2 * SParamSelectComboBox.SelectedIndex
-                Case ".waveform", ".power", ".voltage", ".current", ".variables", ".s1p"
-                    ColIndex = 2
-                    ReadS(smatrix, flvMeasSParams.Items(0).SubItems(1))
-                Case ".s2p", ".raw", ".nrm", ".switch"
-                    If SParamSelectComboBox.SelectedIndex >= 0 Then ColIndex = 2 + 2 * SParamSelectComboBox.SelectedIndex
-                Case Else
-                    If Len(filex) > 3 Then
-                        If Strings.Left(filex, 2) = ".s" And Strings.Right(filex, 1) = "p" And IsNumeric(Mid(filex, 3, Len(filex) - 3)) Then
-                            If SParamSelectComboBox.SelectedIndex >= 0 Then ColIndex = 2 + 2 * SParamSelectComboBox.SelectedIndex
-                        End If
-                        If Strings.Left(filex, 2) = ".w" And Strings.Right(filex, 1) = "p" And IsNumeric(Mid(filex, 3, Len(filex) - 3)) Then
-                            If SParamSelectComboBox.SelectedIndex >= 0 Then ColIndex = 2 + 2 * SParamSelectComboBox.SelectedIndex
-                        End If
-                    End If
-            End Select
 
             '''B. Read the vector
-            ReadS(smatrix, flvMeasSParams.Items(0).SubItems(1))
-            ' The selected parameter is read from the real/imaginary pair starting at ColIndex.
-            zvector.VectorRealPart(1) = smatrix.Vector(ColIndex)
-            zvector.VectorImagPart(1) = smatrix.Vector(ColIndex + 1)
+            ' The selected parameter as the uncertainty curve sets read it; U, h21, MSG and Gmax of an .s2p are derived.
+            zvector = GetComplexVector(0, True, filex)
 
             '''C. Transform the vector
             Dim Units As String = "dB"
@@ -875,10 +851,10 @@ Partial Public Class Measurement
                     ymatrix.Vector(1) = Phase(zvector)
                 Case "Real part"
                     Units = "real part"
-                    ymatrix.Vector(1) = smatrix.Vector(ColIndex)
+                    ymatrix.Vector(1) = zvector.VectorRealPart(1)
                 Case "Imaginary part"
                     Units = "imaginary part"
-                    ymatrix.Vector(1) = smatrix.Vector(ColIndex + 1)
+                    ymatrix.Vector(1) = zvector.VectorImagPart(1)
                 Case "In-phase component"
                     Units = "in-phase component"
                     ymatrix.Vector(1) = Abs(zvector)
