@@ -71,13 +71,13 @@ Public Class CombineSolution
         Dim Solutions As New RealMatrix(12 * NFreq, 1)
 
         Dim S As New ComplexMatrix(12 * NFreq, 1)
-        Dim JSigma As New RealMatrix
-        Dim JSigmaBD As New RealMatrix
+        Dim JSigma As New RealMatrix(1, 1)
+        Dim JSigmaBD As New RealMatrix(1, 1)
         Dim JSigmaAvg As New RealMatrix(NFreq * 12, 1)
         Dim JSigmaBDAvg As New RealMatrix(NFreq * 12, 1)
 
         For j As Int32 = 0 To NumberToAverage - 1
-            Dim Additional As New RealMatrix
+            Dim Additional As New RealMatrix(1, 1)
             Read(Additional, SupplementarySolutions.Lines(j) + "\Solution.txt")
             ' With DoNotAverage checked, only solution 0 is summed, so Solutions ends up equal to
             ' the first solution.
@@ -149,7 +149,7 @@ Public Class CombineSolution
         ' zero.
         For j As Int32 = 0 To NumberToAverage - 1
             ' Read each solution and subtract out the average solution.
-            Dim Additional As New RealMatrix
+            Dim Additional As New RealMatrix(1, 1)
             Read(Additional, SupplementarySolutions.Lines(j) + "\Solution.txt")
             If j = 0 Then
                 JSigma = Additional - Solutions

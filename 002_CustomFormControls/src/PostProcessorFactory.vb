@@ -252,7 +252,7 @@ Partial Public Module PostProcessorModule
                     Case 12 ' Wave (.w1p) and power from voltage and current
                         myPostProcessorModel = New Post_vi_to_w1p()
                     Case 13, 14 ' MatLab Postprocessor (one multiple-input measurement at a time / all at once)
-                        myPostProcessorModel = New Post_MatLab_Improved()
+                        myPostProcessorModel = New Post_MatLab_Improved(ModelType = 14)
                     Case 15 ' Estimate impedance of RWG from eps eff
                         myPostProcessorModel = New Post_RWBImpedance_withEpsEff()
                     Case 16 ' Test MDIF file

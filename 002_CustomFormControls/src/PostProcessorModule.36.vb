@@ -50,9 +50,8 @@ Partial Public Module PostProcessorModule
                             ' folder are left alone.
                             If System.IO.Path.GetExtension(currentFile).ToLower.Replace("_binary", "") = myADSExtensionList(jtestADSExtension) Then
                                 If My.Computer.FileSystem.FileExists(currentFile) Then
-                                    ' Deleted files go to the recycle bin, and only errors raise a
-                                    ' dialog.
-                                    My.Computer.FileSystem.DeleteFile(currentFile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin)
+                                    ' Files are deleted permanently (Mono's DeleteFile with options fails on them).
+                                    My.Computer.FileSystem.DeleteFile(currentFile)
                                 End If
                             End If
                         Next

@@ -98,9 +98,9 @@ Partial Public Module PostProcessorModule
                                 ' entries with a leading dot in ADSoutputExtensions can match.
                                 If Path.GetExtension(filname).ToLower.Replace("_binary", "") = ADSoutputExtensions(i) Then
                                     If My.Computer.FileSystem.FileExists(filname) Then
-                                        ' Matching files go to the recycle bin here, while the
-                                        ' cleanup before the ADS run deletes permanently.
-                                        My.Computer.FileSystem.DeleteFile(filname, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+                                        ' Matching files are deleted permanently, as in the
+                                        ' cleanup before the ADS run.
+                                        My.Computer.FileSystem.DeleteFile(filname)
                                     End If
                                 End If
                             Next
@@ -302,7 +302,7 @@ Partial Public Module PostProcessorModule
                 ' written below.
                 Files5 = My.Computer.FileSystem.GetFiles(myADSPath, FileIO.SearchOption.SearchTopLevelOnly, "*.*")
                 For Each Filename As String In Files5
-                    My.Computer.FileSystem.DeleteFile(Filename, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                    My.Computer.FileSystem.DeleteFile(Filename)
                 Next
 
 

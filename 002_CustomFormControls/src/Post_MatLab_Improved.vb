@@ -112,20 +112,16 @@ Partial Public Module PostProcessorModule
                 End If
 
                 ' Both exchange folders are emptied so files from an earlier run cannot be
-                ' mistaken for new inputs or outputs. Deleted files go to the recycle bin.
+                ' mistaken for new inputs or outputs. Files are deleted permanently.
                 For Each foundFile As String In My.Computer.FileSystem.GetFiles (myMatLabPathInput, _
                                              FileIO.SearchOption.SearchAllSubDirectories, "*.*")
-                    Call My.Computer.FileSystem.DeleteFile(foundFile, _
-                                                           FileIO.UIOption.OnlyErrorDialogs, _
-                                                           FileIO.RecycleOption.SendToRecycleBin)
+                    Call My.Computer.FileSystem.DeleteFile(foundFile)
                 Next
 
 
                 For Each foundFile As String In My.Computer.FileSystem.GetFiles (myMatLabPathOutput, _
                                            FileIO.SearchOption.SearchAllSubDirectories, "*.*")
-                    Call My.Computer.FileSystem.DeleteFile(foundFile, _
-                                                           FileIO.UIOption.OnlyErrorDialogs, _
-                                                           FileIO.RecycleOption.SendToRecycleBin)
+                    Call My.Computer.FileSystem.DeleteFile(foundFile)
                 Next
 
                 ' InputList has column 1 as a 1-based index and column 2 as the frequency. For
@@ -355,10 +351,11 @@ Partial Public Module PostProcessorModule
         Private myMatLabReadSub As String = "ZnVuY3Rpb24gWyBCYXJyYXkgXSA9IFJlYWRfTVVGX0JpbmFyeSggRmlsZU5hbWUgKQ0KJVJlYWRzIGEgYmluYXJ5IGZpbGUgY3JlYXRlZCBieSB0aGUgTVVGDQolICAgRmlsZW5hbWUgaXMgdGhlIG5hbWUgb2YgdGhlIGZpbGUgdG8gYmUgcmVhZC4NCiUgICB0aGUgZGlyZWN0cm95IHdoZXJlIHRoZSBmaWxlIHJlc2lkZXMgc2hvdWxkIGhhdmUgYmVlbm1hZCBldGhlIGN1cnJlbnQNCiUgICBmb2xkZXIgd2l0aCB0aGUgY2QgY29tbWFuZA0KDQogICAgJSUgcmVhZCBpbiBzaXplIG9mIGFycmF5DQogICAgZmlkPWZvcGVuKEZpbGVOYW1lLCdyJyk7DQogICAgQT1mcmVhZChmaWQsWzEsMl0sJ2ludDMyJyk7DQogICAgbnJvd3M9QSgxKTsNCiAgICBuY29scz1BKDIpOw0KICAgICUlIG5vdyByZWFkIGluIHRoZSBhcnJheSBpdHNlbGYgYW5kIGNsb3NlIHRoZSBmaWxlIA0KICAgIFtCLGNvdW50XT1mcmVhZChmaWQsJ2Zsb2F0NjQnKTsNCiAgICBmY2xvc2UoZmlkKTsNCg0KICAgICUlIGRhdGEgaXMgc3RvcmVkIGFzIGEgdmVjdG9yIGFuZCBuZWVkcyB0byBiZSBwYXJzZWQgb3V0IGludG8gdGhlIGFycmF5DQogICAgZm9yIG49MTpuY29scw0KICAgICAgICBjPVtuOm5jb2xzOihucm93cykqbmNvbHNdOw0KICAgICAgICBCYXJyYXkoOixuKT1CKGMpOw0KICAgIGVuZA0KDQplbmQNCg0K"
         Private myMatLabWriteSub As String = "ZnVuY3Rpb24gWyB2YXJhcmdvdXQgXSA9IFdyaXRlX01VRl9CaW5hcnkoICBGaWxlTiwgQmFycmF5ICkNCiVXcml0ZXMgYSBiaW5hcnkgZmlsZSB0byBiZSByZWFkIGJ5IHRoZSBNVUYNCiUgICBGaWxlbmFtZSBpcyB0aGUgbmFtZSBvZiB0aGUgZmlsZSB0byBiZSByZWFkLg0KJSAgIHRoZSBkaXJlY3Ryb3kgd2hlcmUgdGhlIGZpbGUgcmVzaWRlcyBzaG91bGQgaGF2ZSBiZWVubWFkIGV0aGUgY3VycmVudA0KJSAgIGZvbGRlciB3aXRoIHRoZSBjZCBjb21tYW5kDQpbbnJvd3MsIG5jb2xzXT1zaXplKEJhcnJheSk7DQogICAgQSgxKT1ucm93czsNCiAgICBBKDIpPW5jb2xzOw0KZmlkPWZvcGVuKEZpbGVOLCd3Jyk7DQogICAgW2NvdW50MV09ZndyaXRlKGZpZCxBLCdpbnQzMicpOw0KDQogICAgICAgICUlIGRhdGEgaXMgc3RvcmVkIGFzIGEgdmVjdG9yIGFuZCBuZWVkcyB0byBiZSBwYXJzZWQgb3V0IGZyb20gdGhlIGFycmF5DQogICAgZm9yIG49MTpuY29scw0KICAgICAgICBjPVtuOm5jb2xzOihucm93cykqbmNvbHNdOw0KICAgICAgICBCKGMpPUJhcnJheSg6LG4pOw0KICAgIGVuZA0KDQogICAgDQogICAgJSUgbm93IHdyaXRlIHRoZSB2ZWN0b3IgYW5kIGNsb3NlIHRoZSBmaWxlIA0KICAgIFtjb3VudDJdPWZ3cml0ZShmaWQsQiwnZmxvYXQ2NCcpOw0KICAgIGZjbG9zZShmaWQpOw0KDQp2YXJhcmdvdXR7MX09Y291bnQxOw0KdmFyYXJnb3V0ezJ9PWNvdW50MjsNCg0KZW5kDQoNCg=="
 
-        Public Sub New()
+        Public Sub New(Optional ByVal AllAtOnce As Boolean = True)
             ' This lets getResultExtension and GetOutputNames answer before MATLAB has run.
             ' Path.GetExtension(".complex") is ".complex".
             myADSFileNames(0) = ".complex"
+            mygetAllMultipleMeasurementsAtOnce = AllAtOnce
         End Sub
 
         Public ReadOnly Property getAllMultipleMeasurementsAtOnce As Boolean
@@ -553,7 +550,7 @@ Partial Public Module PostProcessorModule
         'Get the title of the post-processor
         Public ReadOnly Property getTitle() As String
             Get
-                Dim myTitle As String = "Run a MatLab program using all multiple-input items at once"
+                Dim myTitle As String = If(mygetAllMultipleMeasurementsAtOnce, "Run a MatLab program using all multiple-input items at once", "Run a MatLab program using one multiple-input item at a time")
 
                 Return myTitle
             End Get

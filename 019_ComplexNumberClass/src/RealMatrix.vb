@@ -21,8 +21,7 @@ Imports System.IO
 
     Public Property DataType() As String
         Get
-            ' A matrix made with New and no arguments has no type (Nothing), which reads as "".
-            Return If(myDataType, "")
+            Return myDataType
         End Get
         Set(value As String)
             ' The setter strips "_binary" so that binary and text files share the type rules. The

@@ -240,12 +240,12 @@ Partial Public Class PostProcessor
         If Not OKtoRun Then 'should not happen, but just in case
             MsgBox("Cannot create an example until the Post Processor is ready to run!", MsgBoxStyle.Exclamation, "Post Processor: MatLab Initialization")
             ' Only a file created by this call is deleted. An existing user script is left alone.
-            If FirstTime Then My.Computer.FileSystem.DeleteFile(SaveFileName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+            If FirstTime Then My.Computer.FileSystem.DeleteFile(SaveFileName)
             OKtoRun = True 'fall through
         Else
 
             ' Change the UserTextInput to the script file and run an example.
-            My.Computer.FileSystem.DeleteFile(SaveFileName, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+            My.Computer.FileSystem.DeleteFile(SaveFileName)
 
             ' Run a Monte Carlo with no sensativity check
             Dim SaveComboBox3 = ComboBox3.SelectedIndex

@@ -79,6 +79,19 @@ Public Class MLApp
         myOctave.Start()
         myOctave.BeginOutputReadLine()
         myOctave.BeginErrorReadLine()
+        ' MATLAB on Windows opens files named with either slash ('FileExchange\Input\...' in the scripts the
+        ' programs write); Octave here only with "/". Octave takes fopen and exist from these files on its path
+        ' before its own: they turn "\" in the names into "/" (code, and so MATLAB's "\" operator, is untouched).
+        Dim Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "MLApp" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(Folder)
+        IO.File.WriteAllText(IO.Path.Combine(Folder, "fopen.m"), "function varargout = fopen(varargin)" & vbLf & _
+            "if nargin > 0 && ischar(varargin{1}), varargin{1} = strrep(varargin{1}, '\', '/'); end" & vbLf & _
+            "[varargout{1:max(nargout, 1)}] = builtin('fopen', varargin{:});" & vbLf & "end" & vbLf)
+        ' exist runs in the caller's workspace, as the built-in does (it also tells of the caller's variables).
+        IO.File.WriteAllText(IO.Path.Combine(Folder, "exist.m"), "function varargout = exist(varargin)" & vbLf & _
+            "varargin = strrep(strrep(varargin, '\', '/'), '''', '''''');" & vbLf & _
+            "varargout{1} = evalin('caller', ['builtin(''exist''' sprintf(', ''%s''', varargin{:}) ')']);" & vbLf & "end" & vbLf)
+        myOctave.StandardInput.Write("warning('off', 'Octave:shadowed-function'); addpath('" & Folder & "');" & vbLf)
     End Sub
 
     Private Sub Received(ByVal sender As Object, ByVal e As DataReceivedEventArgs)

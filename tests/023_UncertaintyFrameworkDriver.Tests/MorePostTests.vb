@@ -138,9 +138,9 @@ Public Class MorePostTests
                                    "X(:, 2:end) = 2 * X(:, 2:end);" & vbLf &
                                    "Write_MUF_Binary('FileExchange/Output/Doubled.complex_binary', X);" & vbLf)
         Dim Data As String = WriteMatrix(Path.Combine(d, "data.complex"), 3, 3, Function(r, c) r + 0.1 * c)
-        ' Generic, "MatLab Postprocessor (one multiple-input measurement at a time)": the program is
+        ' Generic, "MatLab Postprocessor (all multiple-input measurements at once)": the program is
         ' the first input and the text box names the user's file.
-        Dim Doc As XmlDocument = SavePost(Path.Combine(d, "ml.post"), 7, 13, {Program}, Multiple:={Data})
+        Dim Doc As XmlDocument = SavePost(Path.Combine(d, "ml.post"), 7, 14, {Program}, Multiple:={Data})
         CType(Doc.DocumentElement.SelectSingleNode("Controls/UserTextInput"), XmlElement).SetAttribute("ControlText", Program)
         Dim Results As String = Path.Combine(d, "Results")
         RunPost(Doc, Results, "ml", 0)
