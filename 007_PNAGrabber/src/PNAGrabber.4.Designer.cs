@@ -301,7 +301,7 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 								S2Pri = Complex_Number_Class.modComplexFunctions.Augment(S2Pri, S4P);
 								S2Pri.Write(FileName);
 								Application.DoEvents();
-								global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(tmpFilename, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
+								global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(tmpFilename);
 								break;
 							
 							case 2:
@@ -326,8 +326,8 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 								P1LocalMatrix = Complex_Number_Class.modComplexFunctions.Augment(P1LocalMatrix, P2LocalMatrix);
 								P1LocalMatrix.Write(FileName);
 								Application.DoEvents();
-								global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(P1Local, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
-								global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(P2Local, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
+								global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(P1Local);
+								global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(P2Local);
 								break;
 						}
 						break;
@@ -515,8 +515,8 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 							for (int k = 1; k <= 8; k++) { W2PSol.set_Vector(9 + k, Local2M.get_Vector(k)); }
 							W2PSol.Write(LocalFileName);
 							Application.DoEvents();
-							global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local1, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
-							global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local2, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
+							global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local1);
+							global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local2);
 							break;
 					}
 					if (LSNAModeON.Checked) {
@@ -524,7 +524,7 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 						LSNAMatrix.Read(LocalFileName);
 						Complex_Number_Class.RealMatrix LSNAData = new Complex_Number_Class.RealMatrix(LSNAMatrix.NRows, 5, ".w1p");
 						CreateLSNAData(ref LSNAMatrix, ref LSNAData, FileName);
-						global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(LocalFileName, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
+						global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(LocalFileName);
 					}
 					break;
 				
@@ -582,16 +582,16 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 					Local2_1M = Complex_Number_Class.modComplexFunctions.Augment(Local2_1M, Local2_3M);
 					Local2_1M.Write(LocalFileName);
 					Application.DoEvents();
-					global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local2_1, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
-					global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local2_2, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
-					global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local2_3, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
+					global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local2_1);
+					global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local2_2);
+					global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local2_3);
 					
 					if (LSNAModeON.Checked) {
 						Complex_Number_Class.RealMatrix LSNAMatrix = new Complex_Number_Class.RealMatrix(1, 1, ".w3p");
 						LSNAMatrix.Read(LocalFileName);
 						Complex_Number_Class.RealMatrix LSNAData = new Complex_Number_Class.RealMatrix(LSNAMatrix.NRows, 17, ".w2p");
 						CreateLSNAData(ref LSNAMatrix, ref LSNAData, FileName);
-						global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(LocalFileName, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
+						global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(LocalFileName);
 					}
 					break;
 					
@@ -666,16 +666,16 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 					Local3_1M = Complex_Number_Class.modComplexFunctions.Augment(Local3_1M, Local3_4M);
 					Local3_1M.Write(LocalFileName);
 					Application.DoEvents();
-					global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local3_1, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
-					global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local3_2, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
-					global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local3_3, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
-					global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local3_4, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
+					global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local3_1);
+					global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local3_2);
+					global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local3_3);
+					global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(Local3_4);
 					if (LSNAModeON.Checked) {
 						Complex_Number_Class.RealMatrix LSNAMatrix = new Complex_Number_Class.RealMatrix(1, 1, ".w4p");
 						LSNAMatrix.Read(LocalFileName);
 						Complex_Number_Class.RealMatrix LSNAData = new Complex_Number_Class.RealMatrix(LSNAMatrix.NRows, 37, ".w3p");
 						CreateLSNAData(ref LSNAMatrix, ref LSNAData, FileName);
-						global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(LocalFileName, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
+						global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(LocalFileName);
 					}
 					break;
 				

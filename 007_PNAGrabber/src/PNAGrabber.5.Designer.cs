@@ -251,8 +251,8 @@ namespace PNAGrabber
 
 			TmpVNAData.Write(FileName);
 
-			global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(TmpDataFile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
-			global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(TmpDataFile2, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.SendToRecycleBin);
+			global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(TmpDataFile);
+			global::PNAGrabber.My.MyProject.Computer.FileSystem.DeleteFile(TmpDataFile2);
 
 			myPNA.ExecutePNACommand1("SOUR:POW1:MODE AUTO", false);
 			myPNA.ExecutePNACommand1("SOUR:POW3:MODE AUTO", false);
