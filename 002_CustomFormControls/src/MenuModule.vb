@@ -154,6 +154,7 @@ Public Module MenuModule
                 Elem.SetAttribute("ControlText", c.Text)
             End If
             Elem.SetAttribute("Enabled", c.Enabled.ToString)
+            Elem.SetAttribute("Visible", c.Visible.ToString)
             ControlsElem.AppendChild(Elem)
         Next
         If Not String.IsNullOrEmpty(FileName) Then Doc.Save(FileName)

@@ -50,7 +50,7 @@ Public Class GroupTests
         Dim Doc As XmlDocument = SavePost(Path.Combine(d, "eos.post"), 5, 4, {}, Multiple:={V})
         Dim Results As String = Path.Combine(d, "Results")
         RunPost(Doc, Results, "eos", 0)
-        Dim M As RealMatrix = ReadMatrix(Path.Combine(Results, "eos_0.complex"))
+        Dim M As RealMatrix = ReadMatrix(Path.Combine(Results, "v", "eos_0.complex"))
         ' Sum of squares of each waveform times the 1 GHz step (in Hz).
         Dim N1 As Double = Math.Sqrt(Enumerable.Range(1, 3).Sum(Function(r) (r + 1.0) ^ 2 + (r + 1.5) ^ 2) * 1000000000.0)
         Dim N2 As Double = Math.Sqrt(Enumerable.Range(1, 3).Sum(Function(r) 2.0 * r * r) * 1000000000.0)
@@ -71,7 +71,7 @@ Public Class GroupTests
         Dim Doc As XmlDocument = SavePost(Path.Combine(d, "pl.post"), 6, 0, {Ref}, Multiple:={Chan}, Pull1:=0)
         Dim Results As String = Path.Combine(d, "Results")
         RunPost(Doc, Results, "pl", 0)
-        Dim M As RealMatrix = ReadMatrix(Path.Combine(Results, "pl_0.complex"))
+        Dim M As RealMatrix = ReadMatrix(Path.Combine(Results, "chan", "pl_0.complex"))
         For r As Integer = 1 To 2
             Dim H As Complex = C(0.2, (0.3 - 0.1 * r) / 2) / C(2.0 * r, 0.25)
             Assert.True(Near(r, M(r, 1)))
