@@ -64,6 +64,7 @@ Partial Public Class FrameworkDriver
         Dim MLMonteCarlo As MechanismList = Support.MechanismListMC
         MLMonteCarlo.PreSolution = MLNominal.PreSolution
         MLMonteCarlo.EpsEff = MLNominal.EpsEff
+        MLMonteCarlo.StoreValuesToCash()
         MLMonteCarlo.InitializeFlag = False
         RunVNAPerturbations(Support, MLMonteCarlo, NumberMonteCarloSimulations, NMechanisms, "MonteCarlo", "Monte-Carlo simulation", DoInParallel, InitializeMenuFile, EngineDirectory, DUTFiles, DUTExtensions)
         Engine.CloseEngine()
