@@ -20,7 +20,7 @@ Partial Public Module PostProcessorModule
         ' Convert from de-embedded CPW measurement to substrate epsilon.
 
         ''' <summary>
-        ''' Inputs are read by position: 0 to 4 are W, S, t0, WG and KAPPA, and 5 is a table
+        ''' Inputs are read by position: 0 to 4 are W, S, WG, t0 and KAPPA, and 5 is a table
         ''' with Re and Im of the effective permittivity in columns 2 and 3. The output columns
         ''' are frequency, ER, and then TANDE or the imaginary permittivity.
         ''' </summary>
@@ -31,10 +31,10 @@ Partial Public Module PostProcessorModule
             ' width.
             Dim S As Double = MechValues(1).MechanismValue(MechanismList1)
             ' spacing.
-            Dim t0 As Double = MechValues(2).MechanismValue(MechanismList1)
+            Dim t0 As Double = MechValues(3).MechanismValue(MechanismList1)
             ' Metal thickness.
-            Dim WG As Double = MechValues(3).MechanismValue(MechanismList1)
-            ' Width of gap from center conductor to ground.
+            Dim WG As Double = MechValues(2).MechanismValue(MechanismList1)
+            ' Width of the ground plane.
             Dim KAPPA As Double = MechValues(4).MechanismValue(MechanismList1)
             ' Conductivity of metal.
             Dim AllSubstrateMaterialParameters As Complex_Number_Class.RealMatrix = MechValues(5).getSParams(MechanismList1)

@@ -232,14 +232,14 @@ Partial Public Module PostProcessorModule
         End Property
 
         ''' <summary>
-        ''' Row i of every input is taken to be the same frequency as row i of the first input. g
-        ''' and Gamma_M need at least as many rows as the uncorrected efficiency.
+        ''' Row i of every input is taken to be the same frequency as row i of the first input.
+        ''' Gamma_M needs at least as many rows as the uncorrected efficiency; g is one value.
         ''' </summary>
         Public Function getRealMatrix(ByVal MechValues As Object(), ByVal MechanismList1 As MechanismList, ByVal MultipleModelInput As Object()) As Object()
 
 
             Dim i_UncorrectedEfficiency As RealMatrix = CType(MechValues(0).getSParams(MechanismList1), RealMatrix)
-            Dim i_g As RealMatrix = CType(MechValues(1).getSParams(MechanismList1), RealMatrix)
+            Dim i_g As Double = MechValues(1).MechanismValue(MechanismList1)
             Dim i_Gamma_M As RealMatrix = CType(MechValues(2).getSParams(MechanismList1), RealMatrix)
 
             ' Three columns give frequency, real and imaginary parts. Only columns 1 and 2 are
@@ -251,10 +251,10 @@ Partial Public Module PostProcessorModule
 
             For i As Integer = 1 To i_UncorrectedEfficiency.NRows
                 Dim Gamma_M As Complex_Number_Class.Complex = toComplex(i_Gamma_M(i, 2), i_Gamma_M(i, 3))
-                ' Only the real column of g is used. Example: |Gamma_M| = 0.2 gives 1.04 / 0.96 =
+                ' g is the one value of its .parameter. Example: |Gamma_M| = 0.2 gives 1.04 / 0.96 =
                 ' 1.0833, and with g = 0.01 the factor is 1.010833, so 0.95 becomes 0.9603.
                 ' |Gamma_M| = 1 divides by zero and yields Infinity or NaN, with no exception.
-                Dim Corrected_Efficiency As Double = (1 + (1 + modComplexFunctions.Abs(Gamma_M) ^ 2) / (1 - modComplexFunctions.Abs(Gamma_M) ^ 2) * i_g(i, 2)) * i_UncorrectedEfficiency(i, 2)
+                Dim Corrected_Efficiency As Double = (1 + (1 + modComplexFunctions.Abs(Gamma_M) ^ 2) / (1 - modComplexFunctions.Abs(Gamma_M) ^ 2) * i_g) * i_UncorrectedEfficiency(i, 2)
                 output(i, 2) = Corrected_Efficiency
             Next
 
