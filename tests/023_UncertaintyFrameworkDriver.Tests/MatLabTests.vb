@@ -37,8 +37,6 @@ Public Class MatLabTests
         Dim Doc As New XmlDocument
         Doc.Load(Path.Combine(d, "ml.post"))
         CType(Doc.DocumentElement.SelectSingleNode("MenuStripItems/CloseCalculators"), XmlElement).SetAttribute("Checked", "True")
-        ' The attribute the driver reads for the multiple-input list (issue 16 item 1 makes SaveMenu write it).
-        CType(Doc.DocumentElement.SelectSingleNode("Controls/MultipleMeasurements"), XmlElement).SetAttribute("Visible", "True")
         Dim Results As String = Path.Combine(d, "Results")
         Answer({}, Sub() RunPost(Doc, Results, "ml", 0))
         ' One run per item, in the item's folder, on that item only.
