@@ -64,7 +64,7 @@ Public Class ConvertData
             MsgBox("Must pick a file name.", MsgBoxStyle.Information, "Error in choosing file.")
             Exit Sub
         End If
-        'Copy header data from the two files; option lines become GHz, real-imaginary (as Read(..., True) converted the numbers), keeping "R n".
+        'Copy header data from the two files; option lines as WrittenHeaderLine gives them.
         ReDim headerout(4 + header11.GetLength(0) + header22.GetLength(0) + 1)
         ' The upper bound 4 + n11 + n22 + 1 fits exactly: 3 fixed lines, n11 copied, 2 separator
         ' lines, n22 copied and a closing "!" at i + 1. With 5 and 7 header lines the last index
@@ -74,7 +74,7 @@ Public Class ConvertData
         headerout(2) = "!Port-one S-parameters from " & file1
         For k = 0 To header11.GetLength(0) - 1
             i += 1
-            headerout(i) = If(Trim(header11(k)).StartsWith("#"), "# GHz S RI" & Mid(header11(k), InStr(UCase(header11(k)) & " R ", " R ")), header11(k))
+            headerout(i) = WrittenHeaderLine(header11(k))
         Next
         i += 1
         headerout(i) = "!"
@@ -84,7 +84,7 @@ Public Class ConvertData
         headerout(i) = "!Port-two S-parameters from " & OpenFileDialog1.FileName
         For k = 0 To header22.GetLength(0) - 1
             i += 1
-            headerout(i) = If(Trim(header22(k)).StartsWith("#"), "# GHz S RI" & Mid(header22(k), InStr(UCase(header22(k)) & " R ", " R ")), header22(k))
+            headerout(i) = WrittenHeaderLine(header22(k))
         Next
         headerout(i + 1) = "!"
         headerout(i + 1) = "!"
@@ -201,7 +201,7 @@ Public Class ConvertData
             MsgBox("Must pick a file name.", MsgBoxStyle.Information, "Error in choosing file.")
             Exit Sub
         End If
-        'Copy header data from the three files; option lines become GHz, real-imaginary (as Read(..., True) converted the numbers), keeping "R n".
+        'Copy header data from the three files; option lines as WrittenHeaderLine gives them.
         ReDim headerout(6 + header12.GetLength(0) + header21.GetLength(0) + headerT.GetLength(0) + 1)
         ' The upper bound 6 + nT + n12 + n21 + 1 fits exactly: 3 fixed lines, three copied
         ' headers, two pairs of separator lines and a closing "!" at i + 1.
@@ -210,7 +210,7 @@ Public Class ConvertData
         headerout(2) = "!Thru measurement from " & file1
         For k = 0 To headerT.GetLength(0) - 1
             i += 1
-            headerout(i) = If(Trim(headerT(k)).StartsWith("#"), "# GHz S RI" & Mid(headerT(k), InStr(UCase(headerT(k)) & " R ", " R ")), headerT(k))
+            headerout(i) = WrittenHeaderLine(headerT(k))
         Next
         i += 1
         headerout(i) = "!"
@@ -218,7 +218,7 @@ Public Class ConvertData
         headerout(i) = "!A12 measurement from " & file12name
         For k = 0 To header12.GetLength(0) - 1
             i += 1
-            headerout(i) = If(Trim(header12(k)).StartsWith("#"), "# GHz S RI" & Mid(header12(k), InStr(UCase(header12(k)) & " R ", " R ")), header12(k))
+            headerout(i) = WrittenHeaderLine(header12(k))
         Next
         i += 1
         headerout(i) = "!"
@@ -226,7 +226,7 @@ Public Class ConvertData
         headerout(i) = "!A21 measurement from " & OpenFileDialog1.FileName
         For k = 0 To header21.GetLength(0) - 1
             i += 1
-            headerout(i) = If(Trim(header21(k)).StartsWith("#"), "# GHz S RI" & Mid(header21(k), InStr(UCase(header21(k)) & " R ", " R ")), header21(k))
+            headerout(i) = WrittenHeaderLine(header21(k))
         Next
         headerout(i + 1) = "!"
         TextBox1.Text = ""
@@ -322,14 +322,14 @@ Public Class ConvertData
             MsgBox("Must pick a file name.", MsgBoxStyle.Information, "Error in choosing file.")
             Exit Sub
         End If
-        'Copy header data from the two files; option lines become GHz, real-imaginary (as Read(..., True) converted the numbers), keeping "R n".
+        'Copy header data from the two files; option lines as WrittenHeaderLine gives them.
         ReDim headerout(4 + header11.GetLength(0) + header22.GetLength(0) + 1)
         headerout(0) = "!Scattering parameters saved in " & SaveFileDialog1.FileName
         headerout(1) = "!"
         headerout(2) = "!Port-one S-parameters from " & file1
         For k = 0 To header11.GetLength(0) - 1
             i += 1
-            headerout(i) = If(Trim(header11(k)).StartsWith("#"), "# GHz S RI" & Mid(header11(k), InStr(UCase(header11(k)) & " R ", " R ")), header11(k))
+            headerout(i) = WrittenHeaderLine(header11(k))
         Next
         i += 1
         headerout(i) = "!"
@@ -338,7 +338,7 @@ Public Class ConvertData
         headerout(i) = "!Port-two S-parameters from " & OpenFileDialog1.FileName
         For k = 0 To header22.GetLength(0) - 1
             i += 1
-            headerout(i) = If(Trim(header22(k)).StartsWith("#"), "# GHz S RI" & Mid(header22(k), InStr(UCase(header22(k)) & " R ", " R ")), header22(k))
+            headerout(i) = WrittenHeaderLine(header22(k))
         Next
         headerout(i + 1) = "!"
         headerout(i + 1) = "!"
@@ -372,4 +372,12 @@ Public Class ConvertData
         plot1.AddCurve(output.Vector(1), Complex_Number_Class.modComplexFunctions.dB(zm22), "S22", -1, -1, False, True)
         plot1.Show()
     End Sub
+
+    ''' <summary>
+    ''' A header line as written: an option line ("#") becomes GHz, real-imaginary, as Read(..., True)
+    ''' converted the numbers, keeping its "R n"; any other line is copied.
+    ''' </summary>
+    Private Function WrittenHeaderLine(ByVal Line As String) As String
+        Return If(Trim(Line).StartsWith("#"), "# GHz S RI" & Mid(Line, InStr(UCase(Line) & " R ", " R ")), Line)
+    End Function
 End Class
