@@ -9,13 +9,7 @@ Public Class GroupTests
     <Fact>
     Public Sub NoiseAddsTheGeneratorValueToEveryRealAndImaginaryPartOfTheMeasurement()
         Dim d As String = NewDir("noise")
-        Dim Gen As String = Path.Combine(d, "Noise.parameter")
-        MenuModule.CreateBlankParameterMenu(Gen)
-        Dim P As New XmlDocument
-        P.Load(Gen)
-        CType(P.SelectSingleNode("//Controls/MechanismValue"), XmlElement).SetAttribute("ControlText", "0.25")
-        CType(P.SelectSingleNode("//Controls/DistributionLimits"), XmlElement).SetAttribute("ControlText", "0.1")
-        P.Save(Gen)
+        Dim Gen As String = Param(Path.Combine(d, "Noise.parameter"), 0.25, 0.1)
         Dim Meas As String = WriteMatrix(Path.Combine(d, "m.s2p"), 2, 9, Function(r, c) 0.1 * r + 0.01 * c)
         ' Noise, "Add noise to existing measurements and models.": real and imaginary parts, all pairs.
         Dim Doc As XmlDocument = SavePost(Path.Combine(d, "noise.post"), 4, 0, {Gen, Meas}, Pull1:=0)

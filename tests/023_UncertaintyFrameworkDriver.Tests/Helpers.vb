@@ -41,6 +41,17 @@ Public Module Helpers
         Return FileName
     End Function
 
+    ' A .parameter with the given value and standard deviation.
+    Public Function Param(ByVal FileName As String, ByVal Value As Double, Optional ByVal Sigma As Double = 0) As String
+        MenuModule.CreateBlankParameterMenu(FileName)
+        Dim P As New XmlDocument
+        P.Load(FileName)
+        CType(P.SelectSingleNode("//Controls/MechanismValue"), XmlElement).SetAttribute("ControlText", Value.ToString("R"))
+        CType(P.SelectSingleNode("//Controls/DistributionLimits"), XmlElement).SetAttribute("ControlText", Sigma.ToString("R"))
+        P.Save(FileName)
+        Return FileName
+    End Function
+
     Public Function Near(ByVal a As Double, ByVal b As Double, Optional ByVal Tol As Double = 0.000000001) As Boolean
         Return Math.Abs(a - b) <= Tol * (1 + Math.Abs(a))
     End Function

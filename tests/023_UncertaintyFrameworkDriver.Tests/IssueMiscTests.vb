@@ -16,16 +16,6 @@ Public Class IssueMiscTests
         Assert.Equal(0.4, ReadMatrix(Path.Combine(Results, "b", "ex_0.s1p"))(1, 2), 9)
     End Sub
 
-    ' A .parameter holding Value (no units).
-    Private Shared Function Param(ByVal FileName As String, ByVal Value As Double) As String
-        MenuModule.CreateBlankParameterMenu(FileName)
-        Dim P As New XmlDocument
-        P.Load(FileName)
-        CType(P.SelectSingleNode("//Controls/MechanismValue"), XmlElement).SetAttribute("ControlText", Value.ToString("R"))
-        P.Save(FileName)
-        Return FileName
-    End Function
-
     <Fact>
     Public Sub CPWSubstrateEpsilonReadsTheGeometryInTheOrderOfItsRows()
         Dim d As String = NewDir("cpw")

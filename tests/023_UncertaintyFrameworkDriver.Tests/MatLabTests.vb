@@ -12,12 +12,7 @@ Public Class MatLabTests
                                    "X = Read_MUF_Binary('FileExchange\Input\MatLabMultipleInputMatrix1.complex_binary');" & vbLf &
                                    "X(:, 2:end) = P(2, 2) * X(:, 2:end);" & vbLf &
                                    "Write_MUF_Binary('FileExchange\Output\Scaled.complex_binary', X);" & vbLf)
-        Dim Gain As String = Path.Combine(d, "Gain.parameter")
-        MenuModule.CreateBlankParameterMenu(Gain)
-        Dim P As New XmlDocument
-        P.Load(Gain)
-        CType(P.SelectSingleNode("//Controls/MechanismValue"), XmlElement).SetAttribute("ControlText", "3")
-        P.Save(Gain)
+        Dim Gain As String = Param(Path.Combine(d, "Gain.parameter"), 3)
         Dim Inputs As String() = {WriteMatrix(Path.Combine(d, "a.complex"), 2, 3, Function(r, c) r + 0.1 * c),
                                   WriteMatrix(Path.Combine(d, "b.complex"), 2, 3, Function(r, c) -r - 0.1 * c)}
         ' Generic, "MatLab Postprocessor (one multiple-input measurement at a time)"; MatLab > Add to input

@@ -3,17 +3,6 @@
 ' Octave stand-in).
 Public Class MorePostTests
 
-    ' A .parameter with the given value and standard deviation.
-    Private Shared Function Param(ByVal FileName As String, ByVal Value As Double, ByVal Sigma As Double) As String
-        MenuModule.CreateBlankParameterMenu(FileName)
-        Dim P As New XmlDocument
-        P.Load(FileName)
-        CType(P.SelectSingleNode("//Controls/MechanismValue"), XmlElement).SetAttribute("ControlText", Value.ToString("R"))
-        CType(P.SelectSingleNode("//Controls/DistributionLimits"), XmlElement).SetAttribute("ControlText", Sigma.ToString("R"))
-        P.Save(FileName)
-        Return FileName
-    End Function
-
     ' The .s4p columns of the (real, imaginary) pairs of the port-1 and port-2 error boxes, in .s2p
     ' order S11, S21, S12, S22 (as "Convert .s4p calibration to error boxes" reads them).
     Private Shared ReadOnly Box1 As Integer() = {2, 3, 18, 19, 6, 7, 22, 23}

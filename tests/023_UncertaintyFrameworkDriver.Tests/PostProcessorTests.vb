@@ -68,13 +68,7 @@ Public Class PostProcessorTests
         Dim Low As String = WriteMatrix(Path.Combine(d, "low.s1p"), 4, 3, Function(r, c) 0.1)
         Dim High As String = WriteMatrix(Path.Combine(d, "high.s1p"), 4, 3, Function(r, c) 0.9)
         ' Breakpoint 2.5 GHz, a Gaussian error with standard deviation 1 GHz.
-        Dim Breakpoint As String = Path.Combine(d, "Breakpoint.parameter")
-        MenuModule.CreateBlankParameterMenu(Breakpoint)
-        Dim P As New XmlDocument
-        P.Load(Breakpoint)
-        CType(P.SelectSingleNode("//Controls/MechanismValue"), XmlElement).SetAttribute("ControlText", "2.5")
-        CType(P.SelectSingleNode("//Controls/DistributionLimits"), XmlElement).SetAttribute("ControlText", "1")
-        P.Save(Breakpoint)
+        Dim Breakpoint As String = Param(Path.Combine(d, "Breakpoint.parameter"), 2.5, 1)
         ' Generic, "Merge high and low frequency data into a single file".
         Dim Doc As XmlDocument = SavePost(Path.Combine(d, "bp.post"), 7, 2, {Low, High, Breakpoint})
         Dim Results As String = Path.Combine(d, "Results")
