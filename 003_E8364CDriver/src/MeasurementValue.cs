@@ -368,7 +368,7 @@ namespace E8364C_Driver{
 
       //Divide the range by the factor for the population size, indexed by the size
 
-      result._BaseValue = Values.Count() > 2 ? ranger / c4[Values.Count()] : double.NaN;
+      result._BaseValue = Values.Count() > 1 ? ranger / c4[Values.Count()] : double.NaN;
       return result;
     }
 
