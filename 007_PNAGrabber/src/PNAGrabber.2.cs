@@ -960,10 +960,10 @@ namespace PNAGrabber
 				}
 
 
-				// Only fReadyToALL is lowered by the GPIB address test further down. The "measure
-				// all" controls take their state before that test, while the status text uses the
-				// later value.
-				bool fReadyToALL = fReadyToMeasure;
+				// Only fReadyToALL is lowered by the GPIB address test. It is applied here as well
+				// as further down, so the "measure all" controls and the status text use the same
+				// value.
+				bool fReadyToALL = fReadyToMeasure && !(CommunicationsMedia.SelectedIndex <= 0 && !Versioned.IsNumeric(GPIBAddress.Text));
 
 				MeasureAll.Enabled = fReadyToALL;
 				Button15.Enabled = fReadyToALL;

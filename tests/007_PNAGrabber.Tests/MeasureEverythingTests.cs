@@ -29,4 +29,19 @@ public class MeasureEverythingTests
         Assert.True(File.Exists(Path.Combine(Dir, "dut.s2p")));
         Assert.True(File.Exists(Path.Combine(Dir, "next.s2p")));
     }
+
+    [Fact]
+    public void MeasureAllStaysOffWhileTheGPIBAddressIsNotNumeric()
+    {
+        PNAGrabber.PNAGrabber Form = new PNAGrabber.PNAGrabber();
+        Form.Show();
+        Form.SetDefDir = Path.GetTempPath();
+        Form["1", 0] = "dut.s2p";
+        Assert.True(Form.MeasureAll.Enabled);
+        Form.GPIBAddress.Text = "sixteen";
+        Assert.Equal("GPIB address is not numeric.", Form.ToolStripStatusLabel1.Text);
+        Assert.False(Form.MeasureAll.Enabled);
+        Assert.False(Form.MeasureAllFrontPanel.Enabled);
+        Form.Dispose();
+    }
 }
