@@ -28,8 +28,14 @@ namespace PNAGrabber
             double finalBias = 0d;
             // The ramp steps toward the Bias1 target by at most deltaIbMax per step, within the
             // channel 1 voltage and current limits, and writes the bias it reached into finalBias.
-            myU2722A.CurrentRampUp(modComplexFunctions.ValInternational(Bias1), modComplexFunctions.ValInternational(Bias2), deltaIbMax, Convert.ToDouble(CH1_VoltageLimit.Value), Convert.ToDouble(CH1_CurrentLimit.Value), ref finalBias);
-            Monitor.Exit(biasIO_Flag);
+            try
+            {
+                myU2722A.CurrentRampUp(modComplexFunctions.ValInternational(Bias1), modComplexFunctions.ValInternational(Bias2), deltaIbMax, Convert.ToDouble(CH1_VoltageLimit.Value), Convert.ToDouble(CH1_CurrentLimit.Value), ref finalBias);
+            }
+            finally
+            {
+                Monitor.Exit(biasIO_Flag);
+            }
             // Applies the bias the ramp reached, not the requested Bias1, so BiasStates matches
             // what was actually applied.
             ApplyBias(finalBias, modComplexFunctions.ValInternational(Bias2), ref BiasStates);
@@ -45,8 +51,14 @@ namespace PNAGrabber
             Monitor.Enter(biasIO_Flag);
             double finalBias = 0d;
             // Same ramp as the current case, but in volts, with steps limited by deltaVbMax.
-            myU2722A.VoltageRampUp(modComplexFunctions.ValInternational(Bias1), modComplexFunctions.ValInternational(Bias2), deltaVbMax, Convert.ToDouble(CH1_VoltageLimit.Value), Convert.ToDouble(CH1_CurrentLimit.Value), ref finalBias);
-            Monitor.Exit(biasIO_Flag);
+            try
+            {
+                myU2722A.VoltageRampUp(modComplexFunctions.ValInternational(Bias1), modComplexFunctions.ValInternational(Bias2), deltaVbMax, Convert.ToDouble(CH1_VoltageLimit.Value), Convert.ToDouble(CH1_CurrentLimit.Value), ref finalBias);
+            }
+            finally
+            {
+                Monitor.Exit(biasIO_Flag);
+            }
             ApplyBias(finalBias, modComplexFunctions.ValInternational(Bias2), ref BiasStates);
             SetText7("Transistor bias set to target (" + Bias1 + " V).");
         }
