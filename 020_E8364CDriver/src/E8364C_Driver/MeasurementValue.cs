@@ -186,10 +186,10 @@ namespace E8364C_Driver
             Tmv min = MeasurementValue<Tmv>.Min(Values);
             Tmv stddev = new Tmv();
             double range = max._BaseValue - min._BaseValue;
-            // The range method needs at least three readings, so one or two readings give NaN; the
+            // The range method needs at least two readings, so one reading gives NaN; the
             // divisor d2 is looked up by sample count, e.g. five readings spanning 10 to 14 Hz
             // give 4 / 2.326, about 1.72 Hz.
-            stddev._BaseValue = (Values.Count() > 2) ? range / ASTMd2[Values.Count()] : double.NaN;
+            stddev._BaseValue = (Values.Count() > 1) ? range / ASTMd2[Values.Count()] : double.NaN;
             return stddev;
         }
 
