@@ -580,9 +580,13 @@ namespace PNAGrabber
 			GotoSafeBiasState();
 			StopRTdisp();
 			Monitor.Enter(biasIO_Flag);
-			myU2722A.Enable_port("Output1", false);
-			myU2722A.Enable_port("Output2", false);
-			Monitor.Exit(biasIO_Flag);
+			try {
+				myU2722A.Enable_port("Output1", false);
+				myU2722A.Enable_port("Output2", false);
+			}
+			finally {
+				Monitor.Exit(biasIO_Flag);
+			}
 			StartRTdisp();
 		}
 
