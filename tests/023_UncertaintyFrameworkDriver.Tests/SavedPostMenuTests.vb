@@ -1,5 +1,5 @@
-' Post processors run from a .post menu saved by the Post Processor form (issue 16, items 1 and 8).
-Public Class IssueMiscTests
+' Post processors run from a .post menu saved by the Post Processor form.
+Public Class SavedPostMenuTests
 
     <Fact>
     Public Sub OneAtATimePostProcessorGivesOneResultPerMultipleInput()

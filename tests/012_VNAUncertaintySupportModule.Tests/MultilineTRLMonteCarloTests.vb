@@ -1,8 +1,8 @@
 ''' <summary>
-''' Multiline TRL through the calculator's Calibrate path with Monte-Carlo on (issue 16, item 6).
+''' Multiline TRL through the calculator's Calibrate path with Monte-Carlo on.
 ''' </summary>
 <Collection("Calibration files")>
-Public Class IssueMiscTests
+Public Class MultilineTRLMonteCarloTests
     ''' <summary>
     ''' The port-2 error box carries an extra half wave (S24 and S42 negated), so every measured
     ''' transmission is negated; the perturbed runs must keep the nominal run's signs.
