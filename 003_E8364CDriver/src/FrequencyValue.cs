@@ -31,7 +31,7 @@ namespace E8364C_Driver{
     /// unit.
     /// </summary>
     public double fHz { get { return As[Hertz.femto]; } set { As[Hertz.femto] = value; } }
-    public double pHz { get { return As[Hertz.pica]; } set { As[Hertz.pica] = value; } }
+    public double pHz { get { return As[Hertz.pico]; } set { As[Hertz.pico] = value; } }
     public double nHz { get { return As[Hertz.nano]; } set { As[Hertz.nano] = value; } }
     public double uHz { get { return As[Hertz.micro]; } set { As[Hertz.micro] = value; } }
     public double mHz { get { return As[Hertz.milli]; } set { As[Hertz.milli] = value; } }

@@ -10,12 +10,11 @@ namespace E8364C_Driver{
         }
 
         /// <summary>
-        /// These strings must match the keys built from MetricConversionList, so "pica" holds
-        /// "pHz", the pico key. The fields are mutable statics, so changing one breaks every lookup
-        /// that uses it.
+        /// These strings must match the keys built from MetricConversionList. The fields are
+        /// mutable statics, so changing one breaks every lookup that uses it.
         /// </summary>
         public static string femto = "fHz";
-        public static string pica = "pHz";
+        public static string pico = "pHz";
         public static string nano = "nHz";
         public static string micro = "uHz";
         public static string milli = "mHz";

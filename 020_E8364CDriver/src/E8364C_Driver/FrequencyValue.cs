@@ -36,8 +36,8 @@ namespace E8364C_Driver
         }
         public double pHz
         {
-            get { return this.As[Hertz.pica]; }
-            set { this.As[Hertz.pica] = value; }
+            get { return this.As[Hertz.pico]; }
+            set { this.As[Hertz.pico] = value; }
         }
         public double nHz
         {
