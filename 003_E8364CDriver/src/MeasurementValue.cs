@@ -350,7 +350,7 @@ namespace E8364C_Driver{
     {
       // Indexed by the value count, so its 26 entries cover counts up to 25, which is the limit
       // TypeA_Uncertainty sends here.
-      double[] c4 = { 0.0, 0.0, 1.128, 1.693, 2.059, 2.326,
+      double[] ASTMd2 = { 0.0, 0.0, 1.128, 1.693, 2.059, 2.326,
                          2.534, 2.704, 2.847, 2.97, 3.078, 3.173,
                          3.258, 3.336, 3.407, 3.472, 3.532, 3.588,
                          3.640, 3.689, 3.735, 3.778, 3.819, 3.858,
@@ -364,11 +364,11 @@ namespace E8364C_Driver{
       
       //Get the range
 
-      double ranger = Max._BaseValue - Min._BaseValue;
+      double range = Max._BaseValue - Min._BaseValue;
 
       //Divide the range by the factor for the population size, indexed by the size
 
-      result._BaseValue = Values.Count() > 1 ? ranger / c4[Values.Count()] : double.NaN;
+      result._BaseValue = Values.Count() > 1 ? range / ASTMd2[Values.Count()] : double.NaN;
       return result;
     }
 
