@@ -251,7 +251,7 @@ namespace E8364C_Driver{
     public static Tmv Parse(string thestring)
     {
       string Symbol;
-      return (Tmv)Parse(thestring, out Symbol);
+      return Parse(thestring, out Symbol);
     }
 
     /// <summary>
@@ -264,7 +264,7 @@ namespace E8364C_Driver{
     {
       try
       {
-        theobject = (Tmv)Parse(thestring, out Symbol);
+        theobject = Parse(thestring, out Symbol);
         // Only UnitConversionException is caught. A null input still throws.
         return theobject != null;
       }
@@ -299,7 +299,7 @@ namespace E8364C_Driver{
       }
       // The result gets a new timestamp rather than any input's.
       Tmv Result = new Tmv();
-      Result._BaseValue = total / (double)Values.Count<Tmv>();
+      Result._BaseValue = total / Values.Count<Tmv>();
  
       return Result;
     }
@@ -412,7 +412,7 @@ namespace E8364C_Driver{
 
     public override MeasurementValue FromString(string thestring)
     {
-      return (MeasurementValue)MeasurementValue<Tmv>.Parse(thestring);
+      return MeasurementValue<Tmv>.Parse(thestring);
     }
   }
 }

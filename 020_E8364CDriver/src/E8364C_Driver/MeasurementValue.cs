@@ -224,7 +224,7 @@ namespace E8364C_Driver
 
         public override MeasurementValue FromString(string thestring)
         {
-            return (MeasurementValue)MeasurementValue<Tmv>.Parse(thestring);
+            return MeasurementValue<Tmv>.Parse(thestring);
         }
     };
 }
