@@ -194,7 +194,6 @@ namespace E8364C_Driver {
             // 1000 PHz the value stays in PHz. "K_" comes after "k_" and is never chosen.
             foreach (Conversion c in new MetricConversionList()) {
                 D = c.FromBaseConversionFunction(Value);
-                double Dabs = Math.Abs(D);
                 UnitSymbol = c.ToString(this.BaseUnitSymbol);
                 if (Math.Abs(D) < 1000) { break; }
             }
