@@ -289,11 +289,11 @@ namespace gpib_Driver
         {
             // The VISA timeout status is reported as a session timeout, its own error kind, so
             // callers can tell it apart from other failures.
-            if (Error == -1073807339)
+            if (Error == Visa32.VI_ERROR_TMO)
                 throw new InstrumentException(InstrumentError.SessionTimedOut, GetErrorDescription());
             // The code counts the resource-not-found status as success and clears Error before the
             // negative check below.
-            if (Error == -1073807343) Error = 0;
+            if (Error == Visa32.VI_ERROR_RSRC_NFOUND) Error = 0;
             // VISA reports failures as negative status codes. Zero and positive completion or
             // warning codes pass without an exception.
             if (Error < 0)
