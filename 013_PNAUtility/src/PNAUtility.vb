@@ -90,7 +90,7 @@ Public Class PNAUtility
         Else
             Dim myIDN As String = ""
             Dim PNAObject As New E8364X(myGPIBAddress, myIDN)
-            myIDN = CType(PNAObject, Ieee4882).Idn
+            myIDN = PNAObject.Idn
             If PutPNAonHold = True Then
                 ' SING is sent before HOLD, so HOLD is the mode left in place.
                 Call PNAObject.ExecutePNACommand("SENS1:SWE:MODE SING")
@@ -160,7 +160,7 @@ Public Class PNAUtility
             Dim CmdStr As String = "SENS" & myCalSet.ToString & ":CORR OFF"
             If myCorrectionON = True Then CmdStr = "SENS" & myCalSet.ToString & ":CORR ON"
             Dim PNAObject As New E8364X(myGPIBAddress, myIDN)
-            myIDN = CType(PNAObject, Ieee4882).Idn
+            myIDN = PNAObject.Idn
             Call PNAObject.ExecutePNACommand(CmdStr)
             ' ECalSet reports failures only by message box, so the save below runs whatever
             ' happened there.
