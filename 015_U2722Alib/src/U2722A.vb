@@ -10,13 +10,13 @@ Public Class U2722A
     Dim smu1VoltageLimit As Double = 0#
     Dim smu1Vrange As Integer = 11
     Dim smu1Crange As Integer = 11
-    Dim smu1NLPC As Integer = -1
+    Dim smu1NPLC As Integer = -1
 
     Dim smu2CurrentLimit As Double = 0#
     Dim smu2VoltageLimit As Double = 0#
     Dim smu2Vrange As Integer = 11
     Dim smu2Crange As Integer = 11
-    Dim smu2NLPC As Integer = -1
+    Dim smu2NPLC As Integer = -1
 
     Dim smu1_enable As Boolean = False
     Dim smu2_enable As Boolean = False
@@ -107,13 +107,13 @@ Public Class U2722A
                 smu1CurrentLimit = CLimit / 1000
                 ' This is stored negated and sent as the AV argument before every read. C_NPLC is
                 ' not kept in this branch, so this count serves voltage and current reads alike.
-                smu1NLPC = -V_NPLC
+                smu1NPLC = -V_NPLC
             ElseIf port = "Output2" Then
                 smu2Vrange = Vrange + 11
                 smu2Crange = Crange + 14
                 smu2VoltageLimit = VLimit
                 smu2CurrentLimit = CLimit / 1000
-                smu2NLPC = -V_NPLC
+                smu2NPLC = -V_NPLC
             Else
                 ' An unrecognized port shows a message and hits Stop; nothing is stored or sent.
                 MsgBox("In U2722A lib: could not parse port")
@@ -281,7 +281,7 @@ Public Class U2722A
 
             If port = "Output1" Then
 
-                cmd = "AV" & smu1NLPC
+                cmd = "AV" & smu1NPLC
                 hp4142Driver.Send(cmd)
                 cmd = "FMT2;TV1,0"
                 hp4142Driver.Send(cmd)
@@ -290,7 +290,7 @@ Public Class U2722A
 
             ElseIf port = "Output2" Then
 
-                cmd = "AV" & smu2NLPC
+                cmd = "AV" & smu2NPLC
                 hp4142Driver.Send(cmd)
                 cmd = "FMT2;TV2,0"
                 hp4142Driver.Send(cmd)
@@ -318,14 +318,14 @@ Public Class U2722A
 
             If port = "Output1" Then
 
-                cmd = "AV" & smu1NLPC
+                cmd = "AV" & smu1NPLC
                 hp4142Driver.Send(cmd)
                 cmd = "FMT2;TI1,0"
                 hp4142Driver.Send(cmd)
                 Current = hp4142Driver.Scan() * 1000
             ElseIf port = "Output2" Then
 
-                cmd = "AV" & smu2NLPC
+                cmd = "AV" & smu2NPLC
                 hp4142Driver.Send(cmd)
                 cmd = "FMT2;TI2,0"
                 hp4142Driver.Send(cmd)
@@ -356,7 +356,7 @@ Public Class U2722A
             viPtr.Close()
 
         Else
-            cmd = "AV" & Convert.ToString(smu1NLPC, 10)
+            cmd = "AV" & Convert.ToString(smu1NPLC, 10)
             hp4142Driver.Send(cmd)
             cmd = "FMT2;TV1,0"
             hp4142Driver.Send(cmd)
@@ -365,7 +365,7 @@ Public Class U2722A
             hp4142Driver.Send(cmd)
             Current1 = hp4142Driver.Scan() * 1000
 
-            cmd = "AV" & Convert.ToString(smu2NLPC, 10)
+            cmd = "AV" & Convert.ToString(smu2NPLC, 10)
             hp4142Driver.Send(cmd)
             cmd = "FMT2;TV2,0"
             hp4142Driver.Send(cmd)
