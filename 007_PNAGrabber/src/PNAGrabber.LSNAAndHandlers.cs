@@ -478,7 +478,7 @@ namespace PNAGrabber
 			Monitor.Enter(biasIO_Flag);
 			PNAUtility.PNAUtility tmpPNA = new PNAUtility.PNAUtility(CommunicationsMedia.SelectedIndex, GPIBAddress.Text, GPIBAverages.Text, CorrectionONToolStripMenuItem2.Checked, CorrectionONToolStripComboBox.SelectedIndex + 1, myDebugOn, PELSALIO1Save.Text, 1, "-1", myDebugECalOn);
 
-			switch (Conversions.ToString(RuntimeHelpers.GetObjectValue(NewLateBinding.LateGet(sender, null, "tag", new object[] {}, null, null, null)))) {
+			switch (Conversions.ToString(NewLateBinding.LateGet(sender, null, "tag", new object[] {}, null, null, null))) {
 				case "Command":
 					tmpPNA.ExecutePNACommand1(CommandToolStripTextBox2.Text, true);
 					break;

@@ -853,8 +853,8 @@ namespace PNAGrabber
 
                         InpLine[3 + 2 * (i - 1)] = Textbox_Text;
                         InpLine[4 + 2 * (i - 1)] = D2patOption.Trim();
-                        InpLine[23 + (i - 1)] = Conversions.ToString( '\u0022' + ecs1_Text + "\"\"" );
-                        InpLine[33 + (i - 1)] = Conversions.ToString( '\u0022' + ecs2_Text + "\"\"" );
+                        InpLine[23 + (i - 1)] = '\u0022' + ecs1_Text + "\"\"";
+                        InpLine[33 + (i - 1)] = '\u0022' + ecs2_Text + "\"\"";
                     }
 
                     // Now, if there are extra values, those are cal set choice
@@ -903,8 +903,8 @@ namespace PNAGrabber
 
                             InpLine[47 + 4 * (i - 1)] = Textbox_Text;
                             InpLine[48 + 4 * (i - 1)] = D2patOption;
-                            InpLine[49 + 4 * (i - 1)] = Conversions.ToString( '\u0022' + ecs1_Text + "\"\"" );
-                            InpLine[50 + 4 * (i - 1)] = Conversions.ToString( '\u0022' + ecs2_Text + "\"\"" );
+                            InpLine[49 + 4 * (i - 1)] = '\u0022' + ecs1_Text + "\"\"";
+                            InpLine[50 + 4 * (i - 1)] = '\u0022' + ecs2_Text + "\"\"";
                         }
                     }
 
