@@ -27,11 +27,11 @@ namespace PNAGrabber
         /// <summary>
         /// Shows a progress message in the status bar (from any thread).
         /// </summary>
-        public void SetText7(string Text)
+        public void SetStatusText(string Text)
         {
             if (InvokeRequired)
             {
-                BeginInvoke(new Action<string>(SetText7), Text);
+                BeginInvoke(new Action<string>(SetStatusText), Text);
                 return;
             }
             ToolStripStatusLabel1.Text = Text;
@@ -101,7 +101,7 @@ namespace PNAGrabber
             if (myU2722A == null) return;
             double[] B = new double[4];
             ApplyBias(0, 0, ref B);
-            SetText7("Bias supply in safe state.");
+            SetStatusText("Bias supply in safe state.");
         }
 
         /// <summary>
@@ -121,7 +121,7 @@ namespace PNAGrabber
                 myU2722A.SetPortConfig("Output2", Convert.ToInt32(CH2_Avg.Value), Convert.ToInt32(CH2_Avg.Value), Math.Max(0, CH2_VoltageRange.SelectedIndex), Math.Max(0, CH2_CurrentRange.SelectedIndex), Convert.ToDouble(CH2_VoltageLimit.Value), Convert.ToDouble(CH2_CurrentLimit.Value));
                 myU2722A.Enable_port("Output1", true);
                 myU2722A.Enable_port("Output2", true);
-                SetText7("Bias supply configured: " + Instrument);
+                SetStatusText("Bias supply configured: " + Instrument);
             }
             BiasSupplyConfigured = true;
             GotoSafeBiasState();
@@ -201,7 +201,7 @@ namespace PNAGrabber
         {
             double[] B = new double[4];
             GetBias(ref B);
-            SetText7("CH1 " + B[0].ToString("F4") + " V, " + B[1].ToString("F4") + " mA; CH2 " + B[2].ToString("F4") + " V, " + B[3].ToString("F4") + " mA");
+            SetStatusText("CH1 " + B[0].ToString("F4") + " V, " + B[1].ToString("F4") + " mA; CH2 " + B[2].ToString("F4") + " V, " + B[3].ToString("F4") + " mA");
         }
 
         private void PutPNAInterfaceInDebugModeToolStripMenuItem_Click(object sender, EventArgs e)

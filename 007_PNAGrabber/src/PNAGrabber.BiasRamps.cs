@@ -15,12 +15,12 @@ namespace PNAGrabber
 
         private void RampBias(string Bias1, string Bias2, double deltaIbMax, ref double[] BiasStates)
         {
-            SetText7("Ramping up transistor bias to " + Bias1 + " mA.");
+            SetStatusText("Ramping up transistor bias to " + Bias1 + " mA.");
             GotoSafeBiasState();
             // Starts from a first bias of zero with Bias2 already set, so the ramp begins from the
             // bottom.
             ApplyBias(0d, modComplexFunctions.ValInternational(Bias2), ref BiasStates);
-            SetText7("Ramping up transistor bias to " + Bias1 + " mA.");
+            SetStatusText("Ramping up transistor bias to " + Bias1 + " mA.");
             StopRTdisp();
             // Holds biasIO_Flag for the whole ramp so other code that locks the same object cannot
             // reach the instrument mid-ramp.
@@ -39,14 +39,14 @@ namespace PNAGrabber
             // Applies the bias the ramp reached, not the requested Bias1, so BiasStates matches
             // what was actually applied.
             ApplyBias(finalBias, modComplexFunctions.ValInternational(Bias2), ref BiasStates);
-            SetText7("Transistor bias set to target (" + Bias1 + " mA).");
+            SetStatusText("Transistor bias set to target (" + Bias1 + " mA).");
         }
 
         private void RampVoltageBias(string Bias1, string Bias2, double deltaVbMax, ref double[] BiasStates)
         {
-            SetText7("Ramping up transistor bias to " + Bias1 + " V.");
+            SetStatusText("Ramping up transistor bias to " + Bias1 + " V.");
             ApplyBias(0d, modComplexFunctions.ValInternational(Bias2), ref BiasStates);
-            SetText7("Ramping up transistor bias to " + Bias1 + " V.");
+            SetStatusText("Ramping up transistor bias to " + Bias1 + " V.");
             StopRTdisp();
             Monitor.Enter(biasIO_Flag);
             double finalBias = 0d;
@@ -60,7 +60,7 @@ namespace PNAGrabber
                 Monitor.Exit(biasIO_Flag);
             }
             ApplyBias(finalBias, modComplexFunctions.ValInternational(Bias2), ref BiasStates);
-            SetText7("Transistor bias set to target (" + Bias1 + " V).");
+            SetStatusText("Transistor bias set to target (" + Bias1 + " V).");
         }
     }
 }

@@ -476,11 +476,11 @@ namespace PNAGrabber
             if ( SoakType.SelectedIndex == 1 & ValidBiasState(bcs1_Text, bcs2_Text) )
             {
                 var VoltsSet = new double[4];
-                SetText7( "Apply soak voltage" );
+                SetStatusText( "Apply soak voltage" );
                 ApplyBias( Convert.ToDouble( CH1SoakVolts.Value ), Convert.ToDouble( CH2SoakVolts.Value ), ref VoltsSet );
-                SetText7( "Soaking..." );
+                SetStatusText( "Soaking..." );
                 System.Threading.Thread.Sleep( Convert.ToInt32( SoakTime.Value ) );
-                SetText7( "" );
+                SetStatusText( "" );
             }
 
             if ( DoMeasurement )
@@ -935,7 +935,7 @@ namespace PNAGrabber
                 GotoSafeBiasState();
             }
 
-            SetText7("Done.");
+            SetStatusText("Done.");
         }
 
         private void DirectoryPath_TextChanged(object sender, EventArgs e)

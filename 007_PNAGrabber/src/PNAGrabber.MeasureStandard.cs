@@ -34,11 +34,11 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 					
 					//Apply the soak bias if needed
 					if (SoakType.SelectedIndex == 2) {
-						SetText7("Apply soak voltage");
+						SetStatusText("Apply soak voltage");
 						ApplyBias(Convert.ToDouble(CH1SoakVolts.Value), Convert.ToDouble(CH2SoakVolts.Value), ref B);
-						SetText7("Soaking...");
+						SetStatusText("Soaking...");
 						Thread.Sleep(Convert.ToInt32(SoakTime.Value));
-						SetText7("");
+						SetStatusText("");
 					}
 					
 					//Check for zero bias.
@@ -74,9 +74,9 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 					
 					if (SoakType.SelectedIndex > 0) {
 						//Bias wait or stabilization if not during the sweeps
-						SetText7("Bias wait...");
+						SetStatusText("Bias wait...");
 						Thread.Sleep(Convert.ToInt32(BiasTime.Value));
-						SetText7("Bias wait completed.");
+						SetStatusText("Bias wait completed.");
 					}
 				}
 				
@@ -781,7 +781,7 @@ void MeasureStandard(string FileName, int MeasurementType, string ECal1, string 
 			
 			StartRTdisp();
 			Monitor.Exit(biasIO_Flag);
-			SetText7("Data saved to " + FileName);
+			SetStatusText("Data saved to " + FileName);
 			ToolStripStatusLabel1.Text = "Data saved to " + FileName;
 			UpdateCheckBoxes();
 			Application.DoEvents();
