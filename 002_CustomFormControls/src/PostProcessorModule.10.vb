@@ -10,7 +10,7 @@ Imports Complex_Number_Class.modComplexFunctions
 Imports CustomFormControls.modRealFunctions
 Imports CustomFormControls.CalFileObject
 Imports CustomFormControls.MenuModule
-Imports CustomFormControls.XAlglib
+Imports alglib
 Imports CustomFormControls.PostProcessorModule
 
 

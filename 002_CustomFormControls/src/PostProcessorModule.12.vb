@@ -132,8 +132,8 @@ Partial Public Module PostProcessorModule
                 If Me.myPullDownSelection2 = 2 Then epsx = 0.0000000001
                 Dim maxits As Integer = 0
 
-                Dim state As XAlglib.minlmstate = New XAlglib.minlmstate()
-                Dim rep As XAlglib.minlmreport = New XAlglib.minlmreport()
+                Dim state As alglib.minlmstate = New alglib.minlmstate()
+                Dim rep As alglib.minlmreport = New alglib.minlmreport()
 
                 ' Assumes the frequencies in column 1 ascend. mMax ends at the last row at or
                 ' below FMax, or stays at NRows if there is none. mMin ends at the last row
@@ -172,12 +172,12 @@ Partial Public Module PostProcessorModule
                 End If
 
 
-                'XAlglib, this routine needs to know the number m of residuals that it needs to compute, that is, it needs to know the length of the array passed to function2_fvec
-                XAlglib.minlmcreatev(NumberOfVariables, m, StartingPoint, 0.001, state)
-                XAlglib.minlmsetcond(state, epsg, epsf, epsx, maxits)
+                'alglib, this routine needs to know the number m of residuals that it needs to compute, that is, it needs to know the length of the array passed to function2_fvec
+                alglib.minlmcreatev(NumberOfVariables, m, StartingPoint, 0.001, state)
+                alglib.minlmsetcond(state, epsg, epsf, epsx, maxits)
 
-                XAlglib.minlmoptimize(state, AddressOf function2_fvec, Nothing, Nothing)
-                XAlglib.minlmresults(state, StartingPoint, rep)
+                alglib.minlmoptimize(state, AddressOf function2_fvec, Nothing, Nothing)
+                alglib.minlmresults(state, StartingPoint, rep)
 
                 ' Only the first call stores the fitted values, so every later call starts
                 ' from the first fit rather than from its own previous result.

@@ -359,8 +359,8 @@ Partial Public Module PostProcessorModule
             ' CType rounds the double to the nearest integer rather than truncating.
             Dim maxIterations As Integer = CType((myStoppingConditions(3)), Integer)
 
-            Dim OptimizationState As New XAlglib.minlmstate
-            Dim report As New XAlglib.minlmreport()
+            Dim OptimizationState As New alglib.minlmstate
+            Dim report As New alglib.minlmreport()
 
             For F As Integer = 1 To MechanismList1.FrequencyList.NRows
                 For gI As Integer = 0 To myNumberCouplingMeasurements - 1
@@ -401,10 +401,10 @@ Partial Public Module PostProcessorModule
                 ' Beta is not cleared between frequencies, so the solution at frequency F is the
                 ' starting point at F + 1. Only the first frequency starts from zeros. 0.001 is
                 ' the finite-difference step for the numerical Jacobian.
-                XAlglib.minlmcreatev(NumberOfBeta, MaxFunctionEvaluations, Beta, 0.001, OptimizationState)
-                XAlglib.minlmsetcond(OptimizationState, epsilonAbs, epsilonRel, epsilonGradient, maxIterations)
-                XAlglib.minlmoptimize(OptimizationState, AddressOf function2_fvec, Nothing, Nothing)
-                XAlglib.minlmresults(OptimizationState, Beta, report)
+                alglib.minlmcreatev(NumberOfBeta, MaxFunctionEvaluations, Beta, 0.001, OptimizationState)
+                alglib.minlmsetcond(OptimizationState, epsilonAbs, epsilonRel, epsilonGradient, maxIterations)
+                alglib.minlmoptimize(OptimizationState, AddressOf function2_fvec, Nothing, Nothing)
+                alglib.minlmresults(OptimizationState, Beta, report)
 
                 ReturnRealMatrix.Element(F, 4) = Beta(0)
                 ReturnRealMatrix.Element(F, 5) = Beta(1)

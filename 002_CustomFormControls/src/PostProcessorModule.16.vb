@@ -141,8 +141,8 @@ Partial Public Module PostProcessorModule
             ' argument.
             StoppingConditions3 = CType(myStoppingConditions(3), Integer)
 
-            Dim state As New XAlglib.minlmstate
-            Dim rep As New XAlglib.minlmreport
+            Dim state As New alglib.minlmstate
+            Dim rep As New alglib.minlmreport
 
             Dim MaxStandards As Integer = 0, k As Integer
             'if initializing, calculate the residual impact of adding one error mechanism per standard, and calculate projection vector
@@ -179,10 +179,10 @@ Partial Public Module PostProcessorModule
                     ' The Jacobian comes from finite differences with step 0.001. Betas is not
                     ' reset between rows or passes, so each fit starts from the previous result.
                     ' The first row starts from zeros.
-                    XAlglib.minlmcreatev(numBetas, numberResiduals, Betas, 0.001, state)
-                    XAlglib.minlmsetcond(state, StoppingConditions0, StoppingConditions1, StoppingConditions2, StoppingConditions3)
-                    XAlglib.minlmoptimize(state, AddressOf function2_fvec, Nothing, Nothing)
-                    XAlglib.minlmresults(state, Betas, rep)
+                    alglib.minlmcreatev(numBetas, numberResiduals, Betas, 0.001, state)
+                    alglib.minlmsetcond(state, StoppingConditions0, StoppingConditions1, StoppingConditions2, StoppingConditions3)
+                    alglib.minlmoptimize(state, AddressOf function2_fvec, Nothing, Nothing)
+                    alglib.minlmresults(state, Betas, rep)
 
                     If MechanismList1.InitializeFlag Then
                         If k = 0 Then

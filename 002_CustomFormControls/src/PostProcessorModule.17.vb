@@ -3,7 +3,7 @@ Imports Complex_Number_Class
 Imports System.IO
 Imports System.Windows.Forms
 Imports System
-Imports CustomFormControls.XAlglib
+Imports alglib
 
 
 Partial Public Module PostProcessorModule

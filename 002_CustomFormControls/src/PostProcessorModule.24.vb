@@ -81,7 +81,7 @@ Partial Public Module PostProcessorModule
 
             Dim realinv() As Double
             ReDim realinv(NumberOfTimePoints - 1)
-            XAlglib.fftr1dinv(ComplexArray, NumberOfTimePoints, realinv)
+            alglib.fftr1dinv(ComplexArray, NumberOfTimePoints, realinv)
 
             'The centroid of the linear ramp is alwas at 1+(N-1)/2 in this 1-based array.
             If myPullDownSelection2 = 2 Then
@@ -90,7 +90,7 @@ Partial Public Module PostProcessorModule
                 ' requested time. The spectrum is then rebuilt from the input and inverted again.
                 TimeTranslation = TimeTranslation - (T0 + Centroid(realinv) * DeltaT)
                 TranslateTime(ComplexArray, InputFrequency, MechanismList1, deltaF, T0 - TimeTranslation)
-                XAlglib.fftr1dinv(ComplexArray, NumberOfTimePoints, realinv)
+                alglib.fftr1dinv(ComplexArray, NumberOfTimePoints, realinv)
             End If
 
             ' With selection 1 the sample index wraps modulo N, so rows past N repeat the record.
@@ -409,7 +409,7 @@ Partial Public Class Post_TimeToFrequency_FFT
 
             Dim ComplexArray() As alglib.complex = Nothing
             ' fftr1d returns all N bins, so the lengths below come from ComplexArray.Count.
-            XAlglib.fftr1d(RealArray, ComplexArray)
+            alglib.fftr1d(RealArray, ComplexArray)
 
             ' Counts bins 0 to N/2 of a real spectrum, for example 101 for N = 200 and also for N
             ' = 201.

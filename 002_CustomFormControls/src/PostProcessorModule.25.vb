@@ -344,7 +344,7 @@ Partial Public Module PostProcessorModule
 
             ' ALGLIB transforms xin in place, and its inverse includes the 1/N scaling, so the
             ' time-domain values come out at the input amplitude rather than N times it.
-            XAlglib.fftc1dinv(xin)
+            alglib.fftc1dinv(xin)
 
             For I = 1 To NElts
                 ' The window DeltaT is split into NElts bins. With a 10 MHz step and 100 points
@@ -536,7 +536,7 @@ Partial Public Module PostProcessorModule
             Next I
 
             ' The forward ALGLIB transform is unscaled, so output magnitudes grow with NElts.
-            XAlglib.fftc1d(xin)
+            alglib.fftc1d(xin)
 
             For I = 1 To NElts
                 ' Output bins are the reciprocal of the input step split into NElts. A 1 ns step

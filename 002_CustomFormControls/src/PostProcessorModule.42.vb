@@ -278,7 +278,7 @@ Partial Public Module PostProcessorModule
                     Dim Product As Complex = Measured(kFrequency, 1) * Conj(Ideal(kFrequency, 1))
                     Convolution(kFrequency - 1) = New alglib.complex(Product.Re, Product.Im)
                 Next
-                XAlglib.fftc1dinv(Convolution)
+                alglib.fftc1dinv(Convolution)
                 For kTime As Integer = 1 To Measured.NRows
                     Dim Magnitude As Double = Abs(toComplex(Convolution(kTime - 1).x, Convolution(kTime - 1).y))
                     ConvolutionMagnitude(kTime, 1) = Magnitude
@@ -313,7 +313,7 @@ Partial Public Module PostProcessorModule
                         Dim ProductAfter As Complex = Measured(kFrequency, 1) * Conj(Ideal(kFrequency, 1))
                         ConvolutionAfter(kFrequency - 1) = New alglib.complex(ProductAfter.Re, ProductAfter.Im)
                     Next
-                    XAlglib.fftc1dinv(ConvolutionAfter)
+                    alglib.fftc1dinv(ConvolutionAfter)
                     For kTime As Integer = 1 To Measured.NRows
                         Dim MagnitudeAfter As Double = Abs(toComplex(ConvolutionAfter(kTime - 1).x, ConvolutionAfter(kTime - 1).y))
                         ConvolutionMagnitudeAfter(kTime, 1) = MagnitudeAfter

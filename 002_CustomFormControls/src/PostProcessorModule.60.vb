@@ -278,8 +278,8 @@ Partial Public Module PostProcessorModule
             Dim maxits As Integer = myStoppingConditions(3)
 
 
-            Dim state As New XAlglib.minlmstate
-            Dim rep As New XAlglib.minlmreport
+            Dim state As New alglib.minlmstate
+            Dim rep As New alglib.minlmreport
 
             ' Residuals are scaled by N/(N - nBeta), where N = 2*M*T is the count of real
             ' residuals for M measurements and T terms. With M=4, T=3 and 3 calibration terms,
@@ -316,13 +316,13 @@ Partial Public Module PostProcessorModule
                 ' therefore starts from the previous frequency's fit, and only the first starts
                 ' from zeros, so reordering the frequency loop changes the starting points. The
                 ' 0.001 is the finite-difference step for the numerical Jacobian.
-                XAlglib.minlmcreatev(nBeta, lengthDeltaS, Beta, 0.001, state)
-                XAlglib.minlmsetcond(state, epsilonx, epsilonf, epsilong, maxits)
+                alglib.minlmcreatev(nBeta, lengthDeltaS, Beta, 0.001, state)
+                alglib.minlmsetcond(state, epsilonx, epsilonf, epsilong, maxits)
                 ' function2_fvec reads mySraw and mySdut from fields, not from obj, so both must
                 ' be filled for this frequency before this call.
-                XAlglib.minlmoptimize(state, AddressOf function2_fvec, Nothing, Nothing)
+                alglib.minlmoptimize(state, AddressOf function2_fvec, Nothing, Nothing)
 
-                XAlglib.minlmresults(state, Beta, rep)
+                alglib.minlmresults(state, Beta, rep)
 
                 For ProbeLoop As Integer = 0 To NCalibrationCouplingTerms - 1
 

@@ -373,7 +373,7 @@ Partial Public Class Measurement
                     Dim nonparametriccond = mdsorted.Element(imax, 1)
                     Dim VonMisesCutoff As Double
                     '''___I. 2-F distribution
-                    VonMisesCutoff = XAlglib.invfdistribution(2, (nfreq - 2), alf)
+                    VonMisesCutoff = alglib.invfdistribution(2, (nfreq - 2), alf)
                     '''___I. Define the von Mises distribution as:
                     ''<b> The von Mises distribution </b>
                     ''

@@ -1358,7 +1358,7 @@ Public Class FrameworkDriver
                 Dim S0P_Suu As New RealMatrix(NFrequency * (ncols - 1), NFrequency * (ncols - 1), "")
                 ' A negative determinant shows the between-group covariance estimate is not
                 ' positive definite, so only a warning is given.
-                If XAlglib.rmatrixdet((1 / Q2 * (S0P_nu3 - S0P_nu2)).Rarray) < 0 Then
+                If alglib.rmatrixdet((1 / Q2 * (S0P_nu3 - S0P_nu2)).Rarray) < 0 Then
                     MsgBox("Warning: The determinant of the estimator of the between covariance matrix is negative." & vbCrLf & "This indicates that the between errors are insignificant." & vbCrLf & "It may be better to pool all measurements together in this module rather than splitting measurements into groups.")
                 End If
             End If
