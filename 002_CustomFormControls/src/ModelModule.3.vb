@@ -34,9 +34,9 @@ Partial Public Module ModelModule
         Dim mu_l As Double = 4.0 * PI * 0.0000001          ' Magnetic permeability of the filling, equal to the magnetic permeability of free space
         Dim epsilon_0 As Double = 8.854187817E-12          ' Electric permittivity of the vacuum
         Dim Z_m As Complex = Nothing
-        Dim epsELinesomplex As Complex = Nothing
+        Dim v_m As Complex = Nothing
         Z_m = modComplexFunctions.Sqrt(mu_l / (ER * toComplex(1.0, -TANDE) * epsilon_0))           ' Wave impedance of the medium between the conductors
-        epsELinesomplex = modComplexFunctions.Sqrt((modComplexFunctions.toComplex(1.0, 0.0)) / (mu_l * ER * toComplex(1.0, -TANDE) * epsilon_0))   ' Complex wave velocity in the medium between the conductors
+        v_m = modComplexFunctions.Sqrt((modComplexFunctions.toComplex(1.0, 0.0)) / (mu_l * ER * toComplex(1.0, -TANDE) * epsilon_0))   ' Complex wave velocity in the medium between the conductors
         Dim Power_3 As Double = Pow(d_cent, 2.0) + Pow(D_outer, 2.0) - 4.0 * Pow(e, 2.0)
         ' The square root stays real only while 2·e <= D_outer - d_cent, because its argument
         ' factors through (D_outer - 2e)² - d_cent²; a larger offset makes Sqrt return NaN and the
@@ -59,13 +59,13 @@ Partial Public Module ModelModule
         ' Example: copper with κ = 6e7 S/m at 1 GHz gives δ = sqrt(2 / (6.283e9 · 1.2566e-6 ·
         ' 6e7)) ≈ 2.05 µm. KAPPA of zero divides by zero here.
         Dim delta As Double = Sqrt(2.0 / (omega * mu_l * KAPPA))        ' Skin depth
-        Dim L_0_PrimePrimee As Double = 1.0 / (KAPPA * delta) * (1.0 / (PI * I_0_prime_1_Over_D_outer * D_outer) + 1.0 / (PI * I_0_prime_1_Over_d_cent * d_cent))   ' Surface resistance term of the conductors
+        Dim L_0_PrimePrime As Double = 1.0 / (KAPPA * delta) * (1.0 / (PI * I_0_prime_1_Over_D_outer * D_outer) + 1.0 / (PI * I_0_prime_1_Over_d_cent * d_cent))   ' Surface resistance term of the conductors
         ' The square root is a conductor-loss correction to the lossless impedance. The surface
         ' resistance grows as sqrt(f) while the denominator grows as f, so the factor tends to 1
         ' at high frequency.
-        Z0 = L_0_prime * modComplexFunctions.Sqrt(toComplex(1.0, 0.0) + toComplex(1.0, -1.0) * epsELinesomplex * L_0_PrimePrimee / (2.0 * PI * f * L_0_prime))
+        Z0 = L_0_prime * modComplexFunctions.Sqrt(toComplex(1.0, 0.0) + toComplex(1.0, -1.0) * v_m * L_0_PrimePrime / (2.0 * PI * f * L_0_prime))
         ' complex propagation constant at f
-        GAMMA = toComplex(0.0, 1.0) * (2.0 * PI * f / (epsELinesomplex)) * modComplexFunctions.Sqrt(toComplex(1.0, 0.0) + toComplex(1.0, -1.0) * epsELinesomplex * L_0_PrimePrimee / (2.0 * PI * f * L_0_prime))
+        GAMMA = toComplex(0.0, 1.0) * (2.0 * PI * f / (v_m)) * modComplexFunctions.Sqrt(toComplex(1.0, 0.0) + toComplex(1.0, -1.0) * v_m * L_0_PrimePrime / (2.0 * PI * f * L_0_prime))
         ' The complex square roots can land on either branch. Forcing Im(GAMMA) >= 0 keeps a
         ' positive phase constant, which Exp(-gamma * length) in the callers relies on.
         If GAMMA.Im < 0.0 Then GAMMA = -GAMMA
