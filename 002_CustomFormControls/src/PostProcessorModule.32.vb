@@ -82,8 +82,8 @@ Partial Public Module PostProcessorModule
 
             Dim YlineA, YlineB, YlineE, Zports, myZ, mySin, mySout As New Complex_Number_Class.ComplexMatrix(2, 2)
             Dim e1 As New Complex_Number_Class.Complex(0, 0)
-            Dim Zlinee As New Complex_Number_Class.Complex(0, 0)
-            Dim ABCDin, Zo2020, Ztd, ABCDline As Complex_Number_Class.Complex
+            Dim GammaDeltaL As New Complex_Number_Class.Complex(0, 0)
+            Dim ABCDin, EpsEffEstimate, GammaDeltaLEstimate, ABCDline As Complex_Number_Class.Complex
 
             For XX = 1 To MyMatrix1.NRows
                 tmp2Port1 = MyMatrix1.SMatrix(XX)
@@ -140,22 +140,22 @@ Partial Public Module PostProcessorModule
                 ' is the impedance normalized to the reference. It is reported times 50 below.
                 ABCDin = Complex_Number_Class.modComplexFunctions.Sqrt(Sin.Element(1, 2) / Sin.Element(2, 1))
 
-                Zo2020 = New Complex_Number_Class.Complex(MechanismList1.EpsEff(XX, 2), MechanismList1.EpsEff(XX, 3))
+                EpsEffEstimate = New Complex_Number_Class.Complex(MechanismList1.EpsEff(XX, 2), MechanismList1.EpsEff(XX, 3))
 
-                Ztd = New Complex_Number_Class.Complex(0, 0)
+                GammaDeltaLEstimate = New Complex_Number_Class.Complex(0, 0)
 
                 ' This is an estimated complex propagation term for the length difference.
                 ' FrequencyList is scaled by 1e9. The estimate is used only as a target for
                 ' choosing the arcCosh and arcSinh branch, so it does not need to be exact.
-                Ztd = 2 * Math.PI * MechanismList1.FrequencyList(XX, 1) * 1000000000 / 297500000.0 * toComplex(0, 1) * Complex_Number_Class.modComplexFunctions.Sqrt(Zo2020) * (Line_L2 - Line_L1)
+                GammaDeltaLEstimate = 2 * Math.PI * MechanismList1.FrequencyList(XX, 1) * 1000000000 / 297500000.0 * toComplex(0, 1) * Complex_Number_Class.modComplexFunctions.Sqrt(EpsEffEstimate) * (Line_L2 - Line_L1)
 
                 ' This is the number of whole 2*pi turns in the estimate's imaginary part. Integer
-                ' conversion rounds it: Ztd.Im = 20 gives 20/6.283 = 3.18, so 3, and the loop
+                ' conversion rounds it: GammaDeltaLEstimate.Im = 20 gives 20/6.283 = 3.18, so 3, and the loop
                 ' below tries offsets 0 to 4.
-                Dim RemTmp6 As Integer = Ztd.Im / (2 * Math.PI)
+                Dim RemTmp6 As Integer = GammaDeltaLEstimate.Im / (2 * Math.PI)
                 ABCDline = New Complex_Number_Class.Complex(0, 0)
                 ' arcCosh only fixes gamma*L up to its sign and multiples of 2*pi*j. The loop
-                ' below keeps whichever branch lies nearest the estimate Ztd.
+                ' below keeps whichever branch lies nearest the estimate GammaDeltaLEstimate.
                 ABCDline = arcCosh(Sin.Element(1, 1))
                 Dim ArcCh As New Complex_Number_Class.Complex(ABCDline.Re, ABCDline.Im)
 
@@ -164,42 +164,42 @@ Partial Public Module PostProcessorModule
                 Dim ArcS As New Complex_Number_Class.Complex(ArcSh.Re, ArcSh.Im)
 
                 For XX1 As Integer = 0 To RemTmp6 + 1
-                    If Complex_Number_Class.modComplexFunctions.Abs(toComplex(0, 2 * XX1 * Math.PI) + ABCDline - Ztd) < Complex_Number_Class.modComplexFunctions.Abs(ArcCh - Ztd) Then
+                    If Complex_Number_Class.modComplexFunctions.Abs(toComplex(0, 2 * XX1 * Math.PI) + ABCDline - GammaDeltaLEstimate) < Complex_Number_Class.modComplexFunctions.Abs(ArcCh - GammaDeltaLEstimate) Then
                         ArcCh = toComplex(0, 2 * XX1 * Math.PI) + ABCDline
                     End If
 
-                    If Complex_Number_Class.modComplexFunctions.Abs(toComplex(0, 2 * XX1 * Math.PI) - ABCDline - Ztd) < Complex_Number_Class.modComplexFunctions.Abs(ArcCh - Ztd) Then
+                    If Complex_Number_Class.modComplexFunctions.Abs(toComplex(0, 2 * XX1 * Math.PI) - ABCDline - GammaDeltaLEstimate) < Complex_Number_Class.modComplexFunctions.Abs(ArcCh - GammaDeltaLEstimate) Then
                         ArcCh = toComplex(0, 2 * XX1 * Math.PI) - ABCDline
                     End If
 
-                    If Complex_Number_Class.modComplexFunctions.Abs(toComplex(0, 2 * XX1 * Math.PI) + ArcSh - Ztd) < Complex_Number_Class.modComplexFunctions.Abs(ArcS - Ztd) Then
+                    If Complex_Number_Class.modComplexFunctions.Abs(toComplex(0, 2 * XX1 * Math.PI) + ArcSh - GammaDeltaLEstimate) < Complex_Number_Class.modComplexFunctions.Abs(ArcS - GammaDeltaLEstimate) Then
                         ArcS = toComplex(0, 2 * XX1 * Math.PI) + ArcSh
                     End If
 
-                    If Complex_Number_Class.modComplexFunctions.Abs(toComplex(0, (2 * XX1 + 1) * Math.PI) - ArcSh - Ztd) < Complex_Number_Class.modComplexFunctions.Abs(ArcS - Ztd) Then
+                    If Complex_Number_Class.modComplexFunctions.Abs(toComplex(0, (2 * XX1 + 1) * Math.PI) - ArcSh - GammaDeltaLEstimate) < Complex_Number_Class.modComplexFunctions.Abs(ArcS - GammaDeltaLEstimate) Then
                         ArcS = toComplex(0, (2 * XX1 + 1) * Math.PI) - ArcSh
                     End If
 
                 Next XX1
 
                 If XX = 1 Then
-                    Zlinee = ArcCh
+                    GammaDeltaL = ArcCh
                 Else
-                    Zlinee = ArcCh
+                    GammaDeltaL = ArcCh
                 End If
 
-                ' Zlinee is gamma for the length difference, so scaling by Lline / (Line_L2 -
+                ' GammaDeltaL is gamma for the length difference, so scaling by Lline / (Line_L2 -
                 ' Line_L1) gives gamma*Lline. Line_L2 must differ from Line_L1, because every
                 ' scaling divides by the difference.
-                Zline.Element(1, 1) = Complex_Number_Class.modComplexFunctions.Cosh(Zlinee * Lline / (Line_L2 - Line_L1))
+                Zline.Element(1, 1) = Complex_Number_Class.modComplexFunctions.Cosh(GammaDeltaL * Lline / (Line_L2 - Line_L1))
                 Zline.Element(2, 2) = Zline.Element(1, 1)
-                Zline.Element(1, 2) = ABCDin * Complex_Number_Class.modComplexFunctions.Sinh(Zlinee * Lline / (Line_L2 - Line_L1))
-                Zline.Element(2, 1) = Complex_Number_Class.modComplexFunctions.Sinh(Zlinee * Lline / (Line_L2 - Line_L1)) / ABCDin
+                Zline.Element(1, 2) = ABCDin * Complex_Number_Class.modComplexFunctions.Sinh(GammaDeltaL * Lline / (Line_L2 - Line_L1))
+                Zline.Element(2, 1) = Complex_Number_Class.modComplexFunctions.Sinh(GammaDeltaL * Lline / (Line_L2 - Line_L1)) / ABCDin
 
-                Zline2.Element(1, 1) = Complex_Number_Class.modComplexFunctions.Cosh(Zlinee * tmpReal1 / (Line_L2 - Line_L1))
+                Zline2.Element(1, 1) = Complex_Number_Class.modComplexFunctions.Cosh(GammaDeltaL * tmpReal1 / (Line_L2 - Line_L1))
                 Zline2.Element(2, 2) = Zline2.Element(1, 1)
-                Zline2.Element(1, 2) = ABCDin * Complex_Number_Class.modComplexFunctions.Sinh(Zlinee * tmpReal1 / (Line_L2 - Line_L1))
-                Zline2.Element(2, 1) = Complex_Number_Class.modComplexFunctions.Sinh(Zlinee * tmpReal1 / (Line_L2 - Line_L1)) / ABCDin
+                Zline2.Element(1, 2) = ABCDin * Complex_Number_Class.modComplexFunctions.Sinh(GammaDeltaL * tmpReal1 / (Line_L2 - Line_L1))
+                Zline2.Element(2, 1) = Complex_Number_Class.modComplexFunctions.Sinh(GammaDeltaL * tmpReal1 / (Line_L2 - Line_L1)) / ABCDin
 
                 ' The order matters because matrices do not commute. The input-side line and shunt
                 ' are removed on the left, and the output-side line of length tmpReal1 and shunt
@@ -211,18 +211,18 @@ Partial Public Module PostProcessorModule
                 Sin = SFromY(myZ)
 
                 Dim Omega As Double
-                Dim ElecLengther As Complex_Number_Class.Complex
+                Dim EpsEffFromLine As Complex_Number_Class.Complex
                 ' Column 1 was copied from the transistor data earlier, so that copy has to come
                 ' before this line. It is scaled by 1e9, the same as FrequencyList in the
                 ' propagation estimate.
                 Omega = 2.0 * Math.PI * DeEmbeddedMatrix.Element(XX, 1) * 1000000000.0
-                ElecLengther = New Complex_Number_Class.Complex(0, 0)
+                EpsEffFromLine = New Complex_Number_Class.Complex(0, 0)
 
-                ' This inverts the propagation estimate. If Zlinee equalled Ztd, then Zlinee /
-                ' (Line_L2 - Line_L1) times 297500000 / omega would be j*Sqrt(Zo2020), and minus
-                ' its square gives Zo2020 back. The columns that receive it therefore hold a
+                ' This inverts the propagation estimate. If GammaDeltaL equalled GammaDeltaLEstimate, then GammaDeltaL /
+                ' (Line_L2 - Line_L1) times 297500000 / omega would be j*Sqrt(EpsEffEstimate), and minus
+                ' its square gives EpsEffEstimate back. The columns that receive it therefore hold a
                 ' permittivity-like value recovered from the measured line.
-                ElecLengther = -(297500000.0 / (2 * Math.PI * MechanismList1.FrequencyList(XX, 1) * 1000000000) * Zlinee / (Line_L2 - Line_L1)) ^ 2
+                EpsEffFromLine = -(297500000.0 / (2 * Math.PI * MechanismList1.FrequencyList(XX, 1) * 1000000000) * GammaDeltaL / (Line_L2 - Line_L1)) ^ 2
 
                 ' This has to use the same selection as the layout chosen above. Case 1 writes
                 ' columns 2 to 12 in steps of 2, plus 14 to 17. The other cases write columns 2 to
@@ -242,8 +242,8 @@ Partial Public Module PostProcessorModule
                         DeEmbeddedMatrix.Element(XX, 12) = myZ.Element(2, 1).Re * 20
                         DeEmbeddedMatrix.Element(XX, 14) = 50 * ABCDin.Re
                         DeEmbeddedMatrix.Element(XX, 15) = 50 * ABCDin.Im
-                        DeEmbeddedMatrix.Element(XX, 16) = ElecLengther.Re
-                        DeEmbeddedMatrix.Element(XX, 17) = ElecLengther.Im
+                        DeEmbeddedMatrix.Element(XX, 16) = EpsEffFromLine.Re
+                        DeEmbeddedMatrix.Element(XX, 17) = EpsEffFromLine.Im
                     Case Else
 
                         Dim ShuntAdd As New Complex_Number_Class.Complex(0, 0)
@@ -263,8 +263,8 @@ Partial Public Module PostProcessorModule
                         DeEmbeddedMatrix.Element(XX, 24) = (toComplex(-1, 0) / ShuntAdd).Im / Omega * 50000000000.0
                         DeEmbeddedMatrix.Element(XX, 26) = 50 * ABCDin.Re
                         DeEmbeddedMatrix.Element(XX, 27) = 50 * ABCDin.Im
-                        DeEmbeddedMatrix.Element(XX, 28) = ElecLengther.Re
-                        DeEmbeddedMatrix.Element(XX, 29) = ElecLengther.Im
+                        DeEmbeddedMatrix.Element(XX, 28) = EpsEffFromLine.Re
+                        DeEmbeddedMatrix.Element(XX, 29) = EpsEffFromLine.Im
                 End Select
 
 
