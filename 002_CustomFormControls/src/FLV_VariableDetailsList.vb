@@ -561,15 +561,15 @@ Public Class FLV_VariableDetailsList
                 AllFilesPresent = True
                 ItemCount = -1
 
-                Dim lvThingy As ListViewItem
-                For Each lvThingy In Me.SelectedItems
-                    strSubItem = lvThingy.SubItems(1).Text
-                    If lvThingy.SubItems(1).Tag Is Nothing Then
+                Dim lvItem As ListViewItem
+                For Each lvItem In Me.SelectedItems
+                    strSubItem = lvItem.SubItems(1).Text
+                    If lvItem.SubItems(1).Tag Is Nothing Then
                         If Not My.Computer.FileSystem.FileExists(strSubItem) Then AllFilesPresent = False
                     Else
                         ' A tagged row has no file of its own, so one is written from its fragment
                         ' and that path is dragged instead.
-                        strSubItem = CallSubordinates.MakeFileFromXMLFragement(lvThingy.SubItems(1).Tag, "")
+                        strSubItem = CallSubordinates.MakeFileFromXMLFragement(lvItem.SubItems(1).Tag, "")
                     End If
                     ItemCount += 1
                     FilesAre(ItemCount) = strSubItem

@@ -443,22 +443,22 @@ Public Class ModelSupport
             ' Reports the change from the stored initial response rather than the response itself.
             ' myInitialValue is Nothing until a call runs with InitializeFlag True, so that pass
             ' must come before any other.
-            Dim becauseVisualBasicDoesNoSupportOperatorOverloading As RealMatrix = SParams1 - myInitialValue
+            Dim DifferenceFromInitial As RealMatrix = SParams1 - myInitialValue
             ' The subtraction also clears the frequency column, so it is copied back from the
             ' reference.
-            becauseVisualBasicDoesNoSupportOperatorOverloading.Vector(1) = myInitialValue.Vector(1)
+            DifferenceFromInitial.Vector(1) = myInitialValue.Vector(1)
             If CBool(myModel1.Transmissive) Then
-                For Index As Integer = 1 To becauseVisualBasicDoesNoSupportOperatorOverloading.NRows
+                For Index As Integer = 1 To DifferenceFromInitial.NRows
                     ' Columns 4 and 6 hold the real parts of S21 and S12 in the Touchstone
                     ' two-port order: frequency, then S11, S21, S12 and S22 as real and imaginary
                     ' pairs. Adding 1 turns the differential transmission into a thru plus its
                     ' change. For example, a reference S21 of 0.5+0.1j and a current S21 of
                     ' 0.52+0.1j give 1.02+0j. Reflections stay as the bare change from zero.
-                    becauseVisualBasicDoesNoSupportOperatorOverloading(Index, 4) = becauseVisualBasicDoesNoSupportOperatorOverloading(Index, 4) + 1
-                    becauseVisualBasicDoesNoSupportOperatorOverloading(Index, 6) = becauseVisualBasicDoesNoSupportOperatorOverloading(Index, 6) + 1
+                    DifferenceFromInitial(Index, 4) = DifferenceFromInitial(Index, 4) + 1
+                    DifferenceFromInitial(Index, 6) = DifferenceFromInitial(Index, 6) + 1
                 Next
             End If
-            SParams1 = becauseVisualBasicDoesNoSupportOperatorOverloading
+            SParams1 = DifferenceFromInitial
         End If
         ' Forces the two-port label whatever type the model's cascade returned.
         SParams1.DataType = ".s2p"

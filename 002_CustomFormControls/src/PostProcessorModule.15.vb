@@ -439,18 +439,18 @@ Partial Public Module PostProcessorModule
                 Dim CorrectedMechanismList As New MechanismList(MechanismList1.FrequencyList, 1.0, 0.0, False, "", 0, False, 0.0, False, 0.0, 0.0, 0.0, 5, 0.001)
                 CorrectedMechanismList.PreSolution = ReturnRealMatrix
 
-                Dim Sdut2costant8 As New RealMatrix(MechanismList1.FrequencyList.NRows, 9, ".s2p")
+                Dim CorrectedStandard As New RealMatrix(MechanismList1.FrequencyList.NRows, 9, ".s2p")
 
                 For gI As Integer = 0 To myNumberCouplingMeasurements - 1
 
-                    Sdut2costant8.Fill(ReadSParams(gI))
-                    Sdut2costant8.Calibrate(CorrectedMechanismList, True)
+                    CorrectedStandard.Fill(ReadSParams(gI))
+                    CorrectedStandard.Calibrate(CorrectedMechanismList, True)
 
                     For F As Integer = 1 To (MechanismList1.FrequencyList.NRows)
                         ' Columns 4 to 7 are averaged as the two transmission terms, the same
                         ' average function2_fvec uses.
-                        ResidualYs(gI).Element(F, 1) = 0.5 * (toComplex(Sdut2costant8.Element(F, 4), Sdut2costant8.Element(F, 5)) _
-                                              + toComplex(Sdut2costant8.Element(F, 6), Sdut2costant8.Element(F, 7)))
+                        ResidualYs(gI).Element(F, 1) = 0.5 * (toComplex(CorrectedStandard.Element(F, 4), CorrectedStandard.Element(F, 5)) _
+                                              + toComplex(CorrectedStandard.Element(F, 6), CorrectedStandard.Element(F, 7)))
                         Dim TemporaryComplexStroage As Complex_Number_Class.Complex = ResidualYs(gI).Element(F, 1)
                         RSS_residuals += TemporaryComplexStroage.Re * TemporaryComplexStroage.Re + _
                                          TemporaryComplexStroage.Im * TemporaryComplexStroage.Im

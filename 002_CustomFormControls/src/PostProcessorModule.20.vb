@@ -90,7 +90,7 @@ Partial Public Module PostProcessorModule
             Dim MyOneVector As New RealMatrix(MechanismList1.FrequencyList.NRows, 1, "")
 
             Dim myspecRealMatrix As RealMatrix
-            Dim myourSpecRealMatrix As RealMatrix
+            Dim myAutoCorSpecRealMatrix As RealMatrix
             Dim myAutoCorRealMatrix, myAutoCorNormalizedRealMatrix As RealMatrix
             Dim mySrcReflectionCoefficientRealMatrix As RealMatrix
             Dim myAdapterSParamRealMatrix As RealMatrix
@@ -132,29 +132,29 @@ Partial Public Module PostProcessorModule
             End If
 
             'get the autocorrelation spectrum to interpolate 
-            myourSpecRealMatrix = CType(MechValues(5).getSParams(MechanismList1), RealMatrix)
+            myAutoCorSpecRealMatrix = CType(MechValues(5).getSParams(MechanismList1), RealMatrix)
 
-            If myourSpecRealMatrix.NCols <> 3 Then
+            If myAutoCorSpecRealMatrix.NCols <> 3 Then
                 MechanismList1.ErrorReport = "The number of columns in the auto-correlation spectrum must be 3."
                 MechanismList1.FatalError = True
                 Return ToArray(myspecRealMatrix)
             End If
 
             'normalize the autocorrelation spectrum
-            myAutoCorNormalizedRealMatrix = New RealMatrix(myourSpecRealMatrix.NRows, 3, ".complex")
+            myAutoCorNormalizedRealMatrix = New RealMatrix(myAutoCorSpecRealMatrix.NRows, 3, ".complex")
 
             'set the first column of the auto-correlation function equal to the frequencies only for sake of filter
-            myAutoCorNormalizedRealMatrix.Vector(1) = myourSpecRealMatrix.Vector(1)
+            myAutoCorNormalizedRealMatrix.Vector(1) = myAutoCorSpecRealMatrix.Vector(1)
 
             'convert the time to ns then normalize 
-            myourSpecRealMatrix.Vector(1) = (1 / (mytScaleMultiplier)) * myourSpecRealMatrix.Vector(1)
+            myAutoCorSpecRealMatrix.Vector(1) = (1 / (mytScaleMultiplier)) * myAutoCorSpecRealMatrix.Vector(1)
 
             'interpolate the auto-correlation function onto the correct frequency grid for the source
-            myAutoCorNormalizedRealMatrix.Vector(2) = Linterp(myAutoCorNormalizedRealMatrix.Vector(1), myourSpecRealMatrix.Vector(2), myourSpecRealMatrix.Vector(1), False)
+            myAutoCorNormalizedRealMatrix.Vector(2) = Linterp(myAutoCorNormalizedRealMatrix.Vector(1), myAutoCorSpecRealMatrix.Vector(2), myAutoCorSpecRealMatrix.Vector(1), False)
             ' Column 1 of the resampled matrix still holds the unscaled abscissa, copied before
             ' the rescale above. So both columns are resampled from the rescaled grid back onto
             ' the original one. With a multiplier of 2, a point that sat at 20 now lies at 10.
-            myAutoCorNormalizedRealMatrix.Vector(3) = Linterp(myAutoCorNormalizedRealMatrix.Vector(1), myourSpecRealMatrix.Vector(3), myourSpecRealMatrix.Vector(1), False)
+            myAutoCorNormalizedRealMatrix.Vector(3) = Linterp(myAutoCorNormalizedRealMatrix.Vector(1), myAutoCorSpecRealMatrix.Vector(3), myAutoCorSpecRealMatrix.Vector(1), False)
 
             'get the things we need from the photodiode
             myLaserPulseAmplitude = CType(MechValues(8).MechanismValue(MechanismList1), Double)

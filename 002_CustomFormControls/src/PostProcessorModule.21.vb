@@ -296,11 +296,11 @@ Partial Public Module PostProcessorModule
         ''' </summary>
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim mem As New MemoryStream
-            Dim bintry As New BinaryFormatter()
+            Dim formatter As New BinaryFormatter()
 
-            bintry.Serialize(mem, Me)
+            formatter.Serialize(mem, Me)
             mem.Seek(0, System.IO.SeekOrigin.Begin)
-            Return (bintry.Deserialize(mem))
+            Return (formatter.Deserialize(mem))
         End Function
 
         ''' <summary>

@@ -117,7 +117,7 @@ Partial Public Module PostProcessorModule
         Dim Terminate As Integer = N - 2
         Dim Go = N - 1
 
-        Dim Momento(N - 1) As Boolean
+        Dim ShiftRegister(N - 1) As Boolean
 
         Dim GenLength As Integer = 2 ^ N - 1
         Dim Sequence(GenLength - 1) As Boolean
@@ -125,13 +125,13 @@ Partial Public Module PostProcessorModule
         ' Start from all ones, since an all-False register would only ever emit False: XOR of two
         ' False bits stays False.
         For i = 0 To N - 1 'Initialize register
-            Momento(i) = True
+            ShiftRegister(i) = True
         Next
         For i = 0 To GenLength - 1
-            Sequence(i) = Momento(Go)
+            Sequence(i) = ShiftRegister(Go)
             ' The slot just output is overwritten with its XOR with the slot one below it, so the
             ' new bit is output again N steps later.
-            Momento(Go) = Momento(Terminate) Xor Momento(Go)
+            ShiftRegister(Go) = ShiftRegister(Terminate) Xor ShiftRegister(Go)
             Terminate -= 1 : If Terminate < 0 Then Terminate = N - 1
             Go -= 1 : If Go < 0 Then Go = N - 1
         Next

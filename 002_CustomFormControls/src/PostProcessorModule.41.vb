@@ -401,8 +401,8 @@ Partial Public Module PostProcessorModule
             OutMatrix(1) = MeasuredEVM
 
             If First = True Then
-                Dim TimmyGraph As Plot
-                TimmyGraph = New Plot("Times (ns)", "Signal", _
+                Dim TimeGraph As Plot
+                TimeGraph = New Plot("Times (ns)", "Signal", _
                         "Complex baseband signals after filtering" & vbNewLine & "(" & SamplesNeeded.ToString & " constellation points, first sampling index is " & FirstMeasSampleIndex.ToString & ")", False, 0, 0)
                 Dim TimeReIdeal As New RealMatrix(MeasuredBasebandComplex.NRows, 1, "")
                 Dim TimeImIdeal As New RealMatrix(MeasuredBasebandComplex.NRows, 1, "")
@@ -414,20 +414,20 @@ Partial Public Module PostProcessorModule
                     TimeReMeas(iCounter, 1) = ReferenceBasebandComplex(iCounter, 1).Re
                     TimeImMeas(iCounter, 1) = ReferenceBasebandComplex(iCounter, 1).Im
                 Next
-                TimmyGraph.AddCurve(ReferenceTimes, TimeReIdeal, "Real part of Ideal signal", -1, -1, False, True)
-                TimmyGraph.AddCurve(ReferenceTimes, TimeImIdeal, "Imag part of Ideal signal", -1, -1, False, True)
-                TimmyGraph.AddCurve(ReferenceTimes, TimeReMeas, "Real part of Measured signal", -1, -1, False, True)
-                TimmyGraph.AddCurve(ReferenceTimes, TimeImMeas, "Imag part of Measured signal", -1, -1, False, True)
-                TimmyGraph.Show()
-                Dim BlingyGraph As Plot
+                TimeGraph.AddCurve(ReferenceTimes, TimeReIdeal, "Real part of Ideal signal", -1, -1, False, True)
+                TimeGraph.AddCurve(ReferenceTimes, TimeImIdeal, "Imag part of Ideal signal", -1, -1, False, True)
+                TimeGraph.AddCurve(ReferenceTimes, TimeReMeas, "Real part of Measured signal", -1, -1, False, True)
+                TimeGraph.AddCurve(ReferenceTimes, TimeImMeas, "Imag part of Measured signal", -1, -1, False, True)
+                TimeGraph.Show()
+                Dim ConstellationGraph As Plot
                 ' Shown as a percentage with two decimals. Example: 0.0312 is shown as 3.12 %.
-                BlingyGraph = New Plot("Real", "Imaginary", "Constellation Diagram (EVM = " & (100 * MeasuredVectorErrorMagnitude).ToString("F2") & " %)", True, 0, 0)
-                BlingyGraph.AddCurve(MeasuredEVM.Vector(2), MeasuredEVM.Vector(3), "Ideal constellation points", 1, 8, False, False)
-                BlingyGraph.AddCurve(MeasuredEVM.Vector(4), MeasuredEVM.Vector(5), "Measured sampling points", 0, 3, False, False)
+                ConstellationGraph = New Plot("Real", "Imaginary", "Constellation Diagram (EVM = " & (100 * MeasuredVectorErrorMagnitude).ToString("F2") & " %)", True, 0, 0)
+                ConstellationGraph.AddCurve(MeasuredEVM.Vector(2), MeasuredEVM.Vector(3), "Ideal constellation points", 1, 8, False, False)
+                ConstellationGraph.AddCurve(MeasuredEVM.Vector(4), MeasuredEVM.Vector(5), "Measured sampling points", 0, 3, False, False)
                 ' MeasuredRadius, from the normalisation above, scales the plotted trajectory so
                 ' it sits on the same scale as the constellation points.
-                BlingyGraph.AddCurve(MeasuredRadius * TimeReMeas, MeasuredRadius * TimeImMeas, "Measured trajectory", 8, 0, False, True)
-                BlingyGraph.Show()
+                ConstellationGraph.AddCurve(MeasuredRadius * TimeReMeas, MeasuredRadius * TimeImMeas, "Measured trajectory", 8, 0, False, True)
+                ConstellationGraph.Show()
                 ' Cleared only after the plots, so the plots and the point-count warning appear
                 ' once per instance.
                 First = False
