@@ -924,8 +924,7 @@ Partial Public Module ModelModule
             tempMemoryStream.Seek(0, SeekOrigin.Begin)
             ' Deserialize reads from the current stream position, so the Seek above must stay
             ' before this line.
-            Dim obj As Object = tempBinaryFormatter.Deserialize(tempMemoryStream)
-            Return obj
+            Return tempBinaryFormatter.Deserialize(tempMemoryStream)
         End Function
 
         'this function returns the name of the model to be used in the dropdown box

@@ -64,8 +64,7 @@ Partial Public Module ModelModule
         End Property
         Public ReadOnly Property getTitle() As String
             Get
-                Dim Title As String = "White sampler noise"
-                Return Title
+                Return "White sampler noise"
             End Get
         End Property
 
@@ -169,8 +168,7 @@ Partial Public Module ModelModule
         End Property
         Public ReadOnly Property getTitle() As String
             Get
-                Dim Title As String = "Free-space antenna separation"
-                Return Title
+                Return "Free-space antenna separation"
             End Get
         End Property
 

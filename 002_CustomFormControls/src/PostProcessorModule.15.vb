@@ -237,8 +237,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim TitleString As String = "VNA Coupling Correction."
-                Return TitleString
+                Return "VNA Coupling Correction."
             End Get
         End Property
         Public ReadOnly Property setConditionLocations() As Integer()
@@ -688,8 +687,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim TitleString As String = "VNA Coupling Correction."
-                Return TitleString
+                Return "VNA Coupling Correction."
             End Get
         End Property
         Public ReadOnly Property setConditionLocations() As Integer()

@@ -500,8 +500,7 @@ Partial Public Module PostProcessorModule
         Public ReadOnly Property getTitle() As String
 
             Get
-                Dim mystr As String = "Prototype VNA Coupling Correction."
-                Return (mystr)
+                Return "Prototype VNA Coupling Correction."
             End Get
 
         End Property

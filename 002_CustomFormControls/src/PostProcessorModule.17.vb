@@ -411,8 +411,7 @@ Partial Public Module PostProcessorModule
         End Property
         ReadOnly Property getTitle() As String
             Get
-                Dim str As String = "Calibration-comparison metric."
-                Return str
+                Return "Calibration-comparison metric."
             End Get
         End Property
         ReadOnly Property setConditionLocations() As Integer()
@@ -627,8 +626,7 @@ Partial Public Module PostProcessorModule
         End Property
         ReadOnly Property getTitle() As String
             Get
-                Dim str As String = "Scattering-parameter uncertainties"
-                Return str
+                Return "Scattering-parameter uncertainties"
             End Get
         End Property
         ReadOnly Property setConditionLocations() As Integer()

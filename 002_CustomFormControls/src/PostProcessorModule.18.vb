@@ -144,8 +144,7 @@ Partial Public Module PostProcessorModule
 
         ReadOnly Property getTitle() As String
             Get
-                Dim myTitle As String = "Calculate scattering parameters from .wnp files"
-                Return myTitle
+                Return "Calculate scattering parameters from .wnp files"
             End Get
         End Property
 
@@ -389,8 +388,7 @@ Partial Public Module PostProcessorModule
 
         ReadOnly Property getTitle() As String
             Get
-                Dim myTitle As String = "Calculate scattering parameters from .wnp files"
-                Return myTitle
+                Return "Calculate scattering parameters from .wnp files"
             End Get
         End Property
         ReadOnly Property SetFileExtensions() As String()

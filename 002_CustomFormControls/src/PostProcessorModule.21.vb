@@ -46,8 +46,7 @@ Partial Public Module PostProcessorModule
 
         ReadOnly Property getTitle() As String
             Get
-                Dim myTitle As String = "Calibrate signal from source with calibrated receiver"
-                Return myTitle
+                Return "Calibrate signal from source with calibrated receiver"
             End Get
         End Property
 
@@ -348,8 +347,7 @@ Partial Public Module PostProcessorModule
         ''' </summary>
         ReadOnly Property getResetOnPullDownSelect() As Boolean()
             Get
-                Dim bool As Boolean() = {False, False, False}
-                Return bool
+                Return {False, False, False}
             End Get
         End Property
 

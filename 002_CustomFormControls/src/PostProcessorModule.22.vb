@@ -360,8 +360,7 @@ Partial Public Module PostProcessorModule
 
         ReadOnly Property getTitle() As String
             Get
-                Dim dummy As String = "Cascade adapter on source or receiver"
-                Return dummy
+                Return "Cascade adapter on source or receiver"
             End Get
         End Property
 

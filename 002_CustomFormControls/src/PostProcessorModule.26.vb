@@ -166,8 +166,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim myTitle As String = "Translate conventional PELSALIO two-port data to the Uncertainty Framework"
-                Return myTitle
+                Return "Translate conventional PELSALIO two-port data to the Uncertainty Framework"
             End Get
         End Property
 #End Region

@@ -591,8 +591,7 @@ Partial Public Module PostProcessorModule
         End Property
         Public ReadOnly Property getTitle() As String
             Get
-                Dim mytext As String = "Convert between relative dielectric constant formats."
-                Return mytext
+                Return "Convert between relative dielectric constant formats."
             End Get
         End Property
         Public ReadOnly Property setConditionLocations() As Integer()

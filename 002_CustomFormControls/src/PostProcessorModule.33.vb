@@ -383,8 +383,7 @@ Partial Public Module PostProcessorModule
         End Property
         ReadOnly Property getTitle() As String
             Get
-                Dim tmpString As String = "Merge high-freqeuncy and low-frequency data."
-                Return tmpString
+                Return "Merge high-freqeuncy and low-frequency data."
             End Get
         End Property
 
@@ -522,8 +521,7 @@ Partial Public Module PostProcessorModule
 
         ReadOnly Property getTitle() As String
             Get
-                Dim tmpString As String = "Use ADS to calculate model parameters from .w2p files"
-                Return tmpString
+                Return "Use ADS to calculate model parameters from .w2p files"
             End Get
         End Property
 

@@ -301,8 +301,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle As String
             Get
-                Dim myName As String = "Use ADS to perform nonlinear de-embedding"
-                Return myName
+                Return "Use ADS to perform nonlinear de-embedding"
             End Get
         End Property
 

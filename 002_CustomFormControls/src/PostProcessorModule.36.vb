@@ -462,8 +462,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim myTitle As String = "ICCAP postprocessor"
-                Return (myTitle)
+                Return "ICCAP postprocessor"
             End Get
         End Property
 

@@ -152,8 +152,7 @@ Partial Public Module PostProcessorModule
 
         ReadOnly Property getTitle() As String
             Get
-                Dim mtitle As String = "EOS postprocessor"
-                Return mtitle
+                Return "EOS postprocessor"
             End Get
         End Property
         ReadOnly Property GetOutputNames() As String()
@@ -300,8 +299,7 @@ Partial Public Module PostProcessorModule
 
         ReadOnly Property getTitle() As String
             Get
-                Dim mtitle As String = "Add new errors from second entry to first entry"
-                Return mtitle
+                Return "Add new errors from second entry to first entry"
             End Get
         End Property
         ReadOnly Property setConditionLocations() As Integer()

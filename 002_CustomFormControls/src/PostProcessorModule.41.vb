@@ -159,8 +159,7 @@ Partial Public Module PostProcessorModule
         ReadOnly Property getTitle() As String
             Get
                 'returns the title which appears at the top of the folder window tree when the postprocessor is selected.
-                Dim myTitle As String = "EVM from PELSALIO algorithm"
-                Return myTitle
+                Return "EVM from PELSALIO algorithm"
             End Get
         End Property
         ReadOnly Property GetOutputNames() As String()

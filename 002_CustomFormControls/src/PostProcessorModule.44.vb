@@ -309,8 +309,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim str As String = "Add noise to an existing measurement or model"
-                Return str
+                Return "Add noise to an existing measurement or model"
             End Get
 
         End Property
@@ -624,8 +623,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim str As String = "Build a matrix from columns of other matrices"
-                Return str
+                Return "Build a matrix from columns of other matrices"
             End Get
 
         End Property

@@ -266,15 +266,13 @@ Partial Module PostProcessorModule
 
         ReadOnly Property getResultExtension() As String
             Get
-                Dim rString As String = ".complex"
-                Return rString
+                Return ".complex"
             End Get
         End Property
 
         ReadOnly Property getTitle() As String
             Get
-                Dim Title As String = "Calculate the efficiency of a power meter from g"
-                Return Title
+                Return "Calculate the efficiency of a power meter from g"
             End Get
         End Property
 
@@ -445,15 +443,13 @@ Partial Module PostProcessorModule
 
         ReadOnly Property getResultExtension() As String
             Get
-                Dim rString As String = ".complex"
-                Return rString
+                Return ".complex"
             End Get
         End Property
 
         ReadOnly Property getTitle() As String
             Get
-                Dim Title As String = "Add uncertainties to multimeter measurements"
-                Return Title
+                Return "Add uncertainties to multimeter measurements"
             End Get
         End Property
 
@@ -604,15 +600,13 @@ Partial Module PostProcessorModule
 
         ReadOnly Property getResultExtension() As String
             Get
-                Dim rString As String = ".complex"
-                Return rString
+                Return ".complex"
             End Get
         End Property
 
         ReadOnly Property getTitle() As String
             Get
-                Dim Title As String = "Learn thermopile response profile from voltage, resistance, and thermopile voltage"
-                Return Title
+                Return "Learn thermopile response profile from voltage, resistance, and thermopile voltage"
             End Get
         End Property
 

@@ -202,8 +202,7 @@ Partial Public Module PostProcessorModule
         ReadOnly Property getTitle() As String
 
             Get
-                Dim buf As String = "Calculate the effective efficiency of a microcalorimeter"
-                Return buf
+                Return "Calculate the effective efficiency of a microcalorimeter"
             End Get
         End Property
 
@@ -457,8 +456,7 @@ Partial Public Module PostProcessorModule
         ReadOnly Property getTitle() As String
 
             Get
-                Dim buf As String = "Calculate power from thermopile voltage And proportionality profile"
-                Return buf
+                Return "Calculate power from thermopile voltage And proportionality profile"
             End Get
         End Property
 
@@ -677,8 +675,7 @@ Partial Public Module PostProcessorModule
         ReadOnly Property getTitle() As String
 
             Get
-                Dim buf As String = "Calculate the efficiency Of a power meter from g"
-                Return buf
+                Return "Calculate the efficiency Of a power meter from g"
             End Get
         End Property
 

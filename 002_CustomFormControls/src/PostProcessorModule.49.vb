@@ -163,8 +163,7 @@ Partial Public Module PostProcessorModule
         End Property
         Public ReadOnly Property getTitle() As String
             Get
-                Dim mystring1 As String = "Linear fit to a measurement."
-                Return mystring1
+                Return "Linear fit to a measurement."
             End Get
         End Property
         Public ReadOnly Property setConditionLocations() As Integer()

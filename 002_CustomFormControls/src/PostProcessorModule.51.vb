@@ -154,8 +154,7 @@ Partial Public Module PostProcessorModule
         End Property
         Public ReadOnly Property getTitle() As String
             Get
-                Dim Str As String = "Calculate the correction factor g of the type N power meter"
-                Return Str
+                Return "Calculate the correction factor g of the type N power meter"
             End Get
         End Property
         Public ReadOnly Property setConditionLocations() As Integer()
@@ -430,8 +429,7 @@ Partial Public Module PostProcessorModule
         End Property
         Public ReadOnly Property getTitle() As String
             Get
-                Dim Str As String = "Calculate the correction factor for RWG"
-                Return Str
+                Return "Calculate the correction factor for RWG"
             End Get
         End Property
         Public ReadOnly Property setConditionLocations() As Integer()
@@ -760,8 +758,7 @@ Partial Public Module PostProcessorModule
         End Property
         Public ReadOnly Property getTitle() As String
             Get
-                Dim Str As String = "Calculate the pair-gain of two antennas"
-                Return Str
+                Return "Calculate the pair-gain of two antennas"
             End Get
         End Property
         Public ReadOnly Property GetOutputNames() As String()

@@ -136,8 +136,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim Title As String = "Calculate the pair-gain of two antennas"
-                Return Title
+                Return "Calculate the pair-gain of two antennas"
             End Get
         End Property
 

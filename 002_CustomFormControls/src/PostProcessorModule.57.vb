@@ -538,8 +538,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle As String
             Get
-                Dim oput As String = "Voltage, current and power from .wnp file"
-                Return oput
+                Return "Voltage, current and power from .wnp file"
             End Get
         End Property
 
@@ -742,8 +741,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle As String
             Get
-                Dim oput As String = "Wave file (.w1p) from voltage and current"
-                Return oput
+                Return "Wave file (.w1p) from voltage and current"
             End Get
         End Property
 

@@ -129,8 +129,7 @@ Partial Module PostProcessorModule
         End Property
         Public ReadOnly Property getTitle() As String
             Get
-                Dim result As String = "Cascade Calibration Error Boxes with an adapter"
-                Return result
+                Return "Cascade Calibration Error Boxes with an adapter"
             End Get
         End Property
 
@@ -329,8 +328,7 @@ Partial Module PostProcessorModule
         End Property
         Public ReadOnly Property getTitle() As String
             Get
-                Dim result As String = "Determine the efficiency, calibration factor, relfection coefficient and uncertainties of a power meter with the PELSALIO direct comparison system"
-                Return result
+                Return "Determine the efficiency, calibration factor, relfection coefficient and uncertainties of a power meter with the PELSALIO direct comparison system"
             End Get
         End Property
 
@@ -597,8 +595,7 @@ Partial Module PostProcessorModule
         End Property
         Public ReadOnly Property getTitle() As String
             Get
-                Dim result As String = "Determine the equivalent generator reflection coefficient of a splitter from the direct calibration method. Also known as the equivalent source match, or GammaG"
-                Return result
+                Return "Determine the equivalent generator reflection coefficient of a splitter from the direct calibration method. Also known as the equivalent source match, or GammaG"
             End Get
         End Property
 

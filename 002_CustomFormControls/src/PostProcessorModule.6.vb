@@ -389,8 +389,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim caption As String = "Correct uncalibrated scattering-parameter data"
-                Return caption
+                Return "Correct uncalibrated scattering-parameter data"
             End Get
         End Property
         Public ReadOnly Property setConditionLocations() As Integer()
@@ -573,8 +572,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim caption As String = "Correct or add uncertainties to calibrated data"
-                Return caption
+                Return "Correct or add uncertainties to calibrated data"
             End Get
         End Property
         Public ReadOnly Property setConditionLocations() As Integer()

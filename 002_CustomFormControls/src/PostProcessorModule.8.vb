@@ -485,8 +485,7 @@ Partial Public Module PostProcessorModule
         End Property
         Public ReadOnly Property getTitle() As String
             Get
-                Dim Title As String = "Interpolate to a fixed grid"
-                Return Title
+                Return "Interpolate to a fixed grid"
             End Get
         End Property
         Public ReadOnly Property setConditionLocations As Integer()
@@ -620,8 +619,7 @@ Partial Public Module PostProcessorModule
         End Property
         Public ReadOnly Property getTitle() As String
             Get
-                Dim Title As String = "PELSALIO adapter removal"
-                Return Title
+                Return "PELSALIO adapter removal"
             End Get
         End Property
 

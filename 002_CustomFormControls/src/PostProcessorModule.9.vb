@@ -76,8 +76,7 @@ Partial Public Module PostProcessorModule
         End Property
         Public ReadOnly Property getNameList() As String()
             Get
-                Dim a As String() = {"Corrected S-parameter measurements to be fitted (.meas)"}
-                Return a
+                Return {"Corrected S-parameter measurements to be fitted (.meas)"}
             End Get
         End Property
 
@@ -184,8 +183,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim a As String = "PELSALIO physical-model fitting routine."
-                Return a
+                Return "PELSALIO physical-model fitting routine."
             End Get
         End Property
 

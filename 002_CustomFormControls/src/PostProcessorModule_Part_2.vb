@@ -256,8 +256,7 @@ Partial Public Module PostProcessorModule
         'This function returns the name of the function, e.g. Return "Extract Time Vectors".
         ReadOnly Property getTitle() As String
             Get
-                Dim myTitle As String = "Merge two .s1p files into a .s2p."
-                Return myTitle
+                Return "Merge two .s1p files into a .s2p."
             End Get
         End Property
 

@@ -300,8 +300,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim foo As String = "Estimate RLGC of fluid in a channel"
-                Return (foo)
+                Return "Estimate RLGC of fluid in a channel"
             End Get
         End Property
 
@@ -556,8 +555,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim foo As String = "Estimate the dielectric constant of fluid in a channel"
-                Return (foo)
+                Return "Estimate the dielectric constant of fluid in a channel"
             End Get
         End Property
 

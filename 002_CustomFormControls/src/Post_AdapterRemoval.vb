@@ -323,8 +323,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim a As String = "PELSALIO on-wafer adapter removal"
-                Return a
+                Return "PELSALIO on-wafer adapter removal"
             End Get
         End Property
 
@@ -444,8 +443,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getNameList() As String()
             Get
-                Dim a As String() = {"Second-tier 4x4 scattering-parameter calibration matrix (.meas)"}
-                Return a
+                Return {"Second-tier 4x4 scattering-parameter calibration matrix (.meas)"}
             End Get
         End Property
 
@@ -518,8 +516,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim a As String = "Bauer-and-Penfield-style adapter removal"
-                Return a
+                Return "Bauer-and-Penfield-style adapter removal"
             End Get
         End Property
 

@@ -412,8 +412,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property getTitle() As String
             Get
-                Dim Title As String = "Calculate impulse parameters."
-                Return Title
+                Return "Calculate impulse parameters."
             End Get
         End Property
 

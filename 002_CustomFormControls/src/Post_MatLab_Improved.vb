@@ -456,8 +456,7 @@ Partial Public Module PostProcessorModule
         'Get the time list.  -1 to set list equal to output list.
         Public ReadOnly Property setTimeList() As Integer
             Get
-                Dim myReturn As Integer = -1
-                Return myReturn
+                Return -1
             End Get
         End Property
 

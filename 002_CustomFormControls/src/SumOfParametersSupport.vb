@@ -136,8 +136,7 @@ Public Class SumOfParametersSupport
     End Property
     Public Function getSParams(Optional ByVal MechanismList1 As Complex_Number_Class.MechanismList = Nothing) As Complex_Number_Class.RealMatrix
         'Not used for this mechanism
-        Dim r As Complex_Number_Class.RealMatrix = Nothing
-        Return r
+        Return Nothing
     End Function
 
     ''' <summary>
