@@ -290,7 +290,7 @@ Partial Module ModelModule
         ' 0.5-0.5j, so |S11|^2 + |S21|^2 = 1 and S11 = S21 - 1. b = 0 gives a plain thru.
         tempS.Element(1, 1) = toComplex(0, -B_Y0) / toComplex(2, B_Y0)
         tempS.Element(2, 2) = tempS.Element(1, 1)
-        tempS.Element(2, 1) = toComplexReal(CDbl(2)) / toComplex(CDbl(2), B_Y0)
+        tempS.Element(2, 1) = toComplexReal(2.0) / toComplex(2.0, B_Y0)
         tempS.Element(1, 2) = tempS.Element(2, 1)
         SParams_B_Y0 = tempS
     End Function

@@ -147,57 +147,57 @@ Partial Public Module PostProcessorModule
                                 ' stored. Summaries never reported leave both columns 0.
                                 Select Case name
                                     Case "EvmRms"
-                                        If InStr(CStr(SummaryValue.ToString), "*") = 0 Then
+                                        If InStr(SummaryValue.ToString, "*") = 0 Then
                                             Value.Element(1, 2) = CDbl(SummaryValue)
                                             Value.Element(1, 1) = 1
                                         End If
                                     Case "EvmPeak"
-                                        If InStr(CStr(SummaryValue.ToString), "*") = 0 Then
+                                        If InStr(SummaryValue.ToString, "*") = 0 Then
                                             Value.Element(2, 2) = CDbl(SummaryValue)
                                             Value.Element(2, 1) = 2
                                         End If
                                     Case "MagErrRms"
-                                        If InStr(CStr(SummaryValue.ToString), "*") = 0 Then
+                                        If InStr(SummaryValue.ToString, "*") = 0 Then
                                             Value.Element(3, 2) = CDbl(SummaryValue)
                                             Value.Element(3, 1) = 3
                                         End If
                                     Case "MagErrPeak"
-                                        If InStr(CStr(SummaryValue.ToString), "*") = 0 Then
+                                        If InStr(SummaryValue.ToString, "*") = 0 Then
                                             Value.Element(4, 2) = CDbl(SummaryValue)
                                             Value.Element(4, 1) = 4
                                         End If
                                     Case "PhaseErrRms"
-                                        If InStr(CStr(SummaryValue.ToString), "*") = 0 Then
+                                        If InStr(SummaryValue.ToString, "*") = 0 Then
                                             Value.Element(5, 2) = CDbl(SummaryValue)
                                             Value.Element(5, 1) = 5
                                         End If
                                     Case "PhaseErrPeak"
-                                        If InStr(CStr(SummaryValue.ToString), "*") = 0 Then
+                                        If InStr(SummaryValue.ToString, "*") = 0 Then
                                             Value.Element(6, 2) = CDbl(SummaryValue)
                                             Value.Element(6, 1) = 6
                                         End If
                                     Case "SigToNoise"
-                                        If InStr(CStr(SummaryValue.ToString), "*") = 0 Then
+                                        If InStr(SummaryValue.ToString, "*") = 0 Then
                                             Value.Element(7, 2) = CDbl(SummaryValue)
                                             Value.Element(7, 1) = 7
                                         End If
                                     Case "FreqErr"
-                                        If InStr(CStr(SummaryValue.ToString), "*") = 0 Then
+                                        If InStr(SummaryValue.ToString, "*") = 0 Then
                                             Value.Element(8, 2) = CDbl(SummaryValue)
                                             Value.Element(8, 1) = 8
                                         End If
                                     Case "IqOffset"
-                                        If InStr(CStr(SummaryValue.ToString), "*") = 0 Then
+                                        If InStr(SummaryValue.ToString, "*") = 0 Then
                                             Value.Element(9, 2) = CDbl(SummaryValue)
                                             Value.Element(9, 1) = 9
                                         End If
                                     Case "QuadErr"
-                                        If InStr(CStr(SummaryValue.ToString), "*") = 0 Then
+                                        If InStr(SummaryValue.ToString, "*") = 0 Then
                                             Value.Element(10, 2) = CDbl(SummaryValue)
                                             Value.Element(10, 1) = 10
                                         End If
                                     Case "IqGainImbalance"
-                                        If InStr(CStr(SummaryValue.ToString), "*") = 0 Then
+                                        If InStr(SummaryValue.ToString, "*") = 0 Then
                                             Value.Element(11, 2) = CDbl(SummaryValue)
                                             Value.Element(11, 1) = 11
                                         End If

@@ -530,7 +530,7 @@ Partial Public Module PostProcessorModule
             Dim s2pData As New RealMatrix(Frequencies.NRows, 9, ".s2p")
             Dim GammaCPWPDInLineVect = New ComplexMatrix(Frequencies.NRows, 1)
             Dim TotalGammaVect As New ComplexMatrix(Frequencies.NRows, 1)
-            Dim CPWGammaPDLoadVect As New RealMatrix(1, CInt(9))
+            Dim CPWGammaPDLoadVect As New RealMatrix(1, 9)
             Dim CombinedProbeHeadS As New RealMatrix(Frequencies.NRows - 1, 9, ".s2p")
             Dim CombinedStotalVect As New RealMatrix(Frequencies.NRows, 9, ".s2p")
 
