@@ -178,7 +178,7 @@ Partial Public Module PostProcessorModule
             '                51 HS TOO THIN FOR THIS W AND S ==> CONDUCTOR BACK SIDE PROBLEM
             '                 52 F NOT SET ==> GCOND WILL BE WRONG
             Dim W1, s22 As Double
-            Dim PI As Double = 3.141592653589793
+            Dim PI As Double = Math.PI
             Dim OMEMAX, STRO0, STRO1, den, STRO0Q, STRO1Q, STRO2Q, DENQ, ELL0, EL11, ELL2, ELLT, ELL2S, ELL1, ELLD As Double
             Dim SIG1(6) As Double
             Dim TT, rr, fi, btz, betg, L0, L1, CGG1, CGR1, CGR2, CG4, CG3, LINDIC, TS1, a4, a5, TS2, TG01, TG1, TG5, TG6, TG03, TG02, TG4, TG2, ALFA0, ALFA1 As Double
