@@ -149,7 +149,7 @@ Partial Public Class Form1
             Dim k As Integer, IsBD As Boolean
             For k = 1 To myMechanismRepository.MechanismColl.Count
                 m = CType(myMechanismRepository.MechanismColl(k), Mechanism)
-                ToolStripStatusLabel1.Text = "Mechanism " & m.MechanismName & " (" & k.ToString & " of " & CType(myMechanismRepository.MechanismColl.Count, Integer).ToString & ")" & TotStatusText
+                ToolStripStatusLabel1.Text = "Mechanism " & m.MechanismName & " (" & k.ToString & " of " & myMechanismRepository.MechanismColl.Count.ToString & ")" & TotStatusText
                 My.Application.DoEvents()
                 ' Cleared before every Solve so no value from the previous mechanism survives in
                 ' rows that Solve does not set.

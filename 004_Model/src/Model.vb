@@ -499,9 +499,9 @@ Public Class Model
         If Not My.Computer.FileSystem.DirectoryExists(FolderBrowserDialog1.SelectedPath) Then Return
         Dim myMatrix As RealMatrix = GetPlotSParams()
         ' Fixed file names, so saving twice to the same folder targets the same three files.
-        myMatrix.PlotPhase("", CStr(FolderBrowserDialog1.SelectedPath & "\PhasePlot.png"))
-        myMatrix.PlotdB("", CStr(FolderBrowserDialog1.SelectedPath & "\MagnitudePlot.png"))
-        myMatrix.Write(CStr(FolderBrowserDialog1.SelectedPath & "\ModelSParams.s2p"), Nothing)
+        myMatrix.PlotPhase("", FolderBrowserDialog1.SelectedPath & "\PhasePlot.png")
+        myMatrix.PlotdB("", FolderBrowserDialog1.SelectedPath & "\MagnitudePlot.png")
+        myMatrix.Write(FolderBrowserDialog1.SelectedPath & "\ModelSParams.s2p", Nothing)
     End Sub
     Private Function GetPlotSParams() As RealMatrix
         ' FrequencyList is evaluated twice, once for the row count and once to fill the column, so
