@@ -88,29 +88,29 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub SetStandardPartsOfMechanisms(ByRef myMechanism As Mechanism)
         Select Case ComboBoxEmbedNetwork.SelectedIndex
-            Case 0
+            Case EmbedNetwork.SP1
                 myMechanism.FileSP1 = TextEmbed_SP1.Text
                 myMechanism.FileSP2 = TextEmbed_SP2.Text
-            Case 1
+            Case EmbedNetwork.SolVect
                 myMechanism.FileSP1 = TextEmbed_SolVect.Text
                 myMechanism.FileSP2 = ""
 
-            Case 2
+            Case EmbedNetwork.Gardaren2PortDir
                 myMechanism.FileSP1 = TextEmbed_Gardaren2PortDir.Text & "\SA.txt"
                 myMechanism.FileSP2 = TextEmbed_Gardaren2PortDir.Text & "\SB.txt"
-            Case 3
+            Case EmbedNetwork.CircuitSim
                 myMechanism.FileSP1 = TextEmbed_CircuitSim.Text
                 myMechanism.FileSP2 = ""
-            Case 4
+            Case EmbedNetwork.Pads
                 myMechanism.FileSP1 = TextEmbed_Pads.Text
                 myMechanism.FileSP2 = ""
 
         End Select
 
         Select Case ComboBoxTotal.SelectedIndex
-            Case 0
+            Case TotalModes.TotalS
                 myMechanism.FileS = Me.DUTName
-            Case 1
+            Case TotalModes.TotalJsigma
                 myMechanism.FileS = TextTotal_TotalS.Text
             Case 3
                 myMechanism.FileS = TextTotal_SolVectDUT.Text
@@ -141,7 +141,7 @@ Partial Public Class Form1
         SetStandardPartsOfMechanisms(myMechanism)
 
         Select Case ComboBoxEmbedNetwork.SelectedIndex
-            Case 0
+            Case EmbedNetwork.SP1
                 ' Embed network
                 ' Base
                 myMechanism.MechanismGroup = "BaseCalibration"
@@ -195,7 +195,7 @@ Partial Public Class Form1
                     myMechanism.ClearErrors()
                 End If
 
-            Case 1
+            Case EmbedNetwork.SolVect
                 ' Use StatistiCAL Plus solution vector and covariance matrix
                 ' Base calibration 
                 myMechanism.MechanismGroup = "BaseCalibration"
@@ -269,7 +269,7 @@ Partial Public Class Form1
                     ST_JSigma_Store(i).Fill(JSigmaFromCovarianceMatrix(Covariance))
                 Next i
 
-            Case 2
+            Case EmbedNetwork.Gardaren2PortDir
                 ' Base calibration 
                 myMechanism.MechanismGroup = "BaseCalibration"
                 myMechanism.MechanismName = "Unpreturbed"
@@ -328,7 +328,7 @@ Partial Public Class Form1
                 End If
 
 
-            Case 3 ' CircuitSim
+            Case EmbedNetwork.CircuitSim
                 ' Base calibration 
                 myMechanism.MechanismGroup = "BaseCalibration"
                 myMechanism.MechanismName = "Unpreturbed"
@@ -352,7 +352,7 @@ Partial Public Class Form1
                 ' are restored here.
                 SetStandardPartsOfMechanisms(myMechanism)
 
-            Case 4 ' Pads
+            Case EmbedNetwork.Pads
                 ' Base calibration 
                 myMechanism.MechanismGroup = "BaseCalibration"
                 myMechanism.MechanismName = "Unpreturbed"
@@ -382,7 +382,7 @@ Partial Public Class Form1
 
         ' Total network
         Select Case ComboBoxTotal.SelectedIndex
-            Case 0
+            Case TotalModes.TotalS
                 ' Base
                 myMechanism.MechanismGroup = "BaseCalibration"
                 myMechanism.MechanismName = "Unpreturbed"
@@ -406,7 +406,7 @@ Partial Public Class Form1
                 ' S-parameters read after this Select come from the unperturbed file.
                 SetStandardPartsOfMechanisms(myMechanism)
 
-            Case 1
+            Case TotalModes.TotalJsigma
                 ' Base
                 myMechanism.MechanismGroup = "BaseCalibration"
                 myMechanism.MechanismName = "Unpreturbed"
@@ -571,11 +571,11 @@ Partial Public Class Form1
         ' For the folder case this gives the last folder name, with anything after its last dot
         ' removed.
         Select Case ComboBoxTotal.SelectedIndex
-            Case 0
+            Case TotalModes.TotalS
                 If Me.DUTName <> "" Then
                     FileNameProposal = System.IO.Path.GetFileNameWithoutExtension(Me.DUTName)
                 End If
-            Case 1
+            Case TotalModes.TotalJsigma
                 If TextTotal_TotalS.Text <> "" Then
                     FileNameProposal = System.IO.Path.GetFileNameWithoutExtension(TextTotal_TotalS.Text)
                 End If

@@ -34,7 +34,7 @@ Partial Public Class Form1
             ' Ports 1 and 2 are the outside pair and 3 and 4 the inside pair, as the isolation
             ' tags below show. SP1 links ports 1 and 3, and SP2 links ports 2 and 4. File rows
             ' hold frequency, then S11, S21, S12, S22 as re/im pairs.
-            Case 0, 2 ' Measured or Ideal 8-term Error Box
+            Case EmbedNetwork.SP1, EmbedNetwork.Gardaren2PortDir ' Measured or Ideal 8-term Error Box
                 PreturbedSolutionIsBlockDiagonal = False
                 ' Prepare space
                 Dim SP1 As RealMatrix = New RealMatrix(NFreq, 9)
@@ -105,7 +105,7 @@ Partial Public Class Form1
                         Se(n).Im(4, 3) = Abs(SIsolation2x2.Element(2, 1)) / Math.Sqrt(2)
                     Next
                 End If
-            Case 1 ' interior model
+            Case EmbedNetwork.SolVect ' interior model
                 Dim ST_JSigma_Index As Integer = 1
                 ' This holds 40 offsets per frequency. Offset i pairs with ST_Solution column i+1:
                 ' offsets 1 and 2 go with columns 2 and 3, and offsets 39 and 40 with columns 40
@@ -162,7 +162,7 @@ Partial Public Class Form1
                     Se(n).Element(4, 3) = toComplex(ST_Solution.Element(n, 40) + StatistiCAL_Covariance_Matrix.Element(39, 1), ST_Solution.Element(n, 41) + StatistiCAL_Covariance_Matrix.Element(40, 1))
                 Next
 
-            Case 3 ' Read 4-port network model from a file
+            Case EmbedNetwork.CircuitSim ' Read 4-port network model from a file
                 PreturbedSolutionIsBlockDiagonal = False
                 ' Prepare space
                 Dim SP As RealMatrix
@@ -186,7 +186,7 @@ Partial Public Class Form1
             ' SF = (I + T)^-1 (I - T), where S0 is the identity, so I + T must be invertible; T =
             ' -I is not. Worked example: T = 0 gives SF = I, Rs = Rp = 3, dTp = 9 and TS = 0. That
             ' yields S11 = S22 = -1/3, S13 = S24 = 2/3, and zero crossing terms.
-            Case 4 ' Turn a 500 Ohm 2-port into 4-port single-ended network with isolators.
+            Case EmbedNetwork.Pads ' Turn a 500 Ohm 2-port into 4-port single-ended network with isolators.
                 PreturbedSolutionIsBlockDiagonal = False
                 Dim SE2 As RealMatrix = New RealMatrix(NFreq, 9, ".s2p")
                 Dim SF As ComplexMatrix = New ComplexMatrix(2, 2)
@@ -236,7 +236,7 @@ Partial Public Class Form1
         ' A perturbed DUT measurement (PertDUT, or a solution of the index-file mode) replaces
         ' STotal for its mechanism.
         Dim SPerturbed As New RealMatrix(NFreq, 9, ".s2p")
-        Dim IsPerturbedDUT As Boolean = ComboBoxTotal.SelectedIndex <> 1 And myMechanism.MechanismGroup = "Total"
+        Dim IsPerturbedDUT As Boolean = ComboBoxTotal.SelectedIndex <> TotalModes.TotalJsigma And myMechanism.MechanismGroup = "Total"
         If IsPerturbedDUT Then
             Read(SPerturbed, myMechanism.FileS)
         End If
@@ -249,7 +249,7 @@ Partial Public Class Form1
             ' Only index 1 adds a deviate. Indices 0 and 2 use STotal(m) as measured, or the
             ' perturbed measurement of a Total mechanism.
             Select Case ComboBoxTotal.SelectedIndex
-                Case 1
+                Case TotalModes.TotalJsigma
                     ' First case is unimportant.  We will not use the total Jsigma in calculating the corrected solution.
                     ' JSigma_Total = 0.0 mathematically.  It may not due to calculation changes due to different number of matrix multiplications.
                     If myMechanism.MechanismGroup = "Total" And InStr(myMechanism.MechanismName, "JSigmaMat") > 0 Then
@@ -274,13 +274,13 @@ Partial Public Class Form1
                         S3(1, 1).Element(2, 1) = S3(1, 1).Element(2, 1) + toComplex(JSigmaBD_Total.Element(12 * (m - 1) + 5, myMechanism.JsigmaIndex), JSigmaBD_Total.Element(12 * (m - 1) + 6, myMechanism.JsigmaIndex))
                         S3(1, 1).Element(2, 2) = S3(1, 1).Element(2, 2) + toComplex(JSigmaBD_Total.Element(12 * (m - 1) + 7, myMechanism.JsigmaIndex), JSigmaBD_Total.Element(12 * (m - 1) + 8, myMechanism.JsigmaIndex))
                     End If
-                Case 0, 2
+                Case TotalModes.TotalS, 2
                     If IsPerturbedDUT Then S3(1, 1).Fill(SPerturbed.SMatrix(m))
             End Select
             Dim SFinal As ComplexMatrix = New ComplexMatrix(4, 4)
             ' ExtractSInt is used only for the StatistiCAL model with the interior box checked.
             ' Every other case uses ExtractS, whatever the checkbox says.
-            If CheckInteriorModel.Checked And ComboBoxEmbedNetwork.SelectedIndex = 1 Then
+            If CheckInteriorModel.Checked And ComboBoxEmbedNetwork.SelectedIndex = EmbedNetwork.SolVect Then
                 SFinal = ExtractSInt(Se(m), S3(1, 1))
             Else
                 SFinal = ExtractS(Se(m), S3(1, 1))
