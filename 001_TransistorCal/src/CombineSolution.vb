@@ -25,7 +25,7 @@ Public Class CombineSolution
         End If
     End Sub
 
-    Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles Calculate.Click
+    Private Sub Calculate_Click(sender As Object, e As EventArgs) Handles Calculate.Click
         ' Subtracting one drops the trailing empty line. The text box is editable, so an edited
         ' last line without a newline would be dropped as well.
         Dim NumberToAverage As Int32 = SupplementarySolutions.Lines.Count - 1

@@ -84,10 +84,10 @@ Partial Public Class Form1
             Dim m As Mechanism
 
 
-            Dim IsSpecialMech As Boolean
+            Dim BuildError As Boolean
 
             m = New Mechanism
-            IsSpecialMech = False
+            BuildError = False
             SetStandardPartsOfMechanisms(m)
 
             Dim Sall As RealMatrix
@@ -108,9 +108,9 @@ Partial Public Class Form1
             If XMAx = 110 Then XStep = 10
 
             myMechanismRepository = New MechanismRepository
-            BuildMechanisms(IsSpecialMech)
+            BuildMechanisms(BuildError)
             ' Processing stops here for this DUT without computing any solutions.
-            If IsSpecialMech Then
+            If BuildError Then
                 Me.Enabled = True
                 PictureCalculate = False
                 ChangePicture()

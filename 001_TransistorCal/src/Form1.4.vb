@@ -13,7 +13,7 @@ Partial Public Class Form1
     ''' S22, then the four values from UFromS. With NFreq = 3 it needs at least 36 rows, and
     ''' frequency 2 fills rows 13 to 24.
     ''' </summary>
-    Sub Solve(ByVal myMechanism As Mechanism, ByRef Solutions As RealMatrix, ByRef PreturbedSolutionIsBlockDiagonal As Boolean)
+    Sub Solve(ByVal myMechanism As Mechanism, ByRef Solutions As RealMatrix, ByRef PerturbedSolutionIsBlockDiagonal As Boolean)
         ' The arrays run from 0 to NFreq, but only 1 to NFreq is used, matching the 1-based rows
         ' read from the files.
         Dim Se(NFreq), SUser(NFreq), STp(NFreq), STm(NFreq) As ComplexMatrix
@@ -26,7 +26,7 @@ Partial Public Class Form1
         Next
         ' The flag starts False. Only the isolation, StatistiCAL and JSigmaBDMat branches set it
         ' True. The JSigmaMat branch sets it back to False.
-        PreturbedSolutionIsBlockDiagonal = False
+        PerturbedSolutionIsBlockDiagonal = False
         Dim NetworkIndex As Integer
         NetworkIndex = ComboBoxEmbedNetwork.SelectedIndex
         Select Case NetworkIndex
@@ -35,7 +35,7 @@ Partial Public Class Form1
             ' tags below show. SP1 links ports 1 and 3, and SP2 links ports 2 and 4. File rows
             ' hold frequency, then S11, S21, S12, S22 as re/im pairs.
             Case EmbedNetwork.SP1, EmbedNetwork.Gardaren2PortDir ' Measured or Ideal 8-term Error Box
-                PreturbedSolutionIsBlockDiagonal = False
+                PerturbedSolutionIsBlockDiagonal = False
                 ' Prepare space
                 Dim SP1 As RealMatrix = New RealMatrix(NFreq, 9)
                 Dim SP2 As RealMatrix = New RealMatrix(NFreq, 9)
@@ -61,7 +61,7 @@ Partial Public Class Form1
                 Next
                 ' Isolation terms from an embedding file
                 If myMechanism.MechanismGroup = "Embed" And InStr(myMechanism.MechanismName, "IsolationOutsideReal") > 0 Then
-                    PreturbedSolutionIsBlockDiagonal = True
+                    PerturbedSolutionIsBlockDiagonal = True
                     Dim SIsolation As RealMatrix = New RealMatrix(NFreq, 9, ".s2p")
                     Dim SIsolation2x2 As ComplexMatrix = New ComplexMatrix(2, 2)
                     Read(SIsolation, myMechanism.FileEmbed)
@@ -72,7 +72,7 @@ Partial Public Class Form1
                     Next
                 End If
                 If myMechanism.MechanismGroup = "Embed" And InStr(myMechanism.MechanismName, "IsolationOutsideImag") > 0 Then
-                    PreturbedSolutionIsBlockDiagonal = True
+                    PerturbedSolutionIsBlockDiagonal = True
                     Dim SIsolation As RealMatrix = New RealMatrix(NFreq, 9, ".s2p")
                     Dim SIsolation2x2 As ComplexMatrix = New ComplexMatrix(2, 2)
                     Read(SIsolation, myMechanism.FileEmbed)
@@ -84,7 +84,7 @@ Partial Public Class Form1
                 End If
                 ' The Inside tags place the same values between ports 3 and 4 instead of 1 and 2.
                 If myMechanism.MechanismGroup = "Embed" And InStr(myMechanism.MechanismName, "IsolationInsideReal") > 0 Then
-                    PreturbedSolutionIsBlockDiagonal = True
+                    PerturbedSolutionIsBlockDiagonal = True
                     Dim SIsolation As RealMatrix = New RealMatrix(NFreq, 9, ".s2p")
                     Dim SIsolation2x2 As ComplexMatrix = New ComplexMatrix(2, 2)
                     Read(SIsolation, myMechanism.FileEmbed)
@@ -95,7 +95,7 @@ Partial Public Class Form1
                     Next
                 End If
                 If myMechanism.MechanismGroup = "Embed" And InStr(myMechanism.MechanismName, "IsolationInsideImag") > 0 Then
-                    PreturbedSolutionIsBlockDiagonal = True
+                    PerturbedSolutionIsBlockDiagonal = True
                     Dim SIsolation As RealMatrix = New RealMatrix(NFreq, 9, ".s2p")
                     Dim SIsolation2x2 As ComplexMatrix = New ComplexMatrix(2, 2)
                     Read(SIsolation, myMechanism.FileEmbed)
@@ -113,7 +113,7 @@ Partial Public Class Form1
                 Dim StatistiCAL_Covariance_Matrix As RealMatrix = New RealMatrix(40, 1)
                 For n = 1 To NFreq
                     If myMechanism.MechanismGroup = "Embed" And InStr(myMechanism.MechanismName, "StatistiCALCovarianceMatrix") > 0 Then
-                        PreturbedSolutionIsBlockDiagonal = True
+                        PerturbedSolutionIsBlockDiagonal = True
                         ST_JSigma_Index = myMechanism.JsigmaIndex ' Select JSigma random deviate for correct puposes
                         ' The same column ST_JSigma_Index is taken from every frequency's store,
                         ' so one deviate spans the whole sweep.
@@ -163,7 +163,7 @@ Partial Public Class Form1
                 Next
 
             Case EmbedNetwork.CircuitSim ' Read 4-port network model from a file
-                PreturbedSolutionIsBlockDiagonal = False
+                PerturbedSolutionIsBlockDiagonal = False
                 ' Prepare space
                 Dim SP As RealMatrix
                 ' read
@@ -187,7 +187,7 @@ Partial Public Class Form1
             ' -I is not. Worked example: T = 0 gives SF = I, Rs = Rp = 3, dTp = 9 and TS = 0. That
             ' yields S11 = S22 = -1/3, S13 = S24 = 2/3, and zero crossing terms.
             Case EmbedNetwork.Pads ' Turn a 500 Ohm 2-port into 4-port single-ended network with isolators.
-                PreturbedSolutionIsBlockDiagonal = False
+                PerturbedSolutionIsBlockDiagonal = False
                 Dim SE2 As RealMatrix = New RealMatrix(NFreq, 9, ".s2p")
                 Dim SF As ComplexMatrix = New ComplexMatrix(2, 2)
                 Dim S0 As ComplexMatrix = New ComplexMatrix(2, 2)
@@ -254,7 +254,7 @@ Partial Public Class Form1
                     ' JSigma_Total = 0.0 mathematically.  It may not due to calculation changes due to different number of matrix multiplications.
                     If myMechanism.MechanismGroup = "Total" And InStr(myMechanism.MechanismName, "JSigmaMat") > 0 Then
                         ' Users S tilde has a JSigma random deviate that needs to be removed
-                        PreturbedSolutionIsBlockDiagonal = False
+                        PerturbedSolutionIsBlockDiagonal = False
                         ' JSigma_Total uses the same 12-rows-per-frequency layout as Solutions.
                         ' Rows 1 to 8 are Re/Im of S11, S12, S21 and S22, and column JsigmaIndex
                         ' picks the deviate. Rows 9 to 12 are not read.
@@ -268,7 +268,7 @@ Partial Public Class Form1
                     ' Second case is the FullJsigmaBD model
                     If myMechanism.MechanismGroup = "Total" And InStr(myMechanism.MechanismName, "JSigmaBDMat") > 0 Then
                         ' Users S tilde has a JSigma random deviate that needs to be removed
-                        PreturbedSolutionIsBlockDiagonal = True
+                        PerturbedSolutionIsBlockDiagonal = True
                         S3(1, 1).Element(1, 1) = S3(1, 1).Element(1, 1) + toComplex(JSigmaBD_Total.Element(12 * (m - 1) + 1, myMechanism.JsigmaIndex), JSigmaBD_Total.Element(12 * (m - 1) + 2, myMechanism.JsigmaIndex))
                         S3(1, 1).Element(1, 2) = S3(1, 1).Element(1, 2) + toComplex(JSigmaBD_Total.Element(12 * (m - 1) + 3, myMechanism.JsigmaIndex), JSigmaBD_Total.Element(12 * (m - 1) + 4, myMechanism.JsigmaIndex))
                         S3(1, 1).Element(2, 1) = S3(1, 1).Element(2, 1) + toComplex(JSigmaBD_Total.Element(12 * (m - 1) + 5, myMechanism.JsigmaIndex), JSigmaBD_Total.Element(12 * (m - 1) + 6, myMechanism.JsigmaIndex))
