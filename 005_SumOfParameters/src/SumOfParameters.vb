@@ -145,12 +145,12 @@ Public Class SumOfParameters
             Case 1
                 CustomFormControls.MenuModule.SaveMenu(Me, MenuStrip1, MenuFile, "MenuItem", Nothing, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, Nothing)
             Case 2
-                Dim ArchiveName As New System.Xml.XmlDocument
+                Dim MenuDocument As New System.Xml.XmlDocument
                 ' The archive is built in memory, expanded and written, then reopened so
                 ' ArchiveDoc and the title reflect the saved archive.
-                CustomFormControls.MenuModule.SaveMenu(Me, MenuStrip1, Nothing, "MenuItem", ArchiveName, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, MenuFile)
-                CustomFormControls.MenuModule.ExpandXMLMenu(ArchiveName, False)
-                ArchiveName.Save(MenuFile)
+                CustomFormControls.MenuModule.SaveMenu(Me, MenuStrip1, Nothing, "MenuItem", MenuDocument, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, MenuFile)
+                CustomFormControls.MenuModule.ExpandXMLMenu(MenuDocument, False)
+                MenuDocument.Save(MenuFile)
 
                 myOpenMenu(MenuFile)
             Case 3
@@ -264,18 +264,18 @@ Public Class SumOfParameters
     Private Sub AddDirectoryAndAllSubdirectoriesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddDirectoryAndAllSubdirectoriesToolStripMenuItem.Click
         AddDirectory(True)
     End Sub
-    Private Sub AddDirectory(ByVal SaveSubdirectories As Boolean)
+    Private Sub AddDirectory(ByVal IncludeSubdirectories As Boolean)
         FolderBrowserDialog1.ShowNewFolderButton = False
         FolderBrowserDialog1.Description = "Select directory containing parameters to add to list"
         If FolderBrowserDialog1.ShowDialog() = Windows.Forms.DialogResult.Cancel Then Exit Sub
-        Dim myOutputFiles As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
-        If SaveSubdirectories Then
-            myOutputFiles = My.Computer.FileSystem.GetFiles(FolderBrowserDialog1.SelectedPath, Microsoft.VisualBasic.FileIO.SearchOption.SearchAllSubDirectories, "*.parameter")
+        Dim ParameterFiles As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
+        If IncludeSubdirectories Then
+            ParameterFiles = My.Computer.FileSystem.GetFiles(FolderBrowserDialog1.SelectedPath, Microsoft.VisualBasic.FileIO.SearchOption.SearchAllSubDirectories, "*.parameter")
         Else
-            myOutputFiles = My.Computer.FileSystem.GetFiles(FolderBrowserDialog1.SelectedPath, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.parameter")
+            ParameterFiles = My.Computer.FileSystem.GetFiles(FolderBrowserDialog1.SelectedPath, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, "*.parameter")
         End If
-        If myOutputFiles.Count > 0 Then
-            For Each FileName As String In myOutputFiles
+        If ParameterFiles.Count > 0 Then
+            For Each FileName As String In ParameterFiles
                 flvHorizFiles.AddToList(FileName, -1)
             Next
         End If
@@ -297,12 +297,12 @@ Public Class SumOfParameters
         End If
     End Sub
     Private Sub SetExpressionToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TestExpressionToolStripMenuItem.Click
-        Dim ArchiveName As New System.Xml.XmlDocument
+        Dim MenuDocument As New System.Xml.XmlDocument
         ' Serialises the form's current state into memory rather than to the menu file, so unsaved
         ' edits are what gets evaluated.
-        CustomFormControls.MenuModule.SaveMenu(Me, MenuStrip1, Nothing, "MenuItem", ArchiveName, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, Nothing)
-        CustomFormControls.MenuModule.ExpandXMLMenu(ArchiveName, False)
-        Dim mySumOfParameterSupport As New CustomFormControls.SumOfParametersSupport(ArchiveName)
+        CustomFormControls.MenuModule.SaveMenu(Me, MenuStrip1, Nothing, "MenuItem", MenuDocument, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, Nothing)
+        CustomFormControls.MenuModule.ExpandXMLMenu(MenuDocument, False)
+        Dim mySumOfParameterSupport As New CustomFormControls.SumOfParametersSupport(MenuDocument)
         Dim result As Double = 0
         result = mySumOfParameterSupport.MechanismValue(Nothing)
         MsgBox("Nominal value of the expression is " & result.ToString, MsgBoxStyle.Information, "Sum of Parameters")
@@ -387,13 +387,13 @@ Public Class SumOfParameters
         Enabled = False
         Application.DoEvents()
 
-        Dim ArchiveName As New System.Xml.XmlDocument
-        CustomFormControls.MenuModule.SaveMenu(Me, MenuStrip1, Nothing, "MenuItem", ArchiveName, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, Nothing)
+        Dim MenuDocument As New System.Xml.XmlDocument
+        CustomFormControls.MenuModule.SaveMenu(Me, MenuStrip1, Nothing, "MenuItem", MenuDocument, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, Nothing)
         Dim UpdateToolStripDelegate As CustomFormControls.ToolStripDelegate = New CustomFormControls.ToolStripDelegate(AddressOf UpdateToolStrip)
 
         Dim myFW As UncertaintyFrameworkDriver.FrameworkDriver = New UncertaintyFrameworkDriver.FrameworkDriver(UpdateToolStripDelegate, DLLPath, False, MenuFile)
         ' Results are named after the menu file name without its extension.
-        myFW.CalculatePostProcessorResult(ArchiveName, System.IO.Path.GetFileNameWithoutExtension(MenuFile), "", 0, 0, -1)
+        myFW.CalculatePostProcessorResult(MenuDocument, System.IO.Path.GetFileNameWithoutExtension(MenuFile), "", 0, 0, -1)
 
         Enabled = True
 

@@ -15,13 +15,13 @@ Public Class ParameterViewer
     Dim Mechanisms() As CustomFormControls.MechanismSuppport
     Dim myAskIfNotComplete As Boolean = True
     Private Sub ExplorerStyleViewer_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim CalabackDelegate As CustomFormControls.MakeDelegate = AddressOf CallWhenNewFileAdded
+        Dim CallbackDelegate As CustomFormControls.MakeDelegate = AddressOf CallWhenNewFileAdded
         HelpProvider1.HelpNamespace = Application.StartupPath & "\" & "PELSALIO Microwave Uncertainty Framework.chm"
         Dim ExtList(0) As String
         ExtList(0) = ".parameter"
         flvHorizFiles = New CustomFormControls.FLV_VariableDetailsList_Parameter(ExtList)
         flvHorizFiles.Width = GroupBox10.Width
-        flvHorizFiles.CallbackDelegate = CalabackDelegate
+        flvHorizFiles.CallbackDelegate = CallbackDelegate
         flvHorizFiles.ToolTipText = "List of the mechanisms in the selected directory. Double click to edit."
         flvHorizFiles.Text = "List of the mechanisms in the selected directory"
         flvHorizFiles.UpdateToolTipText = True
@@ -217,12 +217,12 @@ Public Class ParameterViewer
     Private Sub AddDirectoryAndAllSubdirectoriesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddDirectoryAndAllSubdirectoriesToolStripMenuItem.Click
         AddDirectory(True)
     End Sub
-    Private Sub AddDirectory(ByVal SaveSubdirectories As Boolean)
+    Private Sub AddDirectory(ByVal IncludeSubdirectories As Boolean)
         Me.FolderBrowserDialog1.ShowNewFolderButton = False
         Me.FolderBrowserDialog1.Description = "Select directory containing parameters to add to list"
         If FolderBrowserDialog1.ShowDialog() = Windows.Forms.DialogResult.Cancel Then Exit Sub
         Dim Filenames As System.Collections.ObjectModel.ReadOnlyCollection(Of String)
-        If SaveSubdirectories Then
+        If IncludeSubdirectories Then
             Filenames = My.Computer.FileSystem.GetFiles(FolderBrowserDialog1.SelectedPath, FileIO.SearchOption.SearchAllSubDirectories, "*.parameter")
         Else
             Filenames = My.Computer.FileSystem.GetFiles(FolderBrowserDialog1.SelectedPath, FileIO.SearchOption.SearchTopLevelOnly, "*.parameter")
