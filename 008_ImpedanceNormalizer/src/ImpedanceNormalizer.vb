@@ -55,7 +55,6 @@ Public Class ImpedanceNormalizer
         'into
         Dim v As New RealMatrix(1, 1, "")
         Dim SpOldDUT As New ComplexMatrix(2, 2)
-        Dim dummy90 As New ComplexMatrix(2, 2)
         Dim SpRenorm90 As New ComplexMatrix(2, 2)
         Dim dummy93 As New ComplexMatrix(2, 2)
 

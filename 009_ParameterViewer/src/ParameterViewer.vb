@@ -284,7 +284,6 @@ Public Class ParameterViewer
         Else
             MechanismName.Text = SaveFileDialog1.FileName
         End If
-        Dim Archive As New XmlDocument
         Dim OriginalText As String = Me.Text
         ' The parameter file is written while the title reads "Parameter" and the list's tag is
         ' empty. Both are restored straight after.
