@@ -55,8 +55,8 @@ Public Class ImpedanceNormalizer
         'into
         Dim v As New RealMatrix(1, 1, "")
         Dim SpOldDUT As New ComplexMatrix(2, 2)
-        Dim SpRenorm90 As New ComplexMatrix(2, 2)
-        Dim dummy93 As New ComplexMatrix(2, 2)
+        Dim Port1Adapter As New ComplexMatrix(2, 2)
+        Dim Port2Adapter As New ComplexMatrix(2, 2)
 
         Dim fs As RealMatrix = New RealMatrix(1, 1, "")
 
@@ -93,23 +93,23 @@ Public Class ImpedanceNormalizer
                 ' from ohms, so the file must already hold it in that form.
                 z0oldcmplx = toComplex(interpZ0Real.Element(j, 1), interpZ0Imag.Element(j, 1))
 
-                SpRenorm90.Element(1, 1) = z0oldcmplx 'upper left diagonal
-                SpRenorm90.Element(2, 2) = -z0oldcmplx 'lower rt diagonal
+                Port1Adapter.Element(1, 1) = z0oldcmplx 'upper left diagonal
+                Port1Adapter.Element(2, 2) = -z0oldcmplx 'lower rt diagonal
                 ' Each adapter is lossless with |S11| = |S22|, so S21 = sqrt(1 - S11^2). For S11 =
                 ' 0.2 this gives sqrt(0.96), about 0.98.
-                SpRenorm90.Element(1, 2) = Sqrt(1 - z0oldcmplx * z0oldcmplx) 'upper rt diagonal
+                Port1Adapter.Element(1, 2) = Sqrt(1 - z0oldcmplx * z0oldcmplx) 'upper rt diagonal
                 ' The adapter is reciprocal, so S21 equals S12.
-                SpRenorm90.Element(2, 1) = SpRenorm90.Element(1, 2) 'lower left diagonal
+                Port1Adapter.Element(2, 1) = Port1Adapter.Element(1, 2) 'lower left diagonal
 
-                dummy93.Element(1, 1) = -z0oldcmplx
-                dummy93.Element(2, 2) = z0oldcmplx
-                dummy93.Element(1, 2) = Sqrt(1 - z0oldcmplx * z0oldcmplx)
-                dummy93.Element(2, 1) = dummy93.Element(1, 2)
+                Port2Adapter.Element(1, 1) = -z0oldcmplx
+                Port2Adapter.Element(2, 2) = z0oldcmplx
+                Port2Adapter.Element(1, 2) = Sqrt(1 - z0oldcmplx * z0oldcmplx)
+                Port2Adapter.Element(2, 1) = Port2Adapter.Element(1, 2)
 
 
                 ' Order matters because cascading is not commutative: the first adapter goes on
                 ' port 1 and the second on port 2, so the measured two-port sits between them.
-                SpOldDUT = CascadeSParams(CascadeSParams(SpRenorm90, SpOldDUT), dummy93)
+                SpOldDUT = CascadeSParams(CascadeSParams(Port1Adapter, SpOldDUT), Port2Adapter)
 
                 ' The result is written back into v, so v.Write keeps the file's original
                 ' frequency column.
