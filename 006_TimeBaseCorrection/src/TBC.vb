@@ -147,95 +147,95 @@ Public Class TBC
     End Sub
 
     ''' <summary>
-    ''' NeedMoreInput is True when every input is valid, and that value enables Calculate. Each
+    ''' ReadyToRun is True when every input is valid, and that value enables Calculate. Each
     ''' failing check overwrites the status text, so the last failure found is the message shown.
     ''' </summary>
     Private Sub AllOKToRun()
         'Ok to run if the correct input files are present.
         If SuspendChangeHandler Then Exit Sub
 
-        Dim NeedMoreInput As Boolean = flvScopeMeasurements.AllFilesExist(FileExtensions1, True)
-        If Not NeedMoreInput Then UpdateToolStrip("Not all scope data is present.", 0, 100)
+        Dim ReadyToRun As Boolean = flvScopeMeasurements.AllFilesExist(FileExtensions1, True)
+        If Not ReadyToRun Then UpdateToolStrip("Not all scope data is present.", 0, 100)
         If flvScopeMeasurements.Items.Count < 2 Then
-            NeedMoreInput = False
+            ReadyToRun = False
             UpdateToolStrip("Not enough scope measurements.", 0, 100)
         End If
         ' A saved menu file is required because the default results directory and the combine
         ' driver are both derived from MenuFile.
         If Not My.Computer.FileSystem.FileExists(MenuFile) Then
-            NeedMoreInput = False
+            ReadyToRun = False
             UpdateToolStrip("Menu file does not exist.", 0, 100)
         End If
 
         If Not IsNumericInternational(TextBox_MeasFreq.Text) Then
-            NeedMoreInput = False
+            ReadyToRun = False
             UpdateToolStrip("Measurement frequency not a number.", 0, 100)
         End If
         ' An auxiliary frequency is checked only when its file slot is filled. An empty slot means
         ' that aux set is skipped.
         If flvAuxMeasurements.Items(0).SubItems(1).Text <> "" Then
             If Not IsNumericInternational(TextBox_AuxFreq1.Text) Then
-                NeedMoreInput = False
+                ReadyToRun = False
                 UpdateToolStrip("Auxilary frequency 1 is not a number.", 0, 100)
             End If
         End If
         If flvAuxMeasurements.Items(1).SubItems(1).Text <> "" Then
             If Not IsNumericInternational(TextBox_AuxFreq2.Text) Then
-                NeedMoreInput = False
+                ReadyToRun = False
                 UpdateToolStrip("Auxilary frequency 2 is not a number.", 0, 100)
             End If
         End If
 
         If Not IsNumericInternational(VoltageToJitterRatio.Text) Then
-            NeedMoreInput = False
+            ReadyToRun = False
             UpdateToolStrip("Jitter to voltage ratio is not a number.", 0, 100)
         End If
 
         If Not IsNumericInternational(NumberOfHarmonics.Text) Then
-            NeedMoreInput = False
+            ReadyToRun = False
             UpdateToolStrip("Number of harmonics not a number.", 0, 100)
         Else
             ' Together with the next test, this limits the number of harmonics to 1, 2 or 3.
             If ValInternational(NumberOfHarmonics.Text) < 1 Then
-                NeedMoreInput = False
+                ReadyToRun = False
                 UpdateToolStrip("Number of harmonics must be greater than 1.", 0, 100)
             End If
             If ValInternational(NumberOfHarmonics.Text) > 3 Then
-                NeedMoreInput = False
+                ReadyToRun = False
                 UpdateToolStrip("Number of harmonics must be less than 4.", 0, 100)
             End If
         End If
 
         If Not IsNumericInternational(StartTime.Text) Then
-            NeedMoreInput = False
+            ReadyToRun = False
             UpdateToolStrip("Start time not a number.", 0, 100)
         End If
         If Not IsNumericInternational(TimeStep.Text) Then
-            NeedMoreInput = False
+            ReadyToRun = False
             UpdateToolStrip("Time step not a number.", 0, 100)
         Else
             ' A zero or negative step would make the grid test in CalculateTBC fail.
             If ValInternational(TimeStep.Text) <= 0 Then
-                NeedMoreInput = False
+                ReadyToRun = False
                 UpdateToolStrip("Time step <= 0.", 0, 100)
             End If
         End If
         If Not IsNumericInternational(NumberOfTimeGridPoints.Text) Then
-            NeedMoreInput = False
+            ReadyToRun = False
             UpdateToolStrip("Number of time grid points not a number.", 0, 100)
         Else
             ' At least 4 grid points are required.
             If ValInternational(NumberOfTimeGridPoints.Text) <= 3 Then
-                NeedMoreInput = False
+                ReadyToRun = False
                 UpdateToolStrip("Number of time grid points must be greater than 3.", 0, 100)
             End If
         End If
 
-        CalculateToolStripMenuItem.Enabled = NeedMoreInput
+        CalculateToolStripMenuItem.Enabled = ReadyToRun
         GroupBox12.Enabled = CheckBox_ModulatedSignalCorrection.Checked
 
-        If NeedMoreInput Then UpdateToolStrip("Ready. Use Run>Calculate to run problem.", 0, 100)
-        If NeedMoreInput Then
+        If ReadyToRun Then UpdateToolStrip("Ready. Use Run>Calculate to run problem.", 0, 100)
+        If ReadyToRun Then
             If SelectResultsDirectoryToolStripMenuItem.Checked Then
                 ToolStripStatusLabel1.Text = "Ready to run in override directory " & ResultsDirectory.Text
             Else
@@ -247,7 +247,7 @@ Public Class TBC
             End If
         End If
 
-        If NeedMoreInput Then
+        If ReadyToRun Then
             ToolStripStatusLabel1.ForeColor = Color.Black
         Else
             ToolStripStatusLabel1.ForeColor = Color.Red
@@ -474,10 +474,10 @@ Public Class TBC
         ExpandXMLMenu(doc, False)
 
         'set up the calculation
-        Dim UpdateDelagate As ToolStripDelegate = AddressOf UpdateToolStrip
+        Dim UpdateDelegate As ToolStripDelegate = AddressOf UpdateToolStrip
         ' The driver is created before the time-base run, with the menu file path. It is used only
         ' if that run succeeds.
-        Dim Combine As New FrameworkDriver(UpdateDelagate, "", False, MenuFile)
+        Dim Combine As New FrameworkDriver(UpdateDelegate, "", False, MenuFile)
 
         CalculateTBC(doc, ErrorFlag)
         If Not ErrorFlag Then
