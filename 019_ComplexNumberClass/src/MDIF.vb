@@ -529,8 +529,7 @@ Public Class MDIF
         End If
 
         ' The extension is kept lower-cased with its dot, e.g. ".mdif".
-        Dim _Extension As String = Path.GetExtension(FileName).ToLower
-        myDataType = _Extension
+        myDataType = Path.GetExtension(FileName).ToLower
 
         Dim fileReader As StreamReader = My.Computer.FileSystem.OpenTextFileReader(FileName)
         ReadInFromStreamReader(fileReader)
@@ -623,7 +622,6 @@ Public Class MDIF
         ' serializable.
         BinaryFor.Serialize(MStream, Me)
         MStream.Seek(0, SeekOrigin.Begin)
-        Dim RetMe As Object = BinaryFor.Deserialize(MStream)
-        Return RetMe
+        Return BinaryFor.Deserialize(MStream)
     End Function
 End Class
