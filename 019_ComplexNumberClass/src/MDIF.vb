@@ -357,9 +357,9 @@ Public Class MDIF
         If BlockMatrix.Length = 0 Then Exit Sub
 
         ' ASCIIEncoding writes any non-ASCII character as "?".
-        Dim _MyUnicode As New ASCIIEncoding
+        Dim _Ascii As New ASCIIEncoding
         ' Append is False, so an existing file is overwritten.
-        Dim fileWriter As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(FileName, False, _MyUnicode)
+        Dim fileWriter As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(FileName, False, _Ascii)
 
         If IsNothing(Header) = False Then
             For i As Integer = 0 To Header.Length - 1
