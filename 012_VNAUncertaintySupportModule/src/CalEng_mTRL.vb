@@ -290,14 +290,14 @@ Imports Complex_Number_Class
                 Bmatrix.Element(Nmod, Jmod) = Conj(Bmatrix.Element(Jmod, Nmod))
                 Cpmatrx.Element(Nmod, Jmod) = Conj(Cpmatrx.Element(Jmod, Nmod))
             Next
-            Bmatrix.Element(Nmod, Nmod) = CType(Abs(Gamdflat.Element(Nmod, 1)) * Abs(Gamdflat.Element(Nmod, 1)), Complex)
+            Bmatrix.Element(Nmod, Nmod) = Abs(Gamdflat.Element(Nmod, 1)) * Abs(Gamdflat.Element(Nmod, 1))
             Bmatrix.Element(Nmod, Nmod) = Bmatrix.Element(Nmod, Nmod) + toComplexReal(1) / Bmatrix.Element(Nmod, Nmod)
             Cpmatrx.Element(Nmod, Nmod) = Bmatrix.Element(Nmod, Nmod)
-            Ezag = CType(Abs(E0) * Abs(Eflat.Element(Nmod, 1)), Complex)
+            Ezag = Abs(E0) * Abs(Eflat.Element(Nmod, 1))
             Ezag *= Ezag
             Bmatrix.Element(Nmod, Nmod) = Bmatrix.Element(Nmod, Nmod) + toComplexReal(2) * Ezag
             Cpmatrx.Element(Nmod, Nmod) = Cpmatrx.Element(Nmod, Nmod) + toComplexReal(2) / Ezag
-            Ezag = CType(1 / (Abs(Delflat.Element(Nmod, 1)) * Abs(Delflat.Element(Nmod, 1))), Complex)
+            Ezag = 1 / (Abs(Delflat.Element(Nmod, 1)) * Abs(Delflat.Element(Nmod, 1)))
             Bmatrix.Element(Nmod, Nmod) = Bmatrix.Element(Nmod, Nmod) * Ezag
             Cpmatrx.Element(Nmod, Nmod) = Cpmatrx.Element(Nmod, Nmod) * Ezag
             For Jmod = Nmod + 1 To Nlinx
@@ -381,7 +381,7 @@ Imports Complex_Number_Class
             GammaT1 = toComplex(1.797E+308, 0)
         End If
         If Abs(MSMatrx.Element(2, 1)) = 0 And Abs(MSMatrx.Element(1, 2)) <> 0 Then
-            GammaA = CType(0.0, Complex)
+            GammaA = 0.0
             GammaT1 = -DeltaC / MSMatrx.Element(1, 2)
         End If
         If Abs(MSMatrx.Element(2, 1)) <> 0 And Abs(MSMatrx.Element(1, 2)) <> 0 Then
@@ -588,7 +588,7 @@ Imports Complex_Number_Class
         Dim D1 As Complex, D2 As Complex, A2 As Complex
         Dim Dis As Double = 0.0299792458
         For Ifreq As Integer = 1 To Nfreq
-            Dim CAP As Complex = CType(MechanismList1.TLCapacitance * 10 ^ 10, Complex)
+            Dim CAP As Complex = MechanismList1.TLCapacitance * 10 ^ 10
             Dim Loss As Double = 0.0
             CAP = CAP * New Complex(1, -Loss)
 

@@ -1206,7 +1206,7 @@ Public Module modComplexFunctions
         End While
         ' Polar method: sqrt(-2*ln(s)/s)*sx is a standard normal deviate with mean 0 and variance
         ' 1. Rnd is the VB generator, so Randomize controls its seed.
-        NormalRandom = CDbl((Math.Sqrt(-2.0# * Math.Log(s) / s)) * sx)
+        NormalRandom = (Math.Sqrt(-2.0# * Math.Log(s) / s)) * sx
 
     End Function
 
