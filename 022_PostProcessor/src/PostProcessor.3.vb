@@ -29,23 +29,23 @@ Partial Public Class PostProcessor
         ' slot is filled.
         Dim myExtensions(42) As String
         Dim ParameterIndex As Integer
-        myExtensions(0) = DirectCast(".parameter", String)
-        myExtensions(1) = DirectCast(".meas", String)
-        myExtensions(2) = DirectCast(".model", String)
-        myExtensions(3) = DirectCast(".cascade", String)
-        myExtensions(4) = DirectCast(".sumofparameters", String)
-        myExtensions(5) = DirectCast(".waveform", String)
-        myExtensions(6) = DirectCast(".csv", String)
-        myExtensions(7) = DirectCast(".complex", String)
-        myExtensions(8) = DirectCast(".raw", String)
-        myExtensions(9) = DirectCast(".nrm", String)
-        myExtensions(10) = DirectCast(".variables", String)
+        myExtensions(0) = ".parameter"
+        myExtensions(1) = ".meas"
+        myExtensions(2) = ".model"
+        myExtensions(3) = ".cascade"
+        myExtensions(4) = ".sumofparameters"
+        myExtensions(5) = ".waveform"
+        myExtensions(6) = ".csv"
+        myExtensions(7) = ".complex"
+        myExtensions(8) = ".raw"
+        myExtensions(9) = ".nrm"
+        myExtensions(10) = ".variables"
 
         ' Each pass fills two adjacent slots starting at index 11. For example, ParameterIndex 3
         ' gives index 15 ".s3p" and index 16 ".w3p", and ParameterIndex 16 ends at index 42.
         For ParameterIndex = 1 To 16
-            myExtensions(10 + 2 * ParameterIndex - 1) = DirectCast(".s" + ParameterIndex.ToString + "p", String)
-            myExtensions(11 + 2 * ParameterIndex - 1) = DirectCast(".w" + ParameterIndex.ToString + "p", String)
+            myExtensions(10 + 2 * ParameterIndex - 1) = ".s" + ParameterIndex.ToString + "p"
+            myExtensions(11 + 2 * ParameterIndex - 1) = ".w" + ParameterIndex.ToString + "p"
         Next
 
         flvHorizFiles = New CustomFormControls.FLV_FixedDetailsList(myExtensions, False)
