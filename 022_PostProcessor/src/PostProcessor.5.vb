@@ -295,7 +295,7 @@ Partial Public Class PostProcessor
             Dim ListOfInputFiles = My.Computer.FileSystem.GetFiles(IO.Path.GetDirectoryName(SaveFileName) & "\FileExchange\Input", FileIO.SearchOption.SearchTopLevelOnly, "*.*")
             Dim ListOfHorizFiles = flvHorizFiles.NameList
             If ListOfHorizFiles.Count > 1 Then
-                ' Index 0 holds the script itself (added at 232), so inputs start at 1. Entry i is
+                ' Index 0 holds the script itself (added above), so inputs start at 1. Entry i is
                 ' matched to MatLabMatrix(i+1); for example, list entry 1 is read from
                 ' MatLabMatrix2.
                 For i = 1 To ListOfHorizFiles.Count - 1
@@ -327,8 +327,8 @@ Partial Public Class PostProcessor
                     If IO.Path.GetFileNameWithoutExtension(filetoken).ToLower = ("MatLabMultipleInputMatrix1").ToLower Then TheExtension = IO.Path.GetExtension(filetoken).ToLower
                 Next
             End If
-            ' Index 13 is the one-item-at-a-time mode (set at 386), and 14 the all-at-once mode
-            ' (set at 398).
+            ' Index 13 is the one-item-at-a-time mode (set by OneMultipleinputItemAtATime), and 14
+            ' the all-at-once mode (set by AllMultipleinputItemsAtOnce).
             If ModelType.SelectedIndex = 13 Then
                 SW.WriteLine("MatLabMultipleInputMatrix = Read_MUF_Binary('FileExchange\Input\MatLabMultipleInputMatrix1" & TheExtension & "');  %Read a single file at a time from the multiple input list")
             Else
