@@ -427,7 +427,7 @@ Partial Public Class Measurement
 
             Dim TempMatrix0 As New Complex_Number_Class.RealMatrix(1, 1, "")
 
-            Dim FooTempFN As String
+            Dim WrittenFileName As String
 
             ' The first file sets the size of the mean matrix and its frequency column. Every
             ' selected file is assumed to share that grid.
@@ -457,9 +457,9 @@ Partial Public Class Measurement
 
             ' The mean is written beside the first selected file and becomes the measured entry.
             ' For example, a.s2p gives a_MeanValue.s2p.
-            FooTempFN = System.IO.Path.GetDirectoryName(OpenFileDialog1.FileNames(0)) & "\" & System.IO.Path.GetFileNameWithoutExtension(OpenFileDialog1.FileNames(0)) & "_MeanValue" & System.IO.Path.GetExtension(OpenFileDialog1.FileNames(0))
-            Complex_Number_Class.modComplexFunctions.Write(MeanMatrix, FooTempFN, Nothing)
-            flvMeasSParams.AddToList(FooTempFN, 0)
+            WrittenFileName = System.IO.Path.GetDirectoryName(OpenFileDialog1.FileNames(0)) & "\" & System.IO.Path.GetFileNameWithoutExtension(OpenFileDialog1.FileNames(0)) & "_MeanValue" & System.IO.Path.GetExtension(OpenFileDialog1.FileNames(0))
+            Complex_Number_Class.modComplexFunctions.Write(MeanMatrix, WrittenFileName, Nothing)
+            flvMeasSParams.AddToList(WrittenFileName, 0)
 
             VNA_MechList.AddName(Me.MeasurementName.Text, False, 0, 0.0, 1.0E-24, 0.0)
 
@@ -477,12 +477,12 @@ Partial Public Class Measurement
 
                 ' Each file gets its own _Covariance file beside it, and that file replaces it in
                 ' the perturbed list.
-                FooTempFN = System.IO.Path.GetDirectoryName(OpenFileDialog1.FileNames(ifileN)) & "\" & System.IO.Path.GetFileNameWithoutExtension(OpenFileDialog1.FileNames(ifileN)) & "_Covariance" & System.IO.Path.GetExtension(OpenFileDialog1.FileNames(ifileN))
-                Complex_Number_Class.modComplexFunctions.Write(TempMatrix0, FooTempFN, Nothing)
-                flvPerturbedSParams.AddToList(FooTempFN, FooTempFN, 0.0, -1, False)
+                WrittenFileName = System.IO.Path.GetDirectoryName(OpenFileDialog1.FileNames(ifileN)) & "\" & System.IO.Path.GetFileNameWithoutExtension(OpenFileDialog1.FileNames(ifileN)) & "_Covariance" & System.IO.Path.GetExtension(OpenFileDialog1.FileNames(ifileN))
+                Complex_Number_Class.modComplexFunctions.Write(TempMatrix0, WrittenFileName, Nothing)
+                flvPerturbedSParams.AddToList(WrittenFileName, WrittenFileName, 0.0, -1, False)
 
-                Dim FooTempName = Me.MeasurementName.Text & "_Covariance_" & ifileN.ToString & System.IO.Path.GetExtension(OpenFileDialog1.FileNames(ifileN))
-                CalMechList.AddName(FooTempName, False, 0, 0.0, 1.0E-24, 0.0)
+                Dim CovarianceName = Me.MeasurementName.Text & "_Covariance_" & ifileN.ToString & System.IO.Path.GetExtension(OpenFileDialog1.FileNames(ifileN))
+                CalMechList.AddName(CovarianceName, False, 0, 0.0, 1.0E-24, 0.0)
 
             Next
 
