@@ -399,25 +399,25 @@ Partial Public Class Measurement
     ''' This sorts column 1 in place between the inclusive indices, so the caller's matrix is
     ''' changed.
     ''' </summary>
-    Private Shared Sub QuickSortRealMatrix(ByRef awIntArr As RealMatrix, _
+    Private Shared Sub QuickSortRealMatrix(ByRef SortMatrix As RealMatrix, _
     ByVal aLoIdx As Integer, ByVal aHiIdx As Integer)
         ' Sort an array that may be stored with any range of indexes
         Dim IdxLow As Integer = aLoIdx
         Dim IdxHigh As Integer = aHiIdx
 
         ' Set the pivot as the item located in the middle of the array
-        Dim wPivot As Double = awIntArr.Element((IdxLow + IdxHigh) \ 2, 1)
+        Dim wPivot As Double = SortMatrix.Element((IdxLow + IdxHigh) \ 2, 1)
 
         Do While (IdxLow <= IdxHigh)
             ' Search the first element that is greater or equal to the
             ' pivot beginning from the left of the array
-            Do While awIntArr.Element(IdxLow, 1) < wPivot
+            Do While SortMatrix.Element(IdxLow, 1) < wPivot
                 IdxLow += 1
             Loop
 
             ' Search the last element that is smaller or equal to the
             ' pivot beginning from the right of the array
-            Do While awIntArr.Element(IdxHigh, 1) > wPivot
+            Do While SortMatrix.Element(IdxHigh, 1) > wPivot
                 IdxHigh -= 1
             Loop
 
@@ -425,9 +425,9 @@ Partial Public Class Measurement
             ' itb the left of an element that is smaller than the pivot
             ' then swap them
             If (IdxLow <= IdxHigh) Then
-                Dim Temp As Double = awIntArr.Element(IdxLow, 1)
-                awIntArr.Element(IdxLow, 1) = awIntArr.Element(IdxHigh, 1)
-                awIntArr.Element(IdxHigh, 1) = Temp
+                Dim Temp As Double = SortMatrix.Element(IdxLow, 1)
+                SortMatrix.Element(IdxLow, 1) = SortMatrix.Element(IdxHigh, 1)
+                SortMatrix.Element(IdxHigh, 1) = Temp
                 IdxLow += 1
                 IdxHigh -= 1
             End If
@@ -435,10 +435,10 @@ Partial Public Class Measurement
 
         ' Tap into the recursive trap in the existing algorithm
         If (IdxLow < aHiIdx) Then
-            QuickSortRealMatrix(awIntArr, IdxLow, aHiIdx)
+            QuickSortRealMatrix(SortMatrix, IdxLow, aHiIdx)
         End If
         If (IdxHigh > aLoIdx) Then
-            QuickSortRealMatrix(awIntArr, aLoIdx, IdxHigh)
+            QuickSortRealMatrix(SortMatrix, aLoIdx, IdxHigh)
         End If
 
     End Sub

@@ -674,11 +674,11 @@ Partial Public Class Measurement
         Dim list As New PointPairList
         Dim ReZprime As Double, ImZprime As Double
         ' One-degree steps.
-        For Dix As Double = startangle To stopangle Step (Math.PI / 180)
-            ReZprime = Center(0) + Radius * Math.Cos(Dix)
-            ImZprime = Center(1) + Radius * Math.Sin(Dix)
+        For Angle As Double = startangle To stopangle Step (Math.PI / 180)
+            ReZprime = Center(0) + Radius * Math.Cos(Angle)
+            ImZprime = Center(1) + Radius * Math.Sin(Angle)
             list.Add(ReZprime, ImZprime)
-        Next Dix
+        Next Angle
         ' The exact end point is added because the step rarely lands on stopangle.
         ReZprime = Center(0) + Radius * Math.Cos(stopangle)
         ImZprime = Center(1) + Radius * Math.Sin(stopangle)
