@@ -1319,15 +1319,15 @@ Public Class FrameworkDriver
                 ' Variable data with three columns uses column 2 only.
                 If (NElements = 3) And IsVar Then ncols = 2
                 Dim S0p_nu(N_nu) As RealMatrix
-                Dim count6 As Integer = 0
+                Dim NonSharedCount As Integer = 0
                 For i = 1 To Count1
                     For j = 1 To Nv(i)
                         If isSys(i, j) = False Then
-                            myToolStripDelegate.Invoke("Adding non-shared mechanisms", count6, N_nu)
-                            count6 = count6 + 1
-                            S0p_nu(count6) = New RealMatrix(NFrequency, NElements, DataType)
-                            S0p_nu(count6) = Js2(i, j) - Js(i)
-                            S0p_nu(count6).Vector(1) = Js2(1, 1).Vector(1)
+                            myToolStripDelegate.Invoke("Adding non-shared mechanisms", NonSharedCount, N_nu)
+                            NonSharedCount = NonSharedCount + 1
+                            S0p_nu(NonSharedCount) = New RealMatrix(NFrequency, NElements, DataType)
+                            S0p_nu(NonSharedCount) = Js2(i, j) - Js(i)
+                            S0p_nu(NonSharedCount).Vector(1) = Js2(1, 1).Vector(1)
                         End If
                     Next
                 Next
@@ -1414,9 +1414,9 @@ Public Class FrameworkDriver
                         ' reproducibility and reduced by PCA.
                         CvMean1(i) = Math.Sqrt(1 / (Count1 - 1)) * (CVMean(i) - CVMeanOverall)
                     Next
-                    Dim CoutMC As Integer = Count1
+                    Dim CountMC As Integer = Count1
                     CvMean1 = PCA(CvMean1, 1, False, False)
-                    CoutMC = CvMean1.Length - 1
+                    CountMC = CvMean1.Length - 1
                     ' Output j averages the j-th stored simulation of every measurement. Each
                     ' component is then added with a random weight divided by sqrt(N).
                     For j = 1 To NumberOfMonteCarloSimulations
@@ -1432,7 +1432,7 @@ Public Class FrameworkDriver
                             GetRealMatrix(SubElem, CV_Transpose)
                             Measurement2 = Measurement2 + 1 / Count1 * CV_Transpose
                         Next
-                        For i = 1 To CoutMC
+                        For i = 1 To CountMC
                             Dim myRnd = MC(i).NewRandomNumber(0, UpLimit, DownLimit)
                             Measurement2 = Measurement2 + myRnd / Math.Sqrt(Count1) * CvMean1(i)
                         Next
