@@ -960,9 +960,10 @@ namespace PNAGrabber
 				}
 
 
-				// Only fReadyToALL is lowered by the GPIB address test. It is applied here as well
-				// as further down, so the "measure all" controls and the status text use the same
-				// value.
+				// Only fReadyToALL is lowered by the GPIB address test, before the "measure all"
+				// controls take their state, so they and the status text use the same value.
+				// Communications index 0 or none is treated as GPIB and needs a numeric address.
+				// Other media skip this test.
 				bool fReadyToALL = fReadyToMeasure && !(CommunicationsMedia.SelectedIndex <= 0 && !Versioned.IsNumeric(GPIBAddress.Text));
 
 				MeasureAll.Enabled = fReadyToALL;
@@ -1227,16 +1228,6 @@ namespace PNAGrabber
 					LabelB14.Text = TextBox14.Text;
 				}
 				
-				// Communications index 0 or none is treated as GPIB and needs a numeric address.
-				// Other media skip this test.
-				if (CommunicationsMedia.SelectedIndex <= 0)
-				{
-					if (!Versioned.IsNumeric(GPIBAddress.Text))
-					{
-						fReadyToALL = false;
-					}
-				}
-
 				// CurrentSaveDirectory only changes to a directory that exists, so while the user
 				// is typing a path it keeps the last valid one.
 				if (My.MyProject.Computer.FileSystem.DirectoryExists(DirectoryPath.Text))
