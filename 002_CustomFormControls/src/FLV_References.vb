@@ -169,7 +169,7 @@ Public Class FLV_References
         End If
     End Sub
     Private Sub ToolStripCopy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripCopy.Click
-        If myTargetIndex >= 0 Then
+        If myTargetIndex >= 0 AndAlso myTargetIndex < Me.Items.Count Then
             Clipboard.Clear()
             Clipboard.SetText(Me.Items(myTargetIndex).SubItems(6).Text)
         End If
