@@ -722,6 +722,7 @@ Public Class FLV_VariableDetailsList
             Dim targetIndex As Integer = Me.InsertionMark.Index
             If targetIndex <> -1 Then
                 Dim objlsvItem As ListViewItem = CType(e.Data.GetData(GetType(ListViewItem)), ListViewItem)
+                If objlsvItem Is Nothing Then Exit Sub
                 ' An item already in a ListView cannot be inserted again, so a clone is inserted
                 ' and the original removed afterwards. Inserting first keeps targetIndex measured
                 ' against the unchanged list.
@@ -1026,15 +1027,17 @@ Public Class FLV_VariableDetailsList
 
     Private Function GoGetValues(ByVal FileName As String, Optional ByVal FullValues As Boolean = True) As String
         Dim doc As New System.Xml.XmlDocument
+        Dim LoadTime As Stopwatch = Stopwatch.StartNew()
 
-' The load is retried until it succeeds. Between attempts, 100 Application.DoEvents calls let the
-' window process messages. A file that is not XML gives no values.
+' The load is retried for up to 5 seconds, and an empty string is returned if it never
+' succeeds. Between attempts, 100 Application.DoEvents calls let the window process messages. A file that is not XML gives no values.
 Tryagain:
         Try
             doc.Load(FileName)
         Catch ex As System.Xml.XmlException
             Return ""
         Catch ex As System.Exception 'probably an IO failure where the log file is, so try again
+            If LoadTime.ElapsedMilliseconds >= 5000 Then Return ""
             Dim s As Double = 1.1
             For i = 1 To 100
                 s = Math.Sqrt(s) 'just wasting time in hope that the hardware will clear up (hack from long ago)
