@@ -425,10 +425,13 @@ Public Class FLV_VariableDetailsListMeas
 
                 'The objects are actually copied at the target index, and
                 'then removed from their origial index.
-                Me.Items.Insert(moveIndex, CType(SUVitem.Clone, ListViewItem))
-                Me.Items.Remove(SUVitem)
+                If SUVitem IsNot Nothing Then
+                    Me.Items.Insert(moveIndex, CType(SUVitem.Clone, ListViewItem))
+                    Me.Items.Remove(SUVitem)
+                End If
             End If
         End If
+        Me.InsertionMark.Index = -1
     End Sub
     Private Class ListViewIndexComparer
         Implements IComparer
