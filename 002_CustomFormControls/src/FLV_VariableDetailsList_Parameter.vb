@@ -243,11 +243,18 @@ Public Class FLV_VariableDetailsList_Parameter : Inherits ListView
 
                     v.SubItems.Add(FileToAdd) 'path
                     doc = New System.Xml.XmlDocument
+                    Dim loadTime As Stopwatch = Stopwatch.StartNew()
                     Do
                         Try
                             doc.Load(FileToAdd)
                             Exit Do
                         Catch ex As System.Exception
+                            ' A file that still does not load after 5 seconds is unreadable, not still
+                            ' being written.
+                            If loadTime.ElapsedMilliseconds >= 5000 Then
+                                MsgBox(ex.Message, MsgBoxStyle.Exclamation, "PELSALIO Uncertainty Calculator")
+                                Exit Sub
+                            End If
                             'XML document was already open, so it may not have been done writing by the time we got to reading.
                             'Delay a little, giving the file system some time to finish writing to the file...
                             Dim d As Double = 1.1
@@ -471,7 +478,7 @@ Public Class FLV_VariableDetailsList_Parameter : Inherits ListView
             End If
         Else
             Dim targetIndex As Integer = Me.InsertionMark.Index
-            If targetIndex <> -1 Then
+            If targetIndex <> -1 AndAlso e.Data.GetDataPresent(GetType(ListViewItem)) Then
                 Dim sourceItem As ListViewItem = CType(e.Data.GetData(GetType(ListViewItem)), ListViewItem)
                 ' The clone is inserted before the original goes; Remove works on the object, so
                 ' the index shift from the insert does not matter.
