@@ -291,7 +291,7 @@ Proceed:
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then  'This event handler enables your application to determine if the 
             Me.MouseDropOK = True
             ' An empty first extension turns off validation, so any files are accepted.
-            If Me.myFileExtensions(0) <> "" Then
+            If Me.myFileExtensions IsNot Nothing AndAlso Me.myFileExtensions(0) <> "" Then
                 Dim files() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
                 If files.Count > 0 Then
                     For iv As Integer = 0 To files.Count() - 1
@@ -400,6 +400,7 @@ Proceed:
         End If
         If InsertionMark.AppearsAfterItem Then InsertBeforeIndex += 1
         Dim LBI As ListViewItem = CType(e.Data.GetData(GetType(ListViewItem)), ListViewItem)
+        If LBI Is Nothing Then Exit Sub
 
         Dim insertitem As ListViewItem = LBI
 
@@ -556,12 +557,16 @@ Proceed:
 
     Private Function GoGetValues(ByVal FileName As String, Optional ByVal FullValues As Boolean = True) As String
 
+        Try
             ' at this point, it is assumed to be a parameter file
             Dim myXMLDoc As New XmlDocument
             myXMLDoc.Load(FileName)
             Dim MechanismHelper As New MechanismSuppport(myXMLDoc)
             MechanismHelper.MechanismValue(Nothing)
             If FullValues Then Return MechanismHelper.BaseValues Else Return MechanismHelper.BaseValue
+        Catch ex As Exception
+            Return myToolTipText
+        End Try
 
     End Function
 
