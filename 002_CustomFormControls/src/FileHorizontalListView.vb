@@ -213,7 +213,7 @@ Public Class FileHorizontalListView
             For k As Integer = 0 To Me.Items.Count - 1
                 Dim FileName As String = Me.Items(k).SubItems(1).Text
                 If Not (My.Computer.FileSystem.FileExists(FileName)) Then AllExist = False
-                If Not myMeasurementFileExtensions Is Nothing Then
+                If Not myMeasurementFileExtensions Is Nothing And Not myLimitTo2Catagories Then
                     Dim FileName2 As String = Me.Items(k).SubItems(2).Text
                     If Not (My.Computer.FileSystem.FileExists(FileName2)) Then AllExist = False
                 End If
@@ -262,10 +262,10 @@ Public Class FileHorizontalListView
     'We overload OnItemActivate for a lsit view and we use this to to
     'Launch the file associated with the active ListViewItem with the default app for the file type
     Protected Overrides Sub OnItemActivate(ByVal ea As System.EventArgs)
-        ' Opens each selected row's path with the shell's default program for its type.
+        ' Opens each selected row's file, when it exists, with the shell's default program for its type.
         MyBase.OnItemActivate(ea)
         For Each item As ListViewItem In Me.SelectedItems
-            System.Diagnostics.Process.Start(item.SubItems(1).Text)
+            If My.Computer.FileSystem.FileExists(item.SubItems(1).Text) Then System.Diagnostics.Process.Start(item.SubItems(1).Text)
         Next
     End Sub
 
@@ -308,7 +308,7 @@ Public Class FileHorizontalListView
             Next
         End If
 
-        If KeepGoing Or ValidFile Then
+        If KeepGoing Or (ValidFile And Not myMeasurementFileExtensions Is Nothing) Then
 
             ' Only files outside the measurement extensions are checked, comparing paths without
             ' regard to case.
@@ -353,11 +353,9 @@ Public Class FileHorizontalListView
                             End If
                             Me.Items(lbTargetIndex).SubItems(2).Text = FileValue
                         End If
-                    Else
-                        If Not myMeasurementFileExtensions Is Nothing And ValidFile Then
-                            Me.Items(lbTargetIndex).SubItems(2).Text = FileToAdd
-                        End If
                     End If
+                ElseIf Not myLimitTo2Catagories Then
+                    Me.Items(lbTargetIndex).SubItems(2).Text = FileToAdd
                 End If
             End If
             AddImages()
@@ -395,8 +393,12 @@ Public Class FileHorizontalListView
             ' as many entries as Items.
             If Not myNameList Is Nothing Then Me.Items(i).Name = myNameList(i)
         Next i
+        Dim OldImageListSmall As ImageList = Me.SmallImageList
+        Dim OldImageListLarge As ImageList = Me.LargeImageList
         Me.SmallImageList = ImageListSmall
         Me.LargeImageList = ImageListLarge
+        If OldImageListSmall IsNot Nothing Then OldImageListSmall.Dispose()
+        If OldImageListLarge IsNot Nothing Then OldImageListLarge.Dispose()
         AdjustWidth()
         Me.EndUpdate()
     End Sub
@@ -553,13 +555,14 @@ Public Class FileHorizontalListView
             ' With an insertion mark shown, the target is the marked item, or the next index when
             ' the mark appears after it.
             targetindex = Me.InsertionMark.Index
-            If Me.InsertionMark.AppearsAfterItem Then targetindex += 1
+            If targetindex >= 0 AndAlso Me.InsertionMark.AppearsAfterItem Then targetindex += 1
             'if myNameList Is not set then we insert at the marker location
             'if myNameList is set then we replace the item at that location
             'Only the first file drop is read if myNameList is set.
 
 
             Dim FilesDropped As String() = e.Data.GetData(DataFormats.FileDrop)
+            Dim FirstFile As Integer = 0
             ' Only the first dropped file is tested against the measurement extensions.
             If Not myMeasurementFileExtensions Is Nothing Then
                 Dim MatchFound As Boolean = False
@@ -575,6 +578,7 @@ Public Class FileHorizontalListView
                         If myMouseTargetIndex < 0 Or FilesDropped.Length <> 1 Then Exit Sub
                         AddToList(FilesDropped(0), myMouseTargetIndex)
                     End If
+                    FirstFile = 1
                 End If
             End If
 
@@ -585,11 +589,11 @@ Public Class FileHorizontalListView
                 'If we have a marked insertion location then we add at that location
                 'Else we add to the end of the list.
                 If Me.Items.Count > 0 And targetindex >= 0 Then
-                    For i As Integer = 0 To FilesDropped.Length - 1
+                    For i As Integer = FirstFile To FilesDropped.Length - 1
                         AddToList(FilesDropped(i), targetindex)
                     Next
                 Else
-                    For i As Integer = 0 To FilesDropped.Length - 1
+                    For i As Integer = FirstFile To FilesDropped.Length - 1
                         AddToList(FilesDropped(i))
                     Next
                 End If
@@ -614,6 +618,7 @@ Public Class FileHorizontalListView
                     End If
 
                     Dim draggedItem As ListViewItem = DirectCast(e.Data.GetData(GetType(ListViewItem)), ListViewItem)
+                    If draggedItem Is Nothing Then Exit Sub
 
                     ' Insert the item in the specified location.
                     Me.Items.Insert(myTargetIndex, CType(draggedItem.Clone, ListViewItem))
@@ -629,6 +634,7 @@ Public Class FileHorizontalListView
                 ' not cleared.
                 If myMouseTargetIndex >= 0 Then
                     Dim draggedItem As ListViewItem = DirectCast(e.Data.GetData(GetType(ListViewItem)), ListViewItem)
+                    If draggedItem Is Nothing Then Exit Sub
                     AddToList(draggedItem.SubItems(1).Text, myMouseTargetIndex)
                 End If
 
