@@ -34,11 +34,9 @@ Public Class FileListView
             Dim count As Integer = -1
             For Each lvItem As ListViewItem In Me.SelectedItems
                 ' Return the file name for the selected node
-                Dim FileName As String = strDirectory & "\" & lvItem.Text
-                ' Collapses the doubled separator that appears when strDirectory ends in a
-                ' backslash. For example, "C:\data\" & "\" & "a.txt" gives "C:\data\\a.txt", which
-                ' becomes "C:\data\a.txt".
-                FileName = FileName.Replace("\\", "\")
+                ' Path.Combine adds no doubled separator when strDirectory ends in a
+                ' backslash. For example, "C:\data\" and "a.txt" give "C:\data\a.txt".
+                Dim FileName As String = System.IO.Path.Combine(strDirectory, lvItem.Text)
                 ' Create an array of the filename
                 count += 1
                 strArray(count) = FileName
@@ -66,7 +64,7 @@ Public Class FileListView
         End If
     End Sub
     Private Sub ShowFilesNoUpdatestrDirectory()
-        Dim myDirectory As String = strDirectory.Replace("\\", "\")
+        Dim myDirectory As String = strDirectory
         If My.Computer.FileSystem.DirectoryExists(myDirectory) Then FileSystemWatcher1.Path = myDirectory
         Items.Clear()
         Dim lSmall As ImageList = New ImageList
@@ -115,9 +113,13 @@ Public Class FileListView
             Items.Add(ThisItem)
         Next
 
-        ' Each refresh replaces both image lists with new ones.
+        ' Each refresh replaces both image lists with new ones and disposes the old ones.
+        Dim oldSmall As ImageList = SmallImageList
+        Dim oldLarge As ImageList = LargeImageList
         SmallImageList = lSmall
         LargeImageList = lLarge
+        If oldSmall IsNot Nothing Then oldSmall.Dispose()
+        If oldLarge IsNot Nothing Then oldLarge.Dispose()
 
         MyBase.EndUpdate()
     End Sub
