@@ -178,6 +178,7 @@ Module GetFileIconModule
                 End If
                 icon = c_icon.ToBitmap()
         End Select
+        c_icon.Dispose()
 
         Return icon
     End Function
