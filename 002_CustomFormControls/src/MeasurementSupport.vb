@@ -164,7 +164,7 @@ Imports System.IO
         ' The nominal set is read once and then served from the cache. A file is re-read for a
         ' perturbed set, during initialization, or during pre-solution. Perturbed sets are never
         ' cached.
-        If (Not NominalRealMatrixFull Or Not NominalType Or MechanismList1.InitializeFlag Or MechanismList1.PreSolutionFlag) Then
+        If (Not NominalRealMatrixFull OrElse Not NominalType OrElse (Not MechanismList1 Is Nothing AndAlso (MechanismList1.InitializeFlag OrElse MechanismList1.PreSolutionFlag))) Then
             Dim child As XmlElement
             ' The first child of the SubItem is the embedded file description. It becomes the root
             ' of its own document for FileMeasurementSupport.
