@@ -10,7 +10,7 @@ Imports Complex_Number_Class
 Public Module MechanismListModule
     Public Sub ExternalReadInMechanismsFromXML(ByVal RootElement As XmlElement, ByRef MechanismList1 As Complex_Number_Class.MechanismList)
         Dim List As XmlNodeList
-        List = RootElement.GetElementsByTagName("Parameter")
+        List = RootElement.SelectNodes(".//Parameter[not(ancestor::PerturbedSParams)]")
         Dim PM As XmlElement
         Dim Control As XmlElement
         Dim value As String
