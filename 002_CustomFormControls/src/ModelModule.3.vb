@@ -380,7 +380,7 @@ Partial Public Module ModelModule
             ' Checks only set ErrorReport; the loop still runs on the bad values. A later failing
             ' check replaces the earlier message.
             If d_cent >= D_outer Then MechanismList1.ErrorReport = "Coaxial transmission line outer conductor smaller than inner conductor"
-            If (e >= D_outer - d_cent) Then MechanismList1.ErrorReport = "Coaxial tranmission line offset larger than spacing between conductors"
+            If (2.0 * e >= D_outer - d_cent) Then MechanismList1.ErrorReport = "Coaxial tranmission line offset larger than spacing between conductors"
 
             For i As Integer = 1 To MechanismList1.FrequencyList.NRows
 
@@ -632,7 +632,7 @@ Partial Public Module ModelModule
             Dim L2 As Double = Z * (1.0 + dX) / 2.0     ' Length of the gap at port 2
             Dim μ0 As Double = PI * 4.0E-07                 ' Permeability of free space (units of Volts*sec/(Amp*m)
             If d_cent >= D_outer Then MechanismList1.ErrorReport = "Coaxial transmission line outer conductor smaller than inner conductor"
-            If (e_ >= D_outer - d_cent) Then MechanismList1.ErrorReport = "Coaxial tranmission line offset larger than spacing between conductors"
+            If (2.0 * e_ >= D_outer - d_cent) Then MechanismList1.ErrorReport = "Coaxial tranmission line offset larger than spacing between conductors"
             Dim f As Double
 
             For i As Integer = 1 To MechanismList1.FrequencyList.NRows
