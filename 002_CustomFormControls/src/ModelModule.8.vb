@@ -388,10 +388,10 @@ Partial Public Module ModelModule
             ' For the width-offset model, a/λ0 must lie between 0.55 and 1.02; rows in between are
             ' not checked.
             If a > 1.02 * Lambda0_Meters(SParams.Element(SParams.NRows, 1)) Then
-                MechanismList1.ErrorReport = "Frequency is too low to calculate H-plane offset accurately."
+                MechanismList1.ErrorReport = "Frequency is too high to calculate H-plane offset accurately."
             End If
             If a < 0.55 * Lambda0_Meters(SParams.Element(1, 1)) Then
-                MechanismList1.ErrorReport = "Frequency is too high to calculate H-plane offset accurately."
+                MechanismList1.ErrorReport = "Frequency is too low to calculate H-plane offset accurately."
             End If
             ' dphA10 is in degrees, so the limit here is 6 degrees.
             If modComplexFunctions.Abs(dphA10) > 6 Then
@@ -668,10 +668,10 @@ Partial Public Module ModelModule
                 MechanismList1.ErrorReport = "H-plane offset of " & dxD.ToString & " is too large compared to waveguide height of " & a.ToString & " to give accurate results."
             End If
             If a > 1.02 * Lambda0_Meters(SParams.Element(SParams.NRows, 1)) Then
-                MechanismList1.ErrorReport = "Frequency is too low to calculate H-plane offset accurately."
+                MechanismList1.ErrorReport = "Frequency is too high to calculate H-plane offset accurately."
             End If
             If a < 0.55 * Lambda0_Meters(SParams.Element(1, 1)) Then
-                MechanismList1.ErrorReport = "Frequency is too high to calculate H-plane offset accurately."
+                MechanismList1.ErrorReport = "Frequency is too low to calculate H-plane offset accurately."
             End If
             If modComplexFunctions.Abs(dphA10) > 6 Then
                 MechanismList1.ErrorReport = "Angle is too high to calculate angle offset accurately."
