@@ -240,11 +240,11 @@ Partial Public Module ModelModule
             Dim Determinant As Complex
             For Index As Integer = 1 To MechanismList1.FrequencyList.NRows
                 ' Frequency is converted from GHz to Hz (times 1e9) and capacitance from pF to F
-                ' (times 1e-12). For example, 1 pF at 1 GHz gives an imaginary part of about
-                ' 0.00628.
-                Dim Y1 As New Complex(G1 * 50, 2 * Math.PI * MechanismList1.FrequencyList(Index, 1) * 1.0E+9 * C1_pF * 1.0E-12)
-                Dim Y2 As New Complex(G2 * 50, 2 * Math.PI * MechanismList1.FrequencyList(Index, 1) * 1.0E+9 * C2_pF * 1.0E-12)
-                Dim Y3 As New Complex(G3 * 50, 2 * Math.PI * MechanismList1.FrequencyList(Index, 1) * 1.0E+9 * C3_pF * 1.0E-12)
+                ' (times 1e-12). Both parts are normalised to 50 ohm, so 1 pF at 1 GHz gives an
+                ' imaginary part of about 0.314.
+                Dim Y1 As New Complex(G1 * 50, 2 * Math.PI * MechanismList1.FrequencyList(Index, 1) * 1.0E+9 * C1_pF * 1.0E-12 * 50)
+                Dim Y2 As New Complex(G2 * 50, 2 * Math.PI * MechanismList1.FrequencyList(Index, 1) * 1.0E+9 * C2_pF * 1.0E-12 * 50)
+                Dim Y3 As New Complex(G3 * 50, 2 * Math.PI * MechanismList1.FrequencyList(Index, 1) * 1.0E+9 * C3_pF * 1.0E-12 * 50)
                 ' With A = [[Y11, -Y3], [-Y3, Y22]], the lines below give S = 2*inverse(A) - I. A
                 ' zero determinant divides by zero.
                 Y11 = toComplex(2, 0) + Y1 + Y3
