@@ -71,6 +71,9 @@ Partial Public Module PostProcessorModule
                         Next
                         If Me.myForcedValuesCount = 0 Then
                             MsgBox("Error: No mechanisms were set up to be forced. Cannot do optimization.", MsgBoxStyle.Exclamation, "Fit Measured Data")
+                            MechanismList1.ErrorReport = "No mechanisms were set up to be forced. Cannot do optimization."
+                            MechanismList1.FatalError = True
+                            Return ToArray(New RealMatrix(myRealMatrix0.NRows, 9, ""))
                         End If
                         ' These four arrays share one index, which is the order in which
                         ' forced mechanisms appear in the model list.
