@@ -291,7 +291,7 @@ Partial Public Module PostProcessorModule
 
     'This subroutine replaces the Calibration sections of a multiport file with new values  
     Private Sub UpdateMDM(ByVal FileNameIn As String, ByVal FileNameOut As String, ByRef Calibration_S4P As RealMatrix, ByRef SwitchTerms As RealMatrix)
-        Dim StrReader As New IO.StreamReader(FileNameIn)
+        Using StrReader As New IO.StreamReader(FileNameIn)
         Dim FirstLine As Boolean = True
         Dim StringLine As String
         Dim Frequency As Double = 0
@@ -392,6 +392,7 @@ Partial Public Module PostProcessorModule
 
             End If
         End While
+        End Using
 
     End Sub
 
