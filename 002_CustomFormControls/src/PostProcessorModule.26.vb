@@ -81,7 +81,7 @@ Partial Public Module PostProcessorModule
                 "S22 measurement in PELSALIO format (.complex)", _
                     "Normalized distribution for |Gam|B", _
                     "Normalized distribution for long-term |Gam|A", _
-                    "Normalized distribution for short-term arg(Gam)A", _
+                    "Normalized distribution for short-term |Gam|A", _
                     "Normalized distribution for arg(Gam)B", _
                     "Normalized distribution for long-term arg(Gam)A", _
                     "Normalized distribution for short-term arg(Gam)A"}
