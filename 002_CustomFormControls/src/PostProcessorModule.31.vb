@@ -104,7 +104,7 @@ Partial Public Module PostProcessorModule
             T1 = MultipleModelInput(0).getSParams(MechanismList1)
 
             ' Nine columns means one frequency column plus real and imaginary parts of the four
-            ' 2x2 entries. A failed check only sets ErrorReport; processing still goes on.
+            ' 2x2 entries. A failed column check only sets ErrorReport; processing still goes on.
             If OSL1.NCols <> 9 Then
                 MechanismList1.ErrorReport = "The first input to the Post Processor was not a 2x2 scattering-parameter matrix"
             End If
@@ -126,6 +126,10 @@ Partial Public Module PostProcessorModule
             End If
             If T1.NRows <> OSL1.NRows Then
                 MechanismList1.ErrorReport = "The transistor data input to the Post Processor does not have the same number of rows"
+            End If
+            If OSL2.NRows < OSL1.NRows OrElse OSL3.NRows < OSL1.NRows OrElse T1.NRows < OSL1.NRows Then
+                MechanismList1.FatalError = True
+                Return ToArray(T1)
             End If
             ' Frequencies must match exactly, since there is no tolerance, and every input is
             ' indexed by the first standard's row count.
@@ -221,7 +225,7 @@ Partial Public Module PostProcessorModule
                     Case 4 'short-z
                         SE_PAD_x2_ZMatrix = ZFromS(OSL2_SMatrix)
                         SE_Corrected_Transistor_ZMatrix = T1_ZMatrix - SE_PAD_x2_ZMatrix
-                        SE_Corrected_Transistor_SMatrix = SFromY(SE_Corrected_Transistor_ZMatrix)
+                        SE_Corrected_Transistor_SMatrix = SFromZ(SE_Corrected_Transistor_ZMatrix)
                         SE_Corrected_Transistor_YMatrix = YFromS(SE_Corrected_Transistor_SMatrix)
                     Case Else 'don't extract
                         ' The transistor S-parameters pass through unchanged. Y is still computed
