@@ -107,9 +107,12 @@ Partial Public Module PostProcessorModule
                         ' and a DoEvents.
                         sw.Close()
                         fileFormat = "TEXT"
-                        vsaMeas.Input.Recording.RecallFile(fname, fileFormat)
-                        System.Windows.Forms.Application.DoEvents()
-                        My.Computer.FileSystem.DeleteFile(fname)
+                        Try
+                            vsaMeas.Input.Recording.RecallFile(fname, fileFormat)
+                            System.Windows.Forms.Application.DoEvents()
+                        Finally
+                            My.Computer.FileSystem.DeleteFile(fname)
+                        End Try
                         Dim tmp As Integer
                         tmp = 0
                         ' Up to three measurement passes run, and another pass starts only while
@@ -302,11 +305,11 @@ Partial Public Module PostProcessorModule
             ' getResultExtension returns "" until this method has run.
             myExtension = LowFrequencyData.DataType
             ' A column mismatch only records a message without setting FatalError. The merge still
-            ' runs with the low-frequency file's column count.
+            ' runs with the smaller of the two files' column counts.
             If LowFrequencyData.NCols <> HighFrequencyData.NCols Then
                 MechanismList1.ErrorReport = "The number of columns in the two files do not agree."
             End If
-            Dim NumberColumns As Integer = LowFrequencyData.NCols
+            Dim NumberColumns As Integer = Min(LowFrequencyData.NCols, HighFrequencyData.NCols)
             Dim Value As New RealMatrix(MechanismList1.FrequencyList.NRows, NumberColumns, "")
             Value.DataType = LowFrequencyData.DataType
             ' Column 1 is the frequency list itself, so data columns start at 2.
