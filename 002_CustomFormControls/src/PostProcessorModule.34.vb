@@ -129,9 +129,6 @@ Partial Public Module PostProcessorModule
             AppendAllText(path & "data\" & CiTiFileName, "END" & vbNewLine)
 
             Dim CleanADS As Boolean = False
-            ' Shell waits for RunADS.cmd to exit for at most 10000 ms. That does not mean the
-            ' simulation is done; dummy.txt is the completion signal.
-            Shell(path & "RunADS.cmd", AppWinStyle.MinimizedNoFocus, True, 10000)
             If My.Computer.FileSystem.FileExists(path & "data\" & "dummy.txt") Then
                 Delete(path & "data\" & "dummy.txt")
             End If
@@ -139,6 +136,9 @@ Partial Public Module PostProcessorModule
             If My.Computer.FileSystem.FileExists(path & "data\" & "Model_variables.txt") Then
                 Delete(path & "data\" & "Model_variables.txt")
             End If
+            ' Shell waits for RunADS.cmd to exit for at most 10000 ms. That does not mean the
+            ' simulation is done; dummy.txt is the completion signal.
+            Shell(path & "RunADS.cmd", AppWinStyle.MinimizedNoFocus, True, 10000)
 
 
             ' This loop has no time limit. It ends only when dummy.txt exists, and DoEvents keeps
@@ -328,6 +328,11 @@ Partial Public Module PostProcessorModule
             ' the mechanism list and a 1x2 placeholder matrix is returned.
             If Not wFilesNumber >= 1 Or Not wFilesNumber <= 20 Then
                 MechanismList1.ErrorReport = "The number of wave files must be between 1 and 20!"
+                MechanismList1.FatalError = True
+                Return ToArray(New RealMatrix(1, 2))
+            End If
+            If wFilesNumber > MechValues.Length - 1 Then
+                MechanismList1.ErrorReport = "The number of wave files exceeds the number of wave file inputs!"
                 MechanismList1.FatalError = True
                 Return ToArray(New RealMatrix(1, 2))
             End If
