@@ -127,10 +127,12 @@ Partial Public Module PostProcessorModule
         End Property
         ReadOnly Property setFrequencyList() As Integer
             Get
-                ' This maps the pull-down index onto the request code. Selection 0 gives -2,
-                ' selection 1 gives -1, selection 2 ("MatLab input 1") gives 0, and so on. Any
-                ' selection below 0 is clamped to -2.
-                Dim result As Integer = myPullDownSelection1 - 2
+                ' This maps the pull-down index onto the request code. Selection 0 gives -2 and
+                ' selection 1 gives -1. From selection 2 ("MatLab input 1") on, the code is the
+                ' input's index in getNameList, so "MatLab input 1" gives 2. Any selection below
+                ' 0 is clamped to -2.
+                Dim result As Integer = myPullDownSelection1
+                If result < 2 Then result = result - 2
                 If result < -2 Then result = -2
                 Return result
                 'This post processor will ask Excitation and Output modules for a frequency list
@@ -164,7 +166,7 @@ Partial Public Module PostProcessorModule
             Get
                 ' The position of each entry is the pull-down index that setFrequencyList shifts
                 ' by 2.
-                Return {"Multiple-input list sets default frequencies", "Run>Set frequencies pull-down sets default frequencies", "MatLab input 1 sets default frequencies", "MatLab input 2 sets default frequencies", "MatLab input 3 sets default frequencies", "MatLab input 4 sets default frequencies", "MatLab input 5 sets default frequencies", "MatLab input 6 sets default frequencies", "MatLab input 7 sets default frequencies", "MatLab input 8 sets default frequencies", "MatLab input 10 sets default frequencies"}
+                Return {"Multiple-input list sets default frequencies", "Run>Set frequencies pull-down sets default frequencies", "MatLab input 1 sets default frequencies", "MatLab input 2 sets default frequencies", "MatLab input 3 sets default frequencies", "MatLab input 4 sets default frequencies", "MatLab input 5 sets default frequencies", "MatLab input 6 sets default frequencies", "MatLab input 7 sets default frequencies", "MatLab input 8 sets default frequencies", "MatLab input 9 sets default frequencies", "MatLab input 10 sets default frequencies"}
                 'There are three pull down menus.  This function returns a vector of three
                 'vectors, one for each string to put in each pull down menu.  If a vector
                 'is of dimension zero, i.e., {}, no pull down menu is shown.
@@ -400,10 +402,10 @@ Partial Public Module PostProcessorModule
             For ifreq = 1 To 10
                 'MatLab indexing starts from 1 to N
                 ParameterList.Element(ifreq, 1) = ifreq
-                If ifreq >= 3 Then
+                If ifreq >= 1 Then
                     ' Row n takes MechValues(n + 1). For example, row 3 reads MechValues(4), which
-                    ' is the port named "MatLab input 3" in getNameList. Rows 1 and 2 only get
-                    ' their index in column 1.
+                    ' is the port named "MatLab input 3" in getNameList. Every row from 1 to 10
+                    ' reads its input.
                     OutWMatrix1 = MechValues(ifreq + 1).getSParams(MechanismList1)
                     ' With no DataType the input is a scalar, stored in column 2 of its row.
                     ' Otherwise the whole matrix is written to its own file, and that row's column
