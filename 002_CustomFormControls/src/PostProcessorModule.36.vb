@@ -179,6 +179,9 @@ Partial Public Module PostProcessorModule
                     For i = 0 To Count_variables - 1
                         If Mat1_variables_NRows <> Mat1_variables(i).NRows Then
                             MsgBox("Error: All variable lists must be of the same length!", MsgBoxStyle.Critical, "Run ADS Improved")
+                            MechanismList1.ErrorReport = "All variable lists must be of the same length"
+                            MechanismList1.FatalError = True
+                            Return ToArray(m1Matrix)
                         End If
                     Next
                 End If
