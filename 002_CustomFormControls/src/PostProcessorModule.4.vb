@@ -57,6 +57,8 @@ Partial Public Module PostProcessorModule
                indexHigh = i
             End If
          Next
+         If index0 = 0 Then index0 = 1
+         If indexLow = 0 Then indexLow = 1
          ' The window must hold at least three rows. Otherwise the input is returned unchanged
          ' with FatalError set.
          If indexHigh - indexLow < 2 Then
@@ -405,15 +407,15 @@ Partial Public Module PostProcessorModule
                            Complex_Number_Class.modComplexFunctions.toComplex(1, 0)
                         ' This is the deviation of this block's value at the fundamental from the
                         ' first block's value, so in the first block it is always zero.
-                        LHS.Element(intBlocks + 1, 2) = _
+                        LHS.Element(intBlocks + 1, 2 * intFreq2 + 2) = _
                            Complex_Number_Class.modComplexFunctions.toComplex( _
                               inMat.Element(intFreq3, intPort1 * 2), inMat.Element(intFreq3, intPort1 * 2 + 1)) - inCMat0.Element(intFund0(intFreq2) + 1, 1)
-                        LHS.Element(intBlocks + 1, 3) = _
-                           Complex_Number_Class.modComplexFunctions.Conj(LHS.Element(intBlocks + 1, 2))
+                        LHS.Element(intBlocks + 1, 2 * intFreq2 + 3) = _
+                           Complex_Number_Class.modComplexFunctions.Conj(LHS.Element(intBlocks + 1, 2 * intFreq2 + 2))
                      Next intFreq2
                      RHS.Element(intBlocks + 1, 1) = _
                            Complex_Number_Class.modComplexFunctions.toComplex( _
-                              inMat.Element(intFreq1, intPort0 * 2 + 2), inMat.Element(intFreq1, intPort0 * 2 + 3))
+                              inMat.Element(intFreq1, intPort0 * 2), inMat.Element(intFreq1, intPort0 * 2 + 1))
                   Next intBlocks
 
                   ' This is the normal-equation least-squares solution (Aᴴ·A)⁻¹·Aᴴ·b. Aᴴ·A is
