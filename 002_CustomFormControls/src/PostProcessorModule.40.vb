@@ -102,7 +102,7 @@ Partial Public Module PostProcessorModule
             '------Calculate offsets for both pos and neg branches
             Dim TopOffset As Double = 0
             Dim BotOffset As Double = 0
-            For I = 1 To NStat + 1
+            For I = 1 To NStat
                 TopOffset = TopOffset + TopRawVect(I, 1)
                 BotOffset = BotOffset + BotRawVect(I, 1)
             Next
