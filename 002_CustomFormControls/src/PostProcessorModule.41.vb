@@ -327,13 +327,14 @@ Partial Public Module PostProcessorModule
                         End If
                     Next
                 Case 1
+                    If FirstMeasSampleIndex < 1 Then FirstMeasSampleIndex = 1
                     FindConstellation(MeasuredBasebandComplex, FirstMeasSampleIndex, SampsPerSym, nSyms, SamplesNeeded, MinSigma, CenterReal, CenterImag)
             End Select
             ' The counts listed here pass silently, and any other count warns. It is shown only on
             ' the first call.
             If First Then
                 Select Case SamplesNeeded
-                    Case 2, 4, 8, 16, 64, 128
+                    Case 2, 4, 8, 16, 32, 64, 128
                     Case Else
                         MsgBox("Warning: " & SamplesNeeded.ToString & " constellation points detected. This may indicate that sampling times are incorrect.", MsgBoxStyle.Information, "PELSALIO Standard EVM Algorithm")
                 End Select
