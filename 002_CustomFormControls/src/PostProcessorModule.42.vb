@@ -100,6 +100,10 @@ Partial Public Module PostProcessorModule
             X_IQ(0) = SampledVector.Element(1, 1).Re
             Y_IQ(0) = SampledVector.Element(1, 1).Im
             NConstellationPoints = 1
+            If X_IQ(0) ^ 2 + Y_IQ(0) ^ 2 > XConstMax ^ 2 + YConstMax ^ 2 Then
+                XConstMax = X_IQ(0)
+                YConstMax = Y_IQ(0)
+            End If
             Residuals = 0
             For kSampleTime = 2 To SampledVector.NRows
                 Dim PointMatch As Boolean = False
@@ -262,6 +266,7 @@ Partial Public Module PostProcessorModule
                 ' This is the phase error before any alignment; it is used only in the First
                 ' diagnostic plot.
                 PhaseDifference4(kFrequency, 1) = Arg(Measured(kFrequency, 1) * Conj(Ideal(kFrequency, 1)))
+                Mag4(kFrequency, 1) = Abs(Ideal(kFrequency, 1))
             Next
             PhaseDifference4 = UnWrapSpecial(PhaseDifference4, Mag4)
 
