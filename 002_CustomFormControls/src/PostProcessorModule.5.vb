@@ -269,11 +269,11 @@ Partial Public Module PostProcessorModule
                                 Hamming = 1.0
                             End If
                         Else
-                            ' Option 3 uses the unsquared sinc and zeroes every row within 0.75 of
+                            ' Option 3 uses the squared sinc and zeroes every row within 0.75 of
                             ' the centre index. With 5 rows only row 3 is zeroed. With 6 rows the
                             ' centre is 3.5, so rows 3 and 4 are both zeroed.
                             If (X_2Value <> 0) And (Math.Abs(i - (NumberOfFrequencies + 1) / 2) > 0.75) Then
-                                Hamming = (Math.Sin(X_2Value) / X_2Value)
+                                Hamming = (Math.Sin(X_2Value) / X_2Value) * (Math.Sin(X_2Value) / X_2Value)
                             Else
                                 Hamming = 0
                             End If
