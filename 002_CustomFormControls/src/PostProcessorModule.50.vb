@@ -266,40 +266,40 @@ Partial Public Module PostProcessorModule
             If myNumberFitFunctionS >= 2 Then
                 Select Case myPullDownSelection2
                     Case -1, 0, 1, 2
-                        BasisFct.VectorRealPart(numbasisfct + 1) = IndexMatrix3.Vector(2)
-                        BasisFct.VectorImagPart(numbasisfct + 1) = IndexMatrix3.Vector(3)
+                        BasisFct.VectorRealPart(numbasisfct + 2) = IndexMatrix3.Vector(2)
+                        BasisFct.VectorImagPart(numbasisfct + 2) = IndexMatrix3.Vector(3)
                     Case 3
-                        BasisFct.VectorRealPart(numbasisfct + 1) = IndexMatrix3.Vector(2)
+                        BasisFct.VectorRealPart(numbasisfct + 2) = IndexMatrix3.Vector(2)
                     Case 4
-                        BasisFct.VectorImagPart(numbasisfct + 1) = IndexMatrix3.Vector(3)
+                        BasisFct.VectorImagPart(numbasisfct + 2) = IndexMatrix3.Vector(3)
                     Case 5
-                        BasisFct.VectorRealPart(numbasisfct + 1) = IndexMatrix3.Vector(2)
+                        BasisFct.VectorRealPart(numbasisfct + 2) = IndexMatrix3.Vector(2)
                 End Select
             End If
             If myNumberFitFunctionS >= 3 Then
                 Select Case myPullDownSelection2
                     Case -1, 0, 1, 2
-                        BasisFct.VectorRealPart(numbasisfct + 1) = IndexMatrix4.Vector(2)
-                        BasisFct.VectorImagPart(numbasisfct + 1) = IndexMatrix4.Vector(3)
+                        BasisFct.VectorRealPart(numbasisfct + 3) = IndexMatrix4.Vector(2)
+                        BasisFct.VectorImagPart(numbasisfct + 3) = IndexMatrix4.Vector(3)
                     Case 3
-                        BasisFct.VectorRealPart(numbasisfct + 1) = IndexMatrix4.Vector(2)
+                        BasisFct.VectorRealPart(numbasisfct + 3) = IndexMatrix4.Vector(2)
                     Case 4
-                        BasisFct.VectorImagPart(numbasisfct + 1) = IndexMatrix4.Vector(3)
+                        BasisFct.VectorImagPart(numbasisfct + 3) = IndexMatrix4.Vector(3)
                     Case 5
-                        BasisFct.VectorRealPart(numbasisfct + 1) = IndexMatrix4.Vector(2)
+                        BasisFct.VectorRealPart(numbasisfct + 3) = IndexMatrix4.Vector(2)
                 End Select
             End If
             If myNumberFitFunctionS >= 4 Then
                 Select Case myPullDownSelection2
                     Case -1, 0, 1, 2
-                        BasisFct.VectorRealPart(numbasisfct + 1) = IndexMatrix5.Vector(2)
-                        BasisFct.VectorImagPart(numbasisfct + 1) = IndexMatrix5.Vector(3)
+                        BasisFct.VectorRealPart(numbasisfct + 4) = IndexMatrix5.Vector(2)
+                        BasisFct.VectorImagPart(numbasisfct + 4) = IndexMatrix5.Vector(3)
                     Case 3
-                        BasisFct.VectorRealPart(numbasisfct + 1) = IndexMatrix5.Vector(2)
+                        BasisFct.VectorRealPart(numbasisfct + 4) = IndexMatrix5.Vector(2)
                     Case 4
-                        BasisFct.VectorImagPart(numbasisfct + 1) = IndexMatrix5.Vector(3)
+                        BasisFct.VectorImagPart(numbasisfct + 4) = IndexMatrix5.Vector(3)
                     Case 5
-                        BasisFct.VectorRealPart(numbasisfct + 1) = IndexMatrix5.Vector(2)
+                        BasisFct.VectorRealPart(numbasisfct + 4) = IndexMatrix5.Vector(2)
                 End Select
             End If
 
