@@ -698,7 +698,7 @@ Partial Public Module PostProcessorModule
         End Property
         Public ReadOnly Property setFrequencyList() As Integer
             Get
-                Return 0 'first input
+                Return 3 'VNA calibration error box
             End Get
         End Property
         Public ReadOnly Property setTimeList() As Integer
