@@ -234,7 +234,7 @@ Partial Public Module PostProcessorModule
                         r = Math.Sqrt(AntennaPositions(n).Element(mf, 2) ^ 2 + AntennaPositions(n).Element(mf, 3) ^ 2 + AntennaPositions(n).Element(mf, 4) ^ 2)
                         rv.Element(n, 1) = r
                         If r > rmax Then rmax = r
-                        If n = 1 Then rmin = r
+                        If rmin = 0 Then rmin = r
                         If r < rmin Then rmin = r
                         ' Dividing by the spherical wave e^(-j·k0·r)/r leaves a coefficient that
                         ' should vary slowly with r, which is what the basis functions fit.
