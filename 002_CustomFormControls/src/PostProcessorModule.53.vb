@@ -208,7 +208,7 @@ Partial Public Module PostProcessorModule
 
 
         ''' <summary>
-        ''' Residual = sum over sets of |S21fac(i)*w(i)*Sum_j q(j)/(r(i)-r_offset)^(j-1) -
+        ''' Residual = sum over positive-weight sets of |S21fac(i)*w(i)*Sum_j q(j)/(r(i)-r_offset)^(j-1) -
         ''' S21(i)|^2, where w is InWeights column 2. The series term j = 1 is the constant q(1).
         ''' Any r(i) equal to r_offset makes a term divide by zero.
         ''' </summary>
@@ -217,6 +217,7 @@ Partial Public Module PostProcessorModule
             Dim Residual As Double = 0.0
             Dim sum As Complex
             For i As Integer = 1 To NMeasurementSets
+                If Not (InWeights.Element(i, 2) > 0) Then Continue For
                 sum = 0 + j * 0
                 For jj As Integer = 1 To q.NRows
                     sum += q.Element(jj, 1) * toComplex(1.0 / ((r_track.Element(i, 1) - r_offset) ^ (jj - 1)), 0)
@@ -257,8 +258,9 @@ Partial Public Module PostProcessorModule
                                   BeamWidth_AUT_Rx, BeamWidth_AUT_Ry, BeamWidth_probe_Rx, BeamWidth_probe_Ry, Cable_phase_per_m, W, S21fac, sortIndicesGated)
             SeriesFit(InWeights, r_track, NMeasurementSets, paramIndex, freqIndex, r_offset, q, S21, S21fac)
             fx2 = CalcResidualL2(NMeasurementSets, r_track, r_offset, k0, q, S21, S21fac, InWeights)
-            ' When r_min equals r_max, only the single fit above runs. Residual is assigned only
-            ' inside this branch.
+            Residual = fx2
+            ' When r_min equals r_max, only the single fit above runs. Otherwise Residual is
+            ' reassigned inside this branch.
             If r_min <> r_max Then
                 count = 0
                 ' Stops when half the bracket width is at most dr or after maxNumits steps. Each
@@ -437,6 +439,7 @@ Partial Public Module PostProcessorModule
         End Sub
         Public Sub setupRAndS21(ByVal NMeasurementSets As Integer, ByRef InWeights As RealMatrix, ByRef r_track As RealMatrix, ByVal f As Integer, ByRef r_min As Double, ByRef r_max As Double, ByRef S21 As ComplexMatrix)
             Dim r As Double
+            Dim rSeeded As Boolean = False
             'first generate r_track list, r_min,r_max
 
             For i = 1 To NMeasurementSets
@@ -445,9 +448,10 @@ Partial Public Module PostProcessorModule
                     r = Math.sqrt(AntennaPositions(i).Element(f, 2) ^ 2 + AntennaPositions(i).Element(f, 3) ^ 2 + AntennaPositions(i).Element(f, 4) ^ 2)
 
                     r_track.Element(i, 1) = r
-                    If i = 1 Then
+                    If Not rSeeded Then
                         r_min = r
                         r_max = r
+                        rSeeded = True
                     End If
                     If r > r_max Then
                         r_max = r
