@@ -135,11 +135,11 @@ Partial Public Module PostProcessorModule
                             End If
                             If InStr(currentRow(0), "#") = 0 And currentRow(0).Length > 0 And CurrentFreqIndex > 0 Then
                                 CurrentMeasureSet = CurrentMeasureSet + 1
-                                SParameters(CurrentMeasureSet).Element(CurrentFreqIndex, 2) = CDblFromText(currentRow(2))
-                                SParameters(CurrentMeasureSet).Element(CurrentFreqIndex, 4) = CDblFromText(currentRow(3))
-                                SParameters(CurrentMeasureSet).Element(CurrentFreqIndex, 3) = CDblFromText(currentRow(2))
+                                SParameters(CurrentMeasureSet).Element(CurrentFreqIndex, 4) = CDblFromText(currentRow(2))
                                 SParameters(CurrentMeasureSet).Element(CurrentFreqIndex, 5) = CDblFromText(currentRow(3))
-                                If currentRow.Length > 34 Then
+                                SParameters(CurrentMeasureSet).Element(CurrentFreqIndex, 6) = CDblFromText(currentRow(2))
+                                SParameters(CurrentMeasureSet).Element(CurrentFreqIndex, 7) = CDblFromText(currentRow(3))
+                                If currentRow.Length > 47 Then
                                     SParameters(CurrentMeasureSet).Element(CurrentFreqIndex, 2) = CDblFromText(currentRow(40))
                                     SParameters(CurrentMeasureSet).Element(CurrentFreqIndex, 3) = CDblFromText(currentRow(41))
                                     SParameters(CurrentMeasureSet).Element(CurrentFreqIndex, 4) = CDblFromText(currentRow(42))
