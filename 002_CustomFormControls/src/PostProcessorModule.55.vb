@@ -323,9 +323,9 @@ Partial Public Module PostProcessorModule
             ' Inputs 6-8 are taken together: when the first is absent, none of them is read.
             If MechValues(6) Is Nothing Then
 
-                inputL1L2 = New RealMatrix(1, 2, "")
-                inputS1S2 = New RealMatrix(1, 2, "")
-                inputL2L1 = New RealMatrix(1, 2, "")
+                inputL1L2 = New RealMatrix(SP1.NRows, 2, "")
+                inputS1S2 = New RealMatrix(SP1.NRows, 2, "")
+                inputL2L1 = New RealMatrix(SP1.NRows, 2, "")
                 inputL1L2.Element(1, 1) = 1
                 inputS1S2.Element(1, 1) = 1
                 inputL2L1.Element(1, 1) = 1
