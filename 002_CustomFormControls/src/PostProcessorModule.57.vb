@@ -234,9 +234,9 @@ Partial Public Module PostProcessorModule
                 For c = 2 To 3
                     sParameterWeights.Element(d, c) = sParamsDCFile.Element(d + Me.mMin - 1, c)
 
-                    ' useOnes stays True only when every weight in columns 2 and 3 is negative. In
+                    ' useOnes stays True only when no weight in columns 2 and 3 is positive. In
                     ' that case column 2 is then set to 1 for all rows.
-                    If sParameterWeights.Element(d, c) >= 0.0 Then
+                    If sParameterWeights.Element(d, c) > 0.0 Then
                         useOnes = False
                     End If
 
