@@ -194,7 +194,7 @@ Partial Public Module PostProcessorModule
             Get
                 ' NCalibrationCouplingTerms is 0 until FindCouplingTermIndices has run. Two-port
                 ' example: 4 terms and 6 inputs give 2·(6 − 4) = 4.
-                Return 2 * (NumberMultipleModelInput - NCalibrationCouplingTerms)
+                Return 2 * (NumberMultipleModelInput * NSParCouplingTerms - NCalibrationCouplingTerms)
             End Get
         End Property
         ReadOnly Property NumberOfResidualParameters(ByVal NumberMultipleModelInput As Integer) As Integer
@@ -341,10 +341,10 @@ Partial Public Module PostProcessorModule
 
         ReadOnly Property GetOutputNames() As String()
             Get
-                ' Upper bound is myNumberSParamCouplingMeasurements, so the array has that count
-                ' plus one slots. Slot 0 names the coupling model, slots 1..myNumberDUTs name the
-                ' corrected DUTs, and any other slots stay Nothing.
-                Dim ReturnArray(myNumberSParamCouplingMeasurements) As String
+                ' Upper bound is the larger of myNumberSParamCouplingMeasurements and myNumberDUTs,
+                ' so the array has that count plus one slots. Slot 0 names the coupling model, slots
+                ' 1..myNumberDUTs name the corrected DUTs, and any other slots stay Nothing.
+                Dim ReturnArray(Max(myNumberSParamCouplingMeasurements, myNumberDUTs)) As String
                 ReturnArray(0) = "\CouplingCorrection"
                 If myNumberDUTs > 0 Then
                     For n = 1 To myNumberDUTs
