@@ -228,8 +228,12 @@ Partial Public Module PostProcessorModule
             variables.Element(11, 2) = (tpeak)
             ' t01 is centred on the first peak found by the flag33 scan, and tp01 on the global
             ' maximum.
-            t01 = PeakCenter(kt2, TDRTime, TDRpower)
-            tp01 = PeakCenter(kt0, TDRTime, TDRpower)
+            If kt2 > 0 Then
+                t01 = PeakCenter(kt2, TDRTime, TDRpower)
+            End If
+            If kt0 > 0 Then
+                tp01 = PeakCenter(kt0, TDRTime, TDRpower)
+            End If
             variables.Element(12, 1) = 12
             variables.Element(12, 2) = (tp1 - t01)
             variables.Element(13, 1) = 13
