@@ -119,8 +119,8 @@ Partial Public Module PostProcessorModule
                                         Next
                                         a = S * b
                                         For index As Integer = 1 To NPorts
-                                            myRealMatrix.Element(FrequencyCounter, (KK - 1) + 2 * index) = myRealMatrix.Element(FrequencyCounter, (KK - 1) + 2 * index) + MonteCarloScale * myParameterValues(MechanismCounter - 1) * Sqrt(dof_factor) * a.Element(index, 1).Re
-                                            myRealMatrix.Element(FrequencyCounter, (KK - 1) + 2 * index + 1) = myRealMatrix.Element(FrequencyCounter, (KK - 1) + 2 * index + 1) + MonteCarloScale * myParameterValues(MechanismCounter - 1) * Sqrt(dof_factor) * a.Element(index, 1).Im
+                                            myRealMatrix.Element(FrequencyCounter, (KK - 1) + 2 * index) = myRealMatrix.Element(FrequencyCounter, (KK - 1) + 2 * index) + a.Element(index, 1).Re
+                                            myRealMatrix.Element(FrequencyCounter, (KK - 1) + 2 * index + 1) = myRealMatrix.Element(FrequencyCounter, (KK - 1) + 2 * index + 1) + a.Element(index, 1).Im
                                         Next
 
                                     Next
@@ -576,7 +576,7 @@ Partial Public Module PostProcessorModule
                                                  "This post processor also supports connectorized outputs. In this case, " & _
                                                  "you should use the left-most pull-down menu to calculate the reflection coefficient at the connectorized " & _
                                                  "output port for use in later mismatch corrections."}
-                myDescription(5) = "Written by Jordan Fenwick."
+                myDescription(3) = "Written by Jordan Fenwick."
                 Return myDescription
             End Get
         End Property
