@@ -245,18 +245,18 @@ Partial Public Module PostProcessorModule
                 ' Each column k of the coupler matrix is scaled by that port's termination (VS,
                 ' antenna-side S11, receiver-side S11) and negated. The 1 added to the diagonal
                 ' next gives I - S·Γ.
-                ConvertSLong.Vector(1) = -VS.Element(i, 1) * LSource.SMatrix(i).Vector(1)
-                ConvertSLong.Vector(2) = -LAntennaFixtureLoss.SMatrix(i).Element(1, 1) * LSource.SMatrix(i).Vector(2)
-                ConvertSLong.Vector(3) = -LRcvrFixtureLoss.SMatrix(i).Element(1, 1) * LSource.SMatrix(i).Vector(3)
+                ConvertSLong.Vector(i1) = -VS.Element(i, 1) * LSource.SMatrix(i).Vector(i1)
+                ConvertSLong.Vector(i2) = -LAntennaFixtureLoss.SMatrix(i).Element(1, 1) * LSource.SMatrix(i).Vector(i2)
+                ConvertSLong.Vector(i3) = -LRcvrFixtureLoss.SMatrix(i).Element(1, 1) * LSource.SMatrix(i).Vector(i3)
                 ConvertSLong.Element(1, 1) = 1.0 + ConvertSLong.Element(1, 1)
                 ConvertSLong.Element(2, 2) = 1.0 + ConvertSLong.Element(2, 2)
                 ConvertSLong.Element(3, 3) = 1.0 + ConvertSLong.Element(3, 3)
-                ' Excitation vector: coupler column 2 scaled by the antenna fixture S12.
-                VcrOutNoPreamp = LAntennaFixtureLoss.SMatrix(i).Element(1, 2) * LSource.SMatrix(i).Vector(2)
-                ' Solving (I - S·Γ)·v = b gives the port waves. Element 2 is the wave at the
+                ' Excitation vector: coupler column i2 scaled by the antenna fixture S12.
+                VcrOutNoPreamp = LAntennaFixtureLoss.SMatrix(i).Element(1, 2) * LSource.SMatrix(i).Vector(i2)
+                ' Solving (I - S·Γ)·v = b gives the port waves. Element i2 is the wave at the
                 ' antenna-side port.
                 VCRInNoPreamp = (ConvertSLong ^ -1) * VcrOutNoPreamp
-                VainRcvr = VCRInNoPreamp.Element(2, 1)
+                VainRcvr = VCRInNoPreamp.Element(i2, 1)
                 VAntIn = LAntennaFixtureLoss.SMatrix(i).Element(2, 2) + _
                         LAntennaFixtureLoss.SMatrix(i).Element(2, 1) * VainRcvr
                 RcvrSParams.Element(i, 2) = VAntIn.Re
