@@ -172,7 +172,7 @@ Partial Public Module PostProcessorModule
             ' below a limit, its index keeps this default.
             Dim minFreqIndex As Integer = 1
             Dim maxFreq As Double = CDbl(MechValues(4).MechanismValue(MechanismList1))
-            Dim maxFreqIndex As Integer = EffectiveDielectricConstantWithPhase.NRows
+            Dim maxFreqIndex As Integer = 0
 
             For n = 1 To EffectiveDielectricConstantWithPhase.NRows
                 If EffectiveDielectricConstantWithPhase.Element(n, 1) <= minFreq Then
@@ -183,8 +183,8 @@ Partial Public Module PostProcessorModule
                 End If
             Next
 
-            ' A maxFreq below every row leaves maxFreqIndex at the last row rather than reaching
-            ' this error.
+            ' A maxFreq below every row leaves maxFreqIndex at 0, so it also reaches this
+            ' error.
             If minFreqIndex > maxFreqIndex Then
                 MechanismList1.ErrorReport = "Max frequency must be greater than min frequency."
                 Return toArray(EffectiveDielectricConstantWithPhase)
