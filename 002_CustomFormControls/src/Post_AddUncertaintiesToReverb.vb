@@ -164,6 +164,7 @@ Partial Public Module PostProcessorModule
             Dim MeanReverb As New RealMatrix(MeasuredUncertainty.Vector(1).NRows, NColsUncertainity, ".s2p")
             Dim MeanReverbUncertainty As New RealMatrix(MeasuredUncertainty.Vector(1).NRows, 3, ".complex")
             Dim VarianceReverb As New RealMatrix(MeasuredUncertainty.Vector(1).NRows, 9, ".s2p")
+            Dim TransformedReverb(myReverbData.Count - 1) As RealMatrix
 
             For Count As Integer = 0 To myReverbData.Count - 1
 
@@ -192,6 +193,7 @@ Partial Public Module PostProcessorModule
                 End If
 
                 MeanReverb += TempReverb
+                TransformedReverb(Count) = TempReverb
 
                 For RowCount As Integer = 1 To MeanReverbUncertainty.NRows
                     ' This adds half the summed squared magnitudes of the complex pairs in columns
@@ -227,7 +229,7 @@ Partial Public Module PostProcessorModule
                         ' The variance loop runs inside the column loop. It uses the mean for this
                         ' column, which has just been scaled on the line above, so these two steps
                         ' must stay in this order.
-                        VarianceReverb.Element(RowCount, ColumnCount) = VarianceReverb.Element(RowCount, ColumnCount) + Pow(myReverbData(Count).Element(RowCount, ColumnCount) - MeanReverb.Element(RowCount, ColumnCount), 2)
+                        VarianceReverb.Element(RowCount, ColumnCount) = VarianceReverb.Element(RowCount, ColumnCount) + Pow(TransformedReverb(Count).Element(RowCount, ColumnCount) - MeanReverb.Element(RowCount, ColumnCount), 2)
                     Next
 
                 Next
