@@ -153,6 +153,7 @@ Partial Public Module PostProcessorModule
             If mySParams.NCols <> 33 Then
                 MechanismList1.ErrorReport = "The input was not a 2x2 scattering-parameter matrix"
                 MechanismList1.FatalError = True
+                Return ToArray(mySParams)
             End If
 
             mySParams2 = New Complex_Number_Class.RealMatrix(mySParams.NRows, 9, "")
