@@ -158,7 +158,7 @@ Partial Public Module PostProcessorModule
                     End If
 
                     'change directory to current directory
-                    myMatLab.Execute("cd " & myPath)
+                    myMatLab.Execute("cd('" & myPath.Replace("'", "''") & "')")
 
                 End If
             End If
@@ -287,11 +287,12 @@ Partial Public Module PostProcessorModule
         Private Shared Sub DirectoryCopy(ByVal sourceDirName As String, ByVal destDirName As String, ByVal copySubDirs As Boolean, ByRef MechanismList1 As Complex_Number_Class.MechanismList)
             ' Get the subdirectories for the specified directory.
             Dim dir As DirectoryInfo = New DirectoryInfo(sourceDirName)
-            Dim dirs As DirectoryInfo() = dir.GetDirectories()
 
             If Not dir.Exists Then
                 Return
             End If
+
+            Dim dirs As DirectoryInfo() = dir.GetDirectories()
 
             ' If the destination directory doesn't exist, create it.
             If Not Directory.Exists(destDirName) Then
