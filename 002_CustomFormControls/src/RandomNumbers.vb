@@ -67,9 +67,10 @@ Public Class RandomNumbers
         Default Public ReadOnly Property NewRandomNumber(ByVal NewDistribution As Integer, ByVal UpperGaussianLimit As Double, ByVal LowerGaussianLimit As Double) As Double
 
             Get
-                Dim SHA1 As New SHA1CryptoServiceProvider
                 Dim ii() As Byte
-                ii = SHA1.ComputeHash(Text.Encoding.Unicode.GetBytes(mySeed))
+                Using SHA1 As New SHA1CryptoServiceProvider
+                    ii = SHA1.ComputeHash(Text.Encoding.Unicode.GetBytes(mySeed))
+                End Using
                 Dim seed1 As Integer
                 Dim seed2 As Integer
                 seed1 = BitConverter.ToInt32(ii, 0)
