@@ -46,8 +46,9 @@ Public Module UnPackModule
         End If
         Dim FileTypes As String() = UseFileTypes(PackDataFiles)
         Dim LastFileTypeIndex As Integer = FileTypes.Count - 1
-        Dim reader As StreamReader
+        Dim reader As StreamReader = Nothing
         Dim sw As New IO.StreamWriter(PackedFile_Text)
+        Try
         sw.WriteLine(LibraryPathNameOverride)
         Dim newline As String = ""
         For Each FileName As String In FilesInLibrary
@@ -114,7 +115,10 @@ Public Module UnPackModule
         Next
         ' This marker ends the archive after the last file.
         sw.WriteLine("##ENDOFFILE##")
-        sw.Close()
+        Finally
+            If reader IsNot Nothing Then reader.Close()
+            sw.Close()
+        End Try
     End Sub
 
     ''' <summary>
