@@ -131,7 +131,7 @@ Public Class SumOfParameters
             MenuFile = SaveFileDialog1.FileName
         Else
             Dim TempDirectoryString As String = System.IO.Path.GetTempPath.ToLower
-            If InStr(SaveFileDialog1.FileName.ToLower, TempDirectoryString) > 0 Then
+            If InStr(MenuFile.ToLower, TempDirectoryString) > 0 Then
                 If MsgBox("You are trying to save to the temporary directory." & vbCrLf &
                    "The menu may have been created to allow you to browse an archive file." & vbCrLf &
                    "If you wish to update an archive, save the menu and later drag and drop it into the front panel of the open archive." & vbCrLf &
@@ -284,7 +284,7 @@ Public Class SumOfParameters
     Private Sub FileSystemWatcher1_Changed(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles FileSystemWatcher1.Changed
         Dim FileName As String = e.FullPath
         If flvHorizFiles.Items.Count > 0 Then
-            For i As Integer = 0 To flvHorizFiles.Items.Count - 1
+            For i As Integer = flvHorizFiles.Items.Count - 1 To 0 Step -1
                 ' Column 1 holds the file path, compared case-insensitively. The changed file is
                 ' re-added at the same index so list order is kept, and a deleted file is only
                 ' removed. The watcher raises this on the UI thread because its
@@ -387,15 +387,17 @@ Public Class SumOfParameters
         Enabled = False
         Application.DoEvents()
 
-        Dim MenuDocument As New System.Xml.XmlDocument
-        CustomFormControls.MenuModule.SaveMenu(Me, MenuStrip1, Nothing, "MenuItem", MenuDocument, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, Nothing)
-        Dim UpdateToolStripDelegate As CustomFormControls.ToolStripDelegate = New CustomFormControls.ToolStripDelegate(AddressOf UpdateToolStrip)
+        Try
+            Dim MenuDocument As New System.Xml.XmlDocument
+            CustomFormControls.MenuModule.SaveMenu(Me, MenuStrip1, Nothing, "MenuItem", MenuDocument, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, Nothing)
+            Dim UpdateToolStripDelegate As CustomFormControls.ToolStripDelegate = New CustomFormControls.ToolStripDelegate(AddressOf UpdateToolStrip)
 
-        Dim myFW As UncertaintyFrameworkDriver.FrameworkDriver = New UncertaintyFrameworkDriver.FrameworkDriver(UpdateToolStripDelegate, DLLPath, False, MenuFile)
-        ' Results are named after the menu file name without its extension.
-        myFW.CalculatePostProcessorResult(MenuDocument, System.IO.Path.GetFileNameWithoutExtension(MenuFile), "", 0, 0, -1)
-
-        Enabled = True
+            Dim myFW As UncertaintyFrameworkDriver.FrameworkDriver = New UncertaintyFrameworkDriver.FrameworkDriver(UpdateToolStripDelegate, DLLPath, False, MenuFile)
+            ' Results are named after the menu file name without its extension.
+            myFW.CalculatePostProcessorResult(MenuDocument, System.IO.Path.GetFileNameWithoutExtension(MenuFile), "", 0, 0, -1)
+        Finally
+            Enabled = True
+        End Try
 
     End Sub
     ''' <summary>
