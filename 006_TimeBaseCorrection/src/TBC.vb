@@ -41,9 +41,9 @@ Public Class TBC
 #End Region
 
 #Region "PInvoke Calls"
-    Public Declare Sub tbdseq Lib "C:\Users\developer\Documents\Visual Studio 11\Projects\UncertaintyCalculator\Fortran\x86 Libraries\DLL1.dll" (ByRef TBDTimes As Double(), ByRef ScopeTimes As Double(), ByRef ScopeI As Double(), ByRef ScopeQ As Double(), ByRef Aux1I As Double(), ByRef Aux2I As Double(), ByRef Aux1Q As Double(), ByRef Aux2Q As Double(), ByRef VoltageToJitterRatio As Double, ByRef AuxFreq1 As Double, ByRef AuxFreq2 As Double, ByRef MeasFreq As Double, ByRef NumberOfRows As Integer, ByRef NumberPointsPerBlock As Integer, ByRef NumberOfHarmonics1 As Integer, ByRef IntFile As Integer())
-    Public Declare Sub testm Lib "C:\Users\developer\Documents\Visual Studio 11\Projects\UncertaintyCalculator\Fortran\x86 Libraries\DLL1.dll" (ByRef a As Double)
-    Public Declare Sub tbcseq Lib "C:\Users\developer\Documents\Visual Studio 11\Projects\UncertaintyCalculator\Fortran\x86 Libraries\DLL1.dll" (ByRef TBDTimes As Double(), ByRef ScopeVoltages As Double(), ByRef ScopeTimes As Double(), ByRef ScopeI As Double(), ByRef ScopeQ As Double(), ByRef VoltageToJitterRatio As Double, ByRef MeasFreq As Double, ByRef NumberOfRows As Integer, ByRef NumberPointsPerBlock As Integer, ByRef NumberOfHarmonics1 As Integer, ByRef StartTime1 As Double, ByRef TimeStep1 As Double, ByRef NumberOfTimeGridPoints1 As Integer, ByRef NewTimeBase As Double(), ByRef ScopeVoltagesInter As Double())
+    Public Declare Sub tbdseq Lib "DLL1.dll" (ByRef TBDTimes As Double(), ByRef ScopeTimes As Double(), ByRef ScopeI As Double(), ByRef ScopeQ As Double(), ByRef Aux1I As Double(), ByRef Aux2I As Double(), ByRef Aux1Q As Double(), ByRef Aux2Q As Double(), ByRef VoltageToJitterRatio As Double, ByRef AuxFreq1 As Double, ByRef AuxFreq2 As Double, ByRef MeasFreq As Double, ByRef NumberOfRows As Integer, ByRef NumberPointsPerBlock As Integer, ByRef NumberOfHarmonics1 As Integer, ByRef IntFile As Integer())
+    Public Declare Sub testm Lib "DLL1.dll" (ByRef a As Double)
+    Public Declare Sub tbcseq Lib "DLL1.dll" (ByRef TBDTimes As Double(), ByRef ScopeVoltages As Double(), ByRef ScopeTimes As Double(), ByRef ScopeI As Double(), ByRef ScopeQ As Double(), ByRef VoltageToJitterRatio As Double, ByRef MeasFreq As Double, ByRef NumberOfRows As Integer, ByRef NumberPointsPerBlock As Integer, ByRef NumberOfHarmonics1 As Integer, ByRef StartTime1 As Double, ByRef TimeStep1 As Double, ByRef NumberOfTimeGridPoints1 As Integer, ByRef NewTimeBase As Double(), ByRef ScopeVoltagesInter As Double())
 #End Region
 
     ''' <summary>
@@ -325,6 +325,11 @@ Public Class TBC
             End If
             MenuFile = SaveFileDialog1.FileName
         Else
+            If InStr(System.IO.Path.GetExtension(MenuFile).ToLower, "_archive") = 0 Then
+                SaveFileDialog1.FilterIndex = 1
+            Else
+                SaveFileDialog1.FilterIndex = 2
+            End If
             'We are saving to the same file name, possibly in an archive. Check whether we save to the Temp directory.
             'If so, ask whether to save.
             Dim TestForTemp As String = System.IO.Path.GetTempPath.ToLower
@@ -335,8 +340,8 @@ Public Class TBC
                           "Do you wish to continue with the menu save?", MsgBoxStyle.Question Or MsgBoxStyle.OkCancel, DialogTitle) = MsgBoxResult.Cancel Then Exit Sub
             End If
         End If
-        ' On a plain Save the dialog is skipped, so FilterIndex is whatever the last dialog left,
-        ' which is 1 before any dialog.
+        ' On a plain Save the dialog is skipped, so FilterIndex is set from the extension of
+        ' MenuFile.
         Select Case SaveFileDialog1.FilterIndex
             Case 1
                 SaveMenu(Me, MenuStrip1, MenuFile, "MenuItem", Nothing, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, Nothing)
@@ -628,6 +633,12 @@ Public Class TBC
             'read file 1
             Call GetRealMatrix(TBDNode2, Measurement, ReadError)
             If ReadError Then AuxFreq1 = 0
+            If Not ReadError AndAlso Measurement.NRows < NumberFileMeasurementRows Then
+                ErrorFlag = True
+                MsgBox("Number of rows in auxiliary data is too small!", MsgBoxStyle.Exclamation, "Time-base distortion")
+                UpdateToolStrip("Number of rows in auxiliary data is too small.", 0, 100)
+                Exit Sub
+            End If
         End If
         ' When no aux file was read, these vectors come from the freshly allocated matrix built
         ' above, so the arrays still have the row count the native call expects.
@@ -640,6 +651,12 @@ Public Class TBC
             'read file 2
             Call GetRealMatrix(TBDNode2, Measurement, ReadError)
             If ReadError Then AuxFreq2 = 0
+            If Not ReadError AndAlso Measurement.NRows < NumberFileMeasurementRows Then
+                ErrorFlag = True
+                MsgBox("Number of rows in auxiliary data is too small!", MsgBoxStyle.Exclamation, "Time-base distortion")
+                UpdateToolStrip("Number of rows in auxiliary data is too small.", 0, 100)
+                Exit Sub
+            End If
         Else
             AuxFreq2 = 0
         End If
@@ -656,6 +673,12 @@ Public Class TBC
             Measurement = New Complex_Number_Class.RealMatrix(NumberFileMeasurementRows, NumberMeasurementColumns, "")
             SubElem = TBCNode.SelectSingleNode("Item[@Index='" & (Idx - 1).ToString & "']/SubItem[@Index='1']")
             Call GetRealMatrix(SubElem, Measurement, ReadError)
+            If ReadError Then
+                ErrorFlag = True
+                MsgBox("Scope data is missing!", MsgBoxStyle.Exclamation, "Time-base distortion")
+                UpdateToolStrip("Scope data is missing.", 0, 100)
+                Exit Sub
+            End If
             If NumberMeasurementColumns <> Measurement.NCols Then
                 ErrorFlag = True
                 MsgBox("Number of columns in input data are inconsistent!", MsgBoxStyle.Exclamation, "Time-base distortion")
