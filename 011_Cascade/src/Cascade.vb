@@ -153,7 +153,7 @@ Public Class Cascade
             MenuFile = SaveFileDialog1.FileName
         Else
             Dim TempDirectory As String = IO.Path.GetTempPath.ToLower
-            If InStr(SaveFileDialog1.FileName.ToLower, TempDirectory) > 0 Then
+            If InStr(MenuFile.ToLower, TempDirectory) > 0 Then
                 If MsgBox("You are trying to save to the temporary directory." + Chr(13) + Chr(10) + "The menu may have been created to allow you to browse an archive file." + _
                           Chr(13) + Chr(10) + "If you wish to update an archive, save the menu and later drag and drop it into the front panel of the open archive." + _
                           Chr(13) + Chr(10) + "Do you wish to continue with the menu save?", MsgBoxStyle.OkCancel Or MsgBoxStyle.Question, FriendlyName) = MsgBoxResult.Cancel Then Exit Sub
@@ -226,6 +226,7 @@ Public Class Cascade
         flvHorizFiles.AddImages()
         ' Drops the previous menu's archive so that the next save does not receive it.
         ArchiveDoc = Nothing
+        CheckFrequencies()
         Application.DoEvents()
     End Sub
 
@@ -325,7 +326,7 @@ Public Class Cascade
         If MenuAsMechanisms.ErrorReport <> "" Then
             Dim LongMessage As String = MenuAsMechanisms.ErrorReport
             If LongMessage.Count > 100 Then LongMessage = Strings.Left(LongMessage, 80) + Chr(13) + Chr(10) + " ..."
-            MsgBox(MenuAsMechanisms.ErrorReport, MsgBoxStyle.Exclamation, "Uncertainty Calculator Error Report")
+            MsgBox(LongMessage, MsgBoxStyle.Exclamation, "Uncertainty Calculator Error Report")
         End If
         Return CurrentSParams
     End Function
