@@ -341,11 +341,11 @@ Public Class CalEng_LS
                 N.Element(eq + 0, 1) = -S11m_iso.Element(FreqIndex, jISO)
                 N.Element(eq + 1, 1) = galpha.Element(2, 1) - S21m_iso.Element(FreqIndex, jISO) * galpha.Element(1, 1)
                 M_LS.Element(eq + 0, 1) = toComplex(1, 0)
-                M_LS.Element(eq + 1, 1) = S11m_iso.Element(FreqIndex, jISO) * (S21m_iso.Element(FreqIndex, jISO) * galpha.Element(1, 1) - galpha.Element(2, 1))
+                M_LS.Element(eq + 1, 1) = S22m_iso.Element(FreqIndex, jISO) * (S21m_iso.Element(FreqIndex, jISO) * galpha.Element(1, 1) - galpha.Element(2, 1))
                 M_LS.Element(eq + 0, 2) = -S11m_iso.Element(FreqIndex, jISO) * S12m_iso.Element(FreqIndex, jISO)
                 M_LS.Element(eq + 1, 2) = S21m_iso.Element(FreqIndex, jISO) * galpha.Element(1, 2) - galpha.Element(2, 2)
                 M_LS.Element(eq + 0, 3) = -S12m_iso.Element(FreqIndex, jISO)
-                M_LS.Element(eq + 1, 3) = S11m_iso.Element(FreqIndex, jISO) * (S21m_iso.Element(FreqIndex, jISO) * galpha.Element(1, 2) - galpha.Element(2, 2))
+                M_LS.Element(eq + 1, 3) = S22m_iso.Element(FreqIndex, jISO) * (S21m_iso.Element(FreqIndex, jISO) * galpha.Element(1, 2) - galpha.Element(2, 2))
                 eq = eq + 2
             Next
 
