@@ -15,6 +15,7 @@ Public Class PNAUtility
     Private myCalSet As Integer = 1
     Private myECode As String = ""
     Private myECalModuleType As Integer = 1
+    Private Const ECalStateNotSetID As String = "Failed to set e-cal state."
     ''' <summary>
     ''' Alias "#2" imports the entry point by ordinal 2 rather than by name.
     ''' </summary>
@@ -162,9 +163,10 @@ Public Class PNAUtility
             Dim PNAObject As New E8364X(myGPIBAddress, myIDN)
             myIDN = PNAObject.Idn
             Call PNAObject.ExecutePNACommand(CmdStr)
-            ' ECalSet reports failures only by message box, so the save below runs whatever
-            ' happened there.
+            ' ECalSet reports most failures only by message box. Only a failed state switch stops
+            ' the save below.
             If ECal <> "" Then Call ECalSet(ECal, ECalID)
+            If ECalID = ECalStateNotSetID Then Exit Sub
             Call PNAObject.SavePELSALIOData(FileName, myGPIBAverages, NParamList, ParamList, IncludeFrequencies, PowerMeterMeasurement, myGPIB_TO)
             ' No pause is shown when a module state was given; the prompt is only for manually
             ' connected standards.
@@ -581,6 +583,8 @@ Public Class PNAUtility
                     retval1 = SetState(NumericECalState, 0, 0)
                     If retval1 <> 0 Then
                         MsgBox("PNAUtiltity:ECalSet Error calling SetState " & retval1.ToString, MsgBoxStyle.Exclamation, "PNAUtility:ECalSet")
+                        ECal_IDN = ECalStateNotSetID
+                        Exit Sub
                     End If
                     'Remove non-ascii characters
                     Dim mnum2 As String = ""
@@ -602,7 +606,7 @@ Public Class PNAUtility
                     ECal_IDN = "Failed to read e-cal unit number."
                 End If
                 ' Holds the caller for three seconds after switching. This runs on every path that
-                ' reaches here, including when SetState returned an error.
+                ' reaches here; a SetState error returns earlier.
                 Call delay(3)
 
             Else 'myECode.Trim = "", old 2-port mode. User provides E-Cal serial number from PNA firmware
