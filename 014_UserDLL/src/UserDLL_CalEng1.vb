@@ -277,7 +277,7 @@ Partial Public Class UserDLL_CalEng1
                         ' (TmatrixS_12Solution1) and the port 2 match (TmatrixS_11solution).
                         ' S-parameter columns are 2-3 S11, 4-5 S21, 6-7 S12, 8-9 S22.
                         Denominator = 1 - (TmatrixS_12Solution1 * S11def) - (TmatrixS_11solution * S22def) - (TmatrixS_12Solution1 * TmatrixS_11solution * ((S12def * S21def) - (S11def * S22def)))
-                        Dim S21barP As Complex = TmatrixS_21Solution1 * (TmatrixS_21solution * TmatrixS_11solutionArray(ithru)) / Denominator
+                        Dim S21barP As Complex = TmatrixS_21Solution1 * (TmatrixS_21solution * TmatrixS_11solutionArray(ithru)) * S21def / Denominator
                         Dim S21barN As Complex = TmatrixS_21Solution1 * (TmatrixS_21solution / TmatrixS_11solutionArray(ithru)) / Denominator
                         Dim TMaxDiff As New Complex(0, 0)
 
