@@ -70,6 +70,7 @@ Public Class U2722A
             viPtr.Initialize(InstrumentID, False, False, U27_debug)
 
             viPtr.Utility.Reset()
+            viPtr.Close()
         Else
             hp4142Driver.Send("AB")
             hp4142Driver.Send("*RST")
@@ -215,7 +216,7 @@ Public Class U2722A
             If (port = "Output1") And smu1_enable = True Then
                 cmd = "CN1"
                 hp4142Driver.Send(cmd)
-                cmd = "DV1," & smu1Vrange & "," & V_Level & "," & smu1CurrentLimit
+                cmd = "DV1," & smu1Vrange & "," & V_Level.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & smu1CurrentLimit.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 hp4142Driver.Send(cmd)
             End If
 
