@@ -229,13 +229,13 @@ Public Class Parameter
     Public Sub SaveMenuHere(ByVal FileName As String)
         MenuFile = FileName
         AllOKToSave()
+        If OverrideUniqueName.Checked Then MechanismName.Text = DescriptiveName.Text Else MechanismName.Text = MenuFile
         SaveMenu(Me, MenuStrip1, MenuFile, "MenuItem", , , , My.Application.Info.Version.ToString)
         Text = "Parameter"
         If MenuFile <> "" Then
             Text = Text & " - " & IO.Path.GetFileName(MenuFile)
             CurrentSaveDirectory = IO.Path.GetDirectoryName(MenuFile)
         End If
-        AllOKToSave()
         Application.DoEvents()
     End Sub
 End Class
