@@ -234,8 +234,9 @@ Public Class Combine
             End If
             MenuFile = SaveFileDialog1.FileName
         Else
+            If InStr(IO.Path.GetExtension(MenuFile).ToLower, "_archive") = 0 Then SaveFileDialog1.FilterIndex = 1 Else SaveFileDialog1.FilterIndex = 2
             Dim TempStr As String = IO.Path.GetTempPath.ToLower
-            If InStr(SaveFileDialog1.FileName.ToLower, TempStr) > 0 Then
+            If InStr(MenuFile.ToLower, TempStr) > 0 Then
                 Msg = "You are trying to save to the temporary directory." & Chr(13) & Chr(10)
                 Msg &= "The menu may have been created to allow you to browse an archive file." & Chr(13) & Chr(10)
                 Msg &= "If you wish to update an archive, save the menu and later drag and drop it into the front panel of the open archive." & Chr(13) & Chr(10)
@@ -244,8 +245,8 @@ Public Class Combine
             End If
         End If
 
-        ' In the branch without a dialog, the filter index from the last dialog picks the format,
-        ' so a menu saved once as an archive keeps saving as an archive.
+        ' In the branch without a dialog, the filter index is set from the menu file extension,
+        ' so an archive menu keeps saving as an archive.
         Select Case SaveFileDialog1.FilterIndex
             Case 1
                 SaveMenu(Me, MenuStrip1, MenuFile, "MenuItem", Nothing, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, Nothing)
