@@ -193,16 +193,16 @@ Public Class HPMatrix
 
                 'when the datatype is ".complex" then the name copying is difficult
             Case ".complex"
-                ' For example, NCols = 3 gives names freq, ComplexValue1 to ComplexValue3 (4
+                ' For example, NCols = 7 gives names freq, ComplexValue1 to ComplexValue3 (4
                 ' entries) and 7 extended entries.
-                ReDim MatrixNames(Matrix.NCols) : ReDim MatrixTypes(Matrix.NCols)
+                ReDim MatrixNames((Matrix.NCols - 1) \ 2) : ReDim MatrixTypes((Matrix.NCols - 1) \ 2)
                 MatrixNames(0) = "freq" 'this is a first guess and should be replaced
                 MatrixTypes(0) = "real" 'this is a first guess and should be replaced
 
-                ReDim MatrixNamesExtended(2 * Matrix.NCols) : ReDim MatrixTypesExtended(2 * Matrix.NCols)
+                ReDim MatrixNamesExtended(2 * ((Matrix.NCols - 1) \ 2)) : ReDim MatrixTypesExtended(2 * ((Matrix.NCols - 1) \ 2))
                 MatrixNamesExtended(0) = "freq" 'this is a first guess and should be replaced
                 MatrixTypesExtended(0) = "real" 'this is a first guess and should be replaced
-                For i As Integer = 1 To Matrix.NCols
+                For i As Integer = 1 To (Matrix.NCols - 1) \ 2
                     MatrixNames(i) = "ComplexValue" & i.ToString
                     MatrixTypes(i) = "complex"
                     MatrixNamesExtended(1 + 2 * (i - 1)) = "ComplexValue" & i.ToString
@@ -659,7 +659,7 @@ NotWPIF:
         ' lines. Until then the text just accumulates in MatrixValueLine. Both counters and
         ' the buffer are reset once the row is stored.
         If (IndexMatrixLines = NumberMatrixLines) Then 'Assignt the value array when the value string is ready
-            Dim delimstr() As String = {" ", vbTab, ")", ")", """"}
+            Dim delimstr() As String = {" ", vbTab, "(", ")", """"}
             Dim valueparts() As String = MatrixValueLine.Split(delimstr, StringSplitOptions.RemoveEmptyEntries)
             Dim numvalues As Integer = valueparts.Length
             Dim ValuesR(numvalues - 1) As Double 'space for adding the next row worth of numeric values
