@@ -141,25 +141,27 @@ Public Class Plot
 
         ' The extension is lower-cased so ".PNG" matches, and any unlisted or missing extension is
         ' saved as PNG under the given name.
+        Using Img As System.Drawing.Image = myPane.GetImage()
         Select Case System.IO.Path.GetExtension(FileName).ToLower()
 
             Case ".tif", ".tiff"
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Tiff)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Tiff)
             Case ".emf"
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Emf)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Emf)
             Case ".wmf"
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Wmf)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Wmf)
             Case ".bmp"
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Bmp)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Bmp)
             Case ".gif"
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Gif)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Gif)
             Case ".jpg", ".jpeg"
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Jpeg)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Jpeg)
             Case ".png"
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Png)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Png)
             Case Else
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Png)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Png)
         End Select
+        End Using
     End Sub
 
     Private Sub Plot_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
