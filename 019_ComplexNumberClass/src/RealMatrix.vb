@@ -228,7 +228,7 @@ Imports System.IO
         Get
             Dim NDriveInt As Integer = 0
             ' Only .wNp types have drive states; every other type gives 0.
-            If (Left(myDataType, 2) = ".w") And (Right(myDataType, 1) = "p") And IsNumeric(Mid(myDataType, 3, myDataType.Length - 3)) Then
+            If (myDataType.Length >= 3) AndAlso (Left(myDataType, 2) = ".w") AndAlso (Right(myDataType, 1) = "p") AndAlso IsNumeric(Mid(myDataType, 3, myDataType.Length - 3)) Then
                 Dim NPort = NumberOfPorts(NCols)
                 If NPort > 0 Then
                     ' Drive states d satisfy NCols = 1 + 4*NPort*d, the same exact-fit rule as in
@@ -658,9 +658,9 @@ Imports System.IO
             End If
             If InStr(Extension, "_binary") > 0 Then
                 Dim Reader As BinaryReader
-                ' Size and header errors are rethrown at once. Any other exception, such as a
-                ' sharing violation, waits 100 ms and retries the whole read, with no limit on
-                ' retries.
+                ' Size and header errors, and a missing or denied file, are rethrown at once. Any other
+                ' exception, such as a sharing violation, waits 100 ms and retries the whole read, with
+                ' no limit on retries.
                 While (True)
                     Try
                         Dim FileS As New FileStream(FileName, FileMode.Open, FileAccess.Read)
@@ -693,6 +693,12 @@ Imports System.IO
                         Next
                         Exit While
                     Catch ex As System.ApplicationException
+                        Throw
+                    Catch ex As FileNotFoundException
+                        Throw
+                    Catch ex As DirectoryNotFoundException
+                        Throw
+                    Catch ex As UnauthorizedAccessException
                         Throw
                     Catch ex As Exception
                         System.Threading.Thread.Sleep(100)
@@ -757,7 +763,7 @@ Imports System.IO
                 NewSMatrix.Vector(1) = Vector(1)
                 NewSMatrix.Vector(2) = Vector(Col)
                 NewSMatrix.Vector(3) = Vector(Col + 1)
-                NewSMatrix.Write(OnePortFileName)
+                NewSMatrix.Write(OnePortFileName, Header)
             End If
         End If
     End Sub
