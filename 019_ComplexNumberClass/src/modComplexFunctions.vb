@@ -918,9 +918,9 @@ Public Module modComplexFunctions
     ''' <returns>String </returns>
     ''' <remarks></remarks>
     Public Function Rect2Polar(ByVal z As Complex) As String
-        ' Atan of the ratio gives phases only in (-pi/2, pi/2), and Re = 0 divides by zero.
+        ' Atan2 gives the phase in (-pi, pi], so every quadrant keeps its direction.
         ' Numbers use the current culture.
-        Rect2Polar = Math.Sqrt((z.Re ^ 2 + z.Im ^ 2)) & "|" & Math.Atan(z.Im / z.Re)
+        Rect2Polar = Math.Sqrt((z.Re ^ 2 + z.Im ^ 2)) & "|" & Math.Atan2(z.Im, z.Re)
     End Function
 
 
@@ -1553,9 +1553,9 @@ Public Module modComplexFunctions
             Trange = 1 / (NewNRows * dF)
         Loop
 
-        ' Of the two candidate lengths 2j - 2 and 2j - 1, keep the one whose reciprocal lies
-        ' nearer dT0. Even reports the choice to the caller.
-        Even = (Abs(dT0 - 1 / (2 * j - 2)) < Abs(dT0 - 1 / (2 * j - 1))) 'Determine whether an odd or even number of points is desired.
+        ' Of the two candidate lengths 2j - 2 and 2j - 1, keep the one whose time step 1/(N*dF)
+        ' lies nearer dT0. Even reports the choice to the caller.
+        Even = (Abs(dT0 - 1 / ((2 * j - 2) * dF)) < Abs(dT0 - 1 / ((2 * j - 1) * dF))) 'Determine whether an odd or even number of points is desired.
         If Even Then
             NewNRows = 2 * j - 2
         Else
@@ -2079,10 +2079,14 @@ Public Module modComplexFunctions
         ' columns. The matrix is sized before the second pass fills it.
         Do
             ss = sr.ReadLine
-            ' The loop ends only when the stream ends right after a data line. An empty file, or
-            ' one ending with a blank or header line, makes ReadLine return Nothing, and this
-            ' exception is thrown.
+            ' The loop ends when the stream ends right after a data line, or when ReadLine
+            ' returns Nothing after at least one data line. An empty file, or one with no data
+            ' lines, makes this exception be thrown.
             If ss Is Nothing Then
+                If NRowsPrelim > 0 Then
+                    Exit Do
+                End If
+                sr.Close()
                 Throw New System.ApplicationException("Complex Number Class:modComplexFunctions:Read: Unable to read file " & FileName)
             End If
             GetNums(ss, Nums, NumCol)
@@ -2104,11 +2108,13 @@ Public Module modComplexFunctions
 
                 ' Columns pair up as real and imaginary, so their count must be even.
                 If 2 * (NumCol \ 2) <> NumCol Then
+                    sr.Close()
                     Throw New System.ApplicationException("File " & FileName & " containing complex numbers has an odd number of columns")
                 End If
 
                 If NRowsReally <> NumCol Then
                     MsgBox("Offending lines are $" & LastLine & "$" & ss, MsgBoxStyle.Exclamation, "Fatal read error: modComplexFunctions: Read")
+                    sr.Close()
                     Throw New System.ApplicationException("Number of columns in file " & FileName & " changed")
                 End If
                 LastLine = ss
@@ -2126,10 +2132,13 @@ Public Module modComplexFunctions
         sr = New System.IO.StreamReader(FileName)
 
         ' Each pair of file columns becomes one complex column.
-        A.ReDimension(NRowsPrelim, (NumCol / 2))
+        A.ReDimension(NRowsPrelim, (NRowsReally / 2))
 
         Do
             ss = sr.ReadLine
+            If ss Is Nothing Then
+                Exit Do
+            End If
             ' Second pass: the same lines are read again and header lines are skipped. Nums may be
             ' longer than NumCol, so only NumCol values are used.
             GetNums(ss, Nums, NumCol)
@@ -2187,11 +2196,11 @@ Public Module modComplexFunctions
         Dim Nums(0) As Double, LastLine As String = "", nh As Integer = -1
         Dim ExtractedFormat As String = ""
 
-        ' Opening is retried every 10 ms for as long as it throws, whatever the exception.
+        ' Opening is retried every 10 ms while an existing file cannot be opened because of an I/O error.
         Do      'Try to open the file, even though it may be busy at the time.
             Try
                 sr = New IO.StreamReader(FileName)
-            Catch ex As Exception
+            Catch ex As IO.IOException When IO.File.Exists(FileName)
                 Threading.Thread.Sleep(10)
                 Continue Do
             End Try
@@ -2500,7 +2509,7 @@ Public Module modComplexFunctions
         Do      'Try to open the file, even though it may be busy at the time.
             Try
                 sr = New IO.StreamReader(FileName)
-            Catch ex As Exception
+            Catch ex As IO.IOException When IO.File.Exists(FileName)
                 Threading.Thread.Sleep(10)
                 Continue Do
             End Try
@@ -2826,17 +2835,19 @@ Public Module modComplexFunctions
         Dim fs As New IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.Read)
         Dim br As New IO.BinaryReader(fs)
 
-        nr = br.ReadInt32()
-        nc = br.ReadInt32()
-        A.ReDimension(nr, nc)
+        Try
+            nr = br.ReadInt32()
+            nc = br.ReadInt32()
+            A.ReDimension(nr, nc)
 
-        For ii As Integer = 1 To nr
-            For jj As Integer = 1 To nc
-                A(ii, jj) = br.ReadDouble()
+            For ii As Integer = 1 To nr
+                For jj As Integer = 1 To nc
+                    A(ii, jj) = br.ReadDouble()
+                Next
             Next
-        Next
-
-        br.Close()
+        Finally
+            br.Close()
+        End Try
 
     End Sub
 
