@@ -183,8 +183,8 @@ Partial Public Class Measurement
                 SaveFileDialog1.FilterIndex = 2
             End If
 
-            ' An overwrite prompt is shown only for Save As.
-            SaveFileDialog1.OverwritePrompt = SaveAs
+            ' An overwrite prompt is shown whenever a file name is chosen in the dialog.
+            SaveFileDialog1.OverwritePrompt = True
             If My.Computer.FileSystem.DirectoryExists(CurrentSaveDirectory) Then
                 SaveFileDialog1.InitialDirectory = CurrentSaveDirectory
                 If MenuFile <> "" Then
