@@ -107,7 +107,7 @@ Partial Public Class Measurement
                     ResampleCount = CInt(ValInternational(NResample.Text))
                 End If
             End If
-            If ResampleCount > 0 And ResamplePlease Then
+            If ResampleCount > 1 And ResamplePlease Then
                 Dim ResampledResult As RealMatrix
                 ToolStripProgressBar1.Maximum = ResampleCount
                 ResampledResult = New RealMatrix(myResult.NRows, 4, "")
@@ -185,7 +185,7 @@ Partial Public Class Measurement
                     tmp = tmp ^ 2 'fourth power
                     Complex_Variance.Element(I, 1) = Complex_Variance.Element(I, 1) + tmp
                     If dof > 0 Then
-                        ' Files with zero or unreadable dof add to the fourth-power sum but not to
+                        ' Files with zero or unreadable dof add to the sum of squares but not to
                         ' this one, so they act as infinite dof.
                         degreesoffreedom.Element(I, 1) = degreesoffreedom.Element(I, 1) + tmp / dof
                     End If
@@ -198,10 +198,10 @@ Partial Public Class Measurement
 
                 Dim dof As Double = 10000
                 If degreesoffreedom.Element(I, 1) > 0 Then
-                    ' Effective dof = sum of u^4 / sum of u^4/dof. Example: deviations 1 and 1
-                    ' with dof 4 and 0 give 2 / 0.25 = 8. With no usable dof the default 10000
+                    ' Effective dof = (sum of u^2)^2 / sum of u^4/dof. Example: deviations 1 and 1
+                    ' with dof 4 and 0 give 4 / 0.25 = 16. With no usable dof the default 10000
                     ' stays, and larger values are capped at 10000.
-                    dof = Complex_Variance.Element(I, 1) / degreesoffreedom.Element(I, 1)
+                    dof = Variance.Element(I, 1) ^ 2 / degreesoffreedom.Element(I, 1)
                 End If
                 If dof > 10000 Then dof = 10000
                 ' A one-tailed probability of 1 - ConfidenceProb gives the two-sided coverage
