@@ -139,6 +139,7 @@ Partial Public Class Measurement
         ' Set for the whole save so that SmithFrequency changes made meanwhile do not replot.
         ' Every exit path must clear it again.
         SuspendChangeHandler = True
+        Try
         Dim Comments As String()
         Dim X As RealMatrix
 
@@ -199,7 +200,9 @@ Partial Public Class Measurement
                 End If
             End With
         End With
-        SuspendChangeHandler = False
+        Finally
+            SuspendChangeHandler = False
+        End Try
     End Sub
 
     Private Sub SmithFrequency_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SmithFrequency.SelectedIndexChanged
