@@ -188,9 +188,9 @@ Partial Public Class PostProcessor
                 SaveFileDialog1.FilterIndex = 2
             End If
 
-            ' Plain Save reaches this dialog only when the menu file does not exist yet, so there
-            ' is nothing to overwrite and no prompt is asked for.
-            SaveFileDialog1.OverwritePrompt = SaveAs
+            ' The chosen file may already exist even on plain Save, so overwriting is always
+            ' confirmed.
+            SaveFileDialog1.OverwritePrompt = True
             If My.Computer.FileSystem.DirectoryExists(CurrentSaveDirectory) = True Then
                 SaveFileDialog1.InitialDirectory = CurrentSaveDirectory
                 If MenuFile <> "" Then
@@ -224,9 +224,14 @@ Partial Public Class PostProcessor
                     Exit Sub
                 End If
             End If
+            If InStr(Path.GetExtension(MenuFile).ToLower, "_archive") = 0 Then
+                SaveFileDialog1.FilterIndex = 1
+            Else
+                SaveFileDialog1.FilterIndex = 2
+            End If
         End If
-        ' When no dialog was shown, FilterIndex keeps the value from the last save dialog, so the
-        ' format follows the last choice made there.
+        ' When no dialog was shown, FilterIndex is set from the menu file extension, so the
+        ' format follows the existing file.
         Select Case SaveFileDialog1.FilterIndex
             Case 1
                 MenuModule.SaveMenu(Me, MenuStrip1, MenuFile, "MenuItem", Nothing, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, Nothing)
