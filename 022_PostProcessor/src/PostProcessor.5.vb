@@ -260,7 +260,7 @@ Partial Public Class PostProcessor
             NumberMonteCarloSimulations.Text = SaveNumSim
 
             ' Okay! Now large parts of the script are written.  Time to fill in a template.
-            Dim SW As New IO.StreamWriter(SaveFileName)
+            Using SW As New IO.StreamWriter(SaveFileName)
             SW.WriteLine("%% MatLab Main Program Template")
             SW.WriteLine("")
             SW.WriteLine("clear all;")
@@ -356,6 +356,7 @@ Partial Public Class PostProcessor
                 SW.Write(SavedTail)
             End If
             SW.Close()
+            End Using
 
             ' This opens the script with the program Windows associates with .m files.
             Process.Start(SaveFileName)
