@@ -680,6 +680,7 @@ Public Class FrameworkDriver
                 Dim XPath8 As String = ""
                 For FileNum = 0 To CountBase1Results - 1
                     myListOfMeasurements(FileNum) = ""
+                    AddedFileCount = 0
                     For i = 0 To myConditionLists.Count - 1
                         Dim NumberOfFileMeasurements As Integer
                         ' A named condition on a mechanism is added directly, and Continue For
