@@ -311,7 +311,7 @@ Public Class PostProcessorSupport
             GetNumberOfDegreesOfFreedom = 0
             ' A model without this member yields 0 degrees of freedom.
             Try
-                GetNumberOfDegreesOfFreedom = myModel1.NumberOfDegreesOfFreedom(myMultipleModelInput.Length)
+                GetNumberOfDegreesOfFreedom = myModel1.NumberOfDegreesOfFreedom(If(IsNothing(myMultipleModelInput), 0, myMultipleModelInput.Length))
             Catch ex As MissingMemberException
             End Try
         End Get
