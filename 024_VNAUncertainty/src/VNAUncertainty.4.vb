@@ -433,9 +433,14 @@ Partial Public Class VNAUncertainty
 
         Else
             TempPath = Path.GetTempPath.ToLower
-            ' Without a dialog this step tests the file name left in the dialog by the last save,
-            ' not MenuFile.
-            If InStr(SaveFileDialog1.FileName.ToLower, TempPath) > 0 Then
+            ' Without a dialog the format follows the menu file's extension.
+            If InStr(Path.GetExtension(MenuFile).ToLower, "_archive") = 0 Then
+                SaveFileDialog1.FilterIndex = 1
+            Else
+                SaveFileDialog1.FilterIndex = 2
+            End If
+            ' Without a dialog this step tests MenuFile.
+            If InStr(MenuFile.ToLower, TempPath) > 0 Then
 
                 If MsgBox("You are trying to save to the temporary directory." & vbCrLf & _
                     "The menu may have been created to allow you to browse an archive file." & vbCrLf & _
@@ -447,8 +452,8 @@ Partial Public Class VNAUncertainty
         End If
 
         With SaveFileDialog1
-            ' The format is chosen from the FilterIndex left by the last dialog, including when no
-            ' dialog was shown for this save.
+            ' The format is chosen from the FilterIndex, which follows the menu file's extension
+            ' when no dialog was shown for this save.
             Select Case .FilterIndex
                 Case 1          ' save a non-archive based menu
 
