@@ -117,14 +117,15 @@ Partial Public Class VNAUncertainty
 
         ' When the file is missing, the box keeps its earlier text rather than being cleared.
         If My.Computer.FileSystem.FileExists(MenuFileName) Then
-            Dim reader As New System.IO.StreamReader(MenuFileName)
-            Dim counter As Integer = -1
-            CalibrationMenuTextBox.Clear()
-            Do Until reader.EndOfStream
-                counter += 1
-                ' Each line gets vbNewLine appended, so the text always ends with a line break.
-                CalibrationMenuTextBox.Text = CalibrationMenuTextBox.Text & reader.ReadLine() & vbNewLine
-            Loop
+            Using reader As New System.IO.StreamReader(MenuFileName)
+                Dim counter As Integer = -1
+                CalibrationMenuTextBox.Clear()
+                Do Until reader.EndOfStream
+                    counter += 1
+                    ' Each line gets vbNewLine appended, so the text always ends with a line break.
+                    CalibrationMenuTextBox.Text = CalibrationMenuTextBox.Text & reader.ReadLine() & vbNewLine
+                Loop
+            End Using
         End If
     End Sub
 
