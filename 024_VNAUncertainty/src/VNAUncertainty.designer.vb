@@ -377,7 +377,7 @@ Partial Class VNAUncertainty
         Me.TabPage1.Controls.Add(Me.GroupBoxDUT2)
         Me.TabPage1.Controls.Add(Me.PictureBox1)
         Me.HelpProvider1.SetHelpNavigator(Me.TabPage1, System.Windows.Forms.HelpNavigator.TopicId)
-        Me.HelpProvider1.SetHelpString(Me.TabPage1, "10")
+        Me.HelpProvider1.SetHelpKeyword(Me.TabPage1, "10")
         Me.TabPage1.Location = New System.Drawing.Point(4, 22)
         Me.TabPage1.Margin = New System.Windows.Forms.Padding(2)
         Me.TabPage1.Name = "TabPage1"
