@@ -188,7 +188,7 @@ Public Class FLV_References
     End Sub
 
     Private Sub ToolStripItemOpen_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripItemOpen.Click
-        If myTargetIndex >= 0 Then
+        If myTargetIndex >= 0 AndAlso myTargetIndex < Me.Items.Count Then
             Dim DOI As String = Me.Items(myTargetIndex).SubItems(4).Text
             OpenInBrowser(DOI)
         End If
