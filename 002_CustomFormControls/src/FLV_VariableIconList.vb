@@ -367,7 +367,7 @@ Proceed:
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             Dim targetIndex As Integer = InsertionMark.Index
             ' A mark shown after an item means insert at the next index.
-            If InsertionMark.AppearsAfterItem Then targetIndex += 1
+            If targetIndex >= 0 AndAlso InsertionMark.AppearsAfterItem Then targetIndex += 1
 
 
             Dim files() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
