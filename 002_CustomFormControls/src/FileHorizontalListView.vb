@@ -781,8 +781,12 @@ Public Class FileHorizontalListView
             If My.Computer.FileSystem.FileExists(FileName) Then
                 Dim FileExtension As String = Path.GetExtension(FileName).ToLower
                 If FileExtension = ".parameter" Then
-                    Dim tooltext As String = GoGetValues(FileName)
-                    Me.ToolTip1.SetToolTip(Me, tooltext)
+                    Try
+                        Dim tooltext As String = GoGetValues(FileName)
+                        Me.ToolTip1.SetToolTip(Me, tooltext)
+                    Catch ex As Exception
+                        Me.ToolTip1.SetToolTip(Me, myToolTipText)
+                    End Try
                 Else
                     Me.ToolTip1.SetToolTip(Me, myToolTipText)
                 End If
