@@ -773,9 +773,10 @@ Public Class FLV_FixedDetailsList : Inherits ListView
         ' With no resolver, external DTDs and entities named in the file are not fetched.
         xmlDoc.XmlResolver = Nothing
 
-        ' Retries until Load succeeds, for example while another process still holds the file.
-        ' Between tries it spins 100 square roots and pumps messages so the window keeps
-        ' responding. A file that is not XML gives no values.
+        ' Retries for up to 5 seconds until Load succeeds, for example while another process still
+        ' holds the file. Between tries it spins 100 square roots and pumps messages so the window
+        ' keeps responding. A file that is not XML, or that still cannot be read, gives no values.
+        Dim LoadTime As Stopwatch = Stopwatch.StartNew()
         Do
             Try
                 xmlDoc.Load(FileName)
@@ -783,6 +784,7 @@ Public Class FLV_FixedDetailsList : Inherits ListView
             Catch ex As Xml.XmlException
                 Return ""
             Catch ex As Exception
+                If LoadTime.ElapsedMilliseconds >= 5000 Then Return ""
                 Dim x As Double = 1.1
                 For i = 1 To 100
                     x = Math.Sqrt(x)
