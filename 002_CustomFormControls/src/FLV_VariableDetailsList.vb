@@ -667,6 +667,7 @@ Public Class FLV_VariableDetailsList
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             'This is a file being dropped on control over an item in the ListView
             Dim targetIndex As Integer = Me.InsertionMark.Index
+            Me.InsertionMark.Index = -1
             ' When the pointer is not over a row, the target moves one past the insertion mark,
             ' and a mark of -1 becomes 0. This call also records the mouse position that AddToList
             ' uses.
