@@ -459,6 +459,7 @@ Public Class FLV_VariableDetailsList_Parameter : Inherits ListView
             ' than on an item, the files go after it: nearest 2 gives 3, and with three rows
             ' AddToList then appends.
             Dim lbTargetIndex As Integer = Me.InsertionMark.Index
+            Me.InsertionMark.Index = -1
             If GetItemIndexUnderMouse() < 0 Then
                 lbTargetIndex += 1
             End If
