@@ -368,6 +368,7 @@ Proceed:
             Dim targetIndex As Integer = InsertionMark.Index
             ' A mark shown after an item means insert at the next index.
             If targetIndex >= 0 AndAlso InsertionMark.AppearsAfterItem Then targetIndex += 1
+            InsertionMark.Index = -1
 
 
             Dim files() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
