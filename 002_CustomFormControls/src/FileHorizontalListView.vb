@@ -556,6 +556,7 @@ Public Class FileHorizontalListView
             ' the mark appears after it.
             targetindex = Me.InsertionMark.Index
             If targetindex >= 0 AndAlso Me.InsertionMark.AppearsAfterItem Then targetindex += 1
+            Me.InsertionMark.Index = -1
             'if myNameList Is not set then we insert at the marker location
             'if myNameList is set then we replace the item at that location
             'Only the first file drop is read if myNameList is set.
