@@ -41,4 +41,32 @@ Public Class ParameterViewerTests
             Directory.Delete(Dir, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub AddingAParameterFileThatIsNotXmlReportsItAndAddsNoRow()
+        Dim Dir = Path.Combine(Path.GetTempPath(), "PV" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Dir)
+        Try
+            Using Viewer As New Global.ParameterViewer.ParameterViewer
+                Viewer.Show()
+                Dim Broken = Path.Combine(Dir, "Broken.parameter")
+                File.WriteAllText(Broken, "not a parameter menu")
+                Dim Messages As New List(Of String)
+                ' A load retried without end would hang the test; a valid file written after 30 s ends
+                ' such a loop, so that the test fails instead.
+                Using Valve As New Timer With {.Interval = 30000}
+                    AddHandler Valve.Tick, Sub()
+                                               Valve.Stop()
+                                               ParameterFile(Dir, "Broken", "1", 2)
+                                           End Sub
+                    Valve.Start()
+                    Answer({}, Sub() Viewer.AddFileToParameterViewer(Broken), messages:=Messages)
+                End Using
+                Assert.Single(Messages)
+                Assert.Empty(CType(Viewer.GetType().GetField("flvHorizFiles", Flags).GetValue(Viewer), ListView).Items)
+            End Using
+        Finally
+            Directory.Delete(Dir, True)
+        End Try
+    End Sub
 End Class
