@@ -55,7 +55,7 @@ Partial Public Module ModelModule
             If D1 <= d Then
                 MechanismList1.ErrorReport = "Coaxial transmission line outer conductor smaller than inner conductor"
             End If
-            If W_g1 >= D1 - d Or W_g2 >= D1 - d Then
+            If 2 * W_g1 >= D1 - d Or 2 * W_g2 >= D1 - d Then
                 MechanismList1.ErrorReport = "Coaxial tranmission line offset larger than spacing between conductors"
             End If
             For K = 1 To MechanismList1.FrequencyList.NRows
@@ -518,7 +518,7 @@ Partial Public Module ModelModule
             If D2 <= D1 Then
                 MechanismList1.ErrorReport = "Coaxial transmission line outer conductor smaller than inner conductor"
             End If
-            If L >= D2 - D1 Then
+            If 2 * L >= D2 - D1 Then
                 MechanismList1.ErrorReport = "Coaxial tranmission line offset larger than spacing between conductors"
             End If
             For K = 1 To MechanismList1.FrequencyList.NRows
@@ -649,7 +649,7 @@ Partial Public Module ModelModule
             If D2 <= D1 Then
                 MechanismList1.ErrorReport = "Coaxial transmission line outer conductor smaller than inner conductor"
             End If
-            If dp >= D2 - D1 Then
+            If 2 * dp >= D2 - D1 Then
                 MechanismList1.ErrorReport = "Coaxial tranmission line offset larger than spacing between conductors"
             End If
             ' Only this check sets FatalError. The geometry checks just leave a message and the
