@@ -174,10 +174,10 @@ Partial Public Module ModelModule
             ' Only the last and first frequency rows are tested, so this range check relies on
             ' those rows being the extremes of the frequency list.
             If a > 1.02 * Lambda0_Meters(SParams.Element(SParams.NRows, 1)) Then
-                MechanismList1.ErrorReport = "Frequency is too low to calculate H-plane offset accurately."
+                MechanismList1.ErrorReport = "Frequency is too high to calculate H-plane offset accurately."
             End If
             If a < 0.55 * Lambda0_Meters(SParams.Element(1, 1)) Then
-                MechanismList1.ErrorReport = "Frequency is too high to calculate H-plane offset accurately."
+                MechanismList1.ErrorReport = "Frequency is too low to calculate H-plane offset accurately."
             End If
 
 
@@ -457,8 +457,8 @@ Partial Public Module ModelModule
             ' call. None of them stops the calculation.
             If Abs(Delta_E) > 0.25 * Abs(b) Then MechanismList1.ErrorReport = "E-plane offset of " + Delta_E.ToString + " is too large compared to waveguide height of " + b.ToString + " to give accurate results."
             If Abs(Delta_H) > 0.25 * Abs(a) Then MechanismList1.ErrorReport = "H-plane offset of " + Delta_H.ToString + " is too large compared to waveguide height of " + a.ToString + " to give accurate results."
-            If a > 1.02 * Lambda0_Meters(SParams.Element(SParams.NRows, 1)) Then MechanismList1.ErrorReport = "Frequency is too low to calculate H-plane offset accurately."
-            If a < 0.55 * Lambda0_Meters(SParams.Element(1, 1)) Then MechanismList1.ErrorReport = "Frequency is too high to calculate H-plane offset accurately."
+            If a > 1.02 * Lambda0_Meters(SParams.Element(SParams.NRows, 1)) Then MechanismList1.ErrorReport = "Frequency is too high to calculate H-plane offset accurately."
+            If a < 0.55 * Lambda0_Meters(SParams.Element(1, 1)) Then MechanismList1.ErrorReport = "Frequency is too low to calculate H-plane offset accurately."
             Dim FGHz As Double
             Dim Gamma_Y0_effective1 As Double
             Dim Gamma_Y0_effective2 As Double
@@ -840,13 +840,13 @@ Partial Public Module ModelModule
             Dim Gamma As New Complex(0, 0)
 
             'check frequency range
-            If a1 > 0.98 * Lambda0_Meters(SParams.Element(SParams.NRows, 1)) Then MechanismList1.ErrorReport = "Frequency is too low to calculate impedance of radiating open accurately."
+            If a1 > 0.98 * Lambda0_Meters(SParams.Element(SParams.NRows, 1)) Then MechanismList1.ErrorReport = "Frequency is too high to calculate impedance of radiating open accurately."
             ' These checks compare a/lambda0 against 0.48 and 0.98, a little wider than the [0.57,
             ' 0.96] span the fit is mapped over. Only the first and last frequency rows are
             ' tested. They set ErrorReport, but the calculation still runs.
-            If a1 < 0.48 * Lambda0_Meters(SParams.Element(1, 1)) Then MechanismList1.ErrorReport = "Frequency is too high to calculate impedance of radiating open accurately."
-            If a2 > 0.98 * Lambda0_Meters(SParams.Element(SParams.NRows, 1)) Then MechanismList1.ErrorReport = "Frequency is too low to calculate impedance of radiating open accurately."
-            If a2 < 0.48 * Lambda0_Meters(SParams.Element(1, 1)) Then MechanismList1.ErrorReport = "Frequency is too high to calculate impedance of radiating open accurately."
+            If a1 < 0.48 * Lambda0_Meters(SParams.Element(1, 1)) Then MechanismList1.ErrorReport = "Frequency is too low to calculate impedance of radiating open accurately."
+            If a2 > 0.98 * Lambda0_Meters(SParams.Element(SParams.NRows, 1)) Then MechanismList1.ErrorReport = "Frequency is too high to calculate impedance of radiating open accurately."
+            If a2 < 0.48 * Lambda0_Meters(SParams.Element(1, 1)) Then MechanismList1.ErrorReport = "Frequency is too low to calculate impedance of radiating open accurately."
 
             'check b/a ranges
             If b1 > 0.62 * a1 Then MechanismList1.ErrorReport = "b/a is too high to calculate impedance of radiating open accurately."
