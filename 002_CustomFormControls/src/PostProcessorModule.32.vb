@@ -47,6 +47,11 @@ Partial Public Module PostProcessorModule
 
             If MyMatrix0.NRows <> MyMatrix1.NRows Then MechanismList1.ErrorReport = "The transistor data input to the Post Processor does not have the same number of rows"
 
+            If MyMatrix2.NRows < MyMatrix1.NRows Or MyMatrix0.NRows < MyMatrix1.NRows Then
+                MechanismList1.FatalError = True
+                Return ToArray(MyMatrix0)
+            End If
+
 
             ' FreqError stays True only when the frequency in column 1 matches in every row of all
             ' three inputs. False is what triggers the report.
