@@ -95,6 +95,14 @@ Public Class ModelTests
     End Sub
 
     <Fact>
+    Public Sub CoaxialOffsetBeyondHalfTheSpacingIsReported()
+        ' A 3 mm inner conductor in a 7 mm outer one touches it at an offset of 2 mm; 3 mm pokes through.
+        Dim ML = List(3.0)
+        Dim S = New ModelSupport(ModelDoc(1, 0, 0.003, 0.007, 0.003, 2.1, 1.0E+30, 0.0, 0.05), "").getSParams(ML)
+        Assert.Contains("offset larger than spacing", ML.ErrorReport)
+    End Sub
+
+    <Fact>
     Public Sub RectangularWaveguideOffsetIsAShuntSusceptance()
         Dim ML = List(10.0)
         ' WR-90 H-plane displacement of port 2 by 0.5 mm: a lossless shunt element (SParams_B_Y0).
