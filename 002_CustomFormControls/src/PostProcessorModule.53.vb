@@ -44,7 +44,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property setFrequencyList() As Integer
             Get
-                Return 0
+                Return 6
             End Get
         End Property
 
