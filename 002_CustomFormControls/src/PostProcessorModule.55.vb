@@ -512,7 +512,7 @@ Partial Public Module PostProcessorModule
 
         Public ReadOnly Property setFrequencyList() As Integer
             Get
-                Return 4
+                Return 5
             End Get
         End Property
 
