@@ -171,4 +171,24 @@ Public Class PostATests
         Near(Math.Cos(Phase), S(1, 5).Re) : Near(Math.Sin(Phase), S(1, 5).Im)
     End Sub
 
+    <Fact>
+    Public Sub TektronixFitWindowReachingBelowTheSweepStartsAtTheFirstRow()
+        ' Magnitude 2 and phase 0.2 f + 0.1 at 1..10 GHz, fitted over 2 +/- 2 GHz: the line is
+        ' removed and the magnitude normalized at the centre, leaving 1 everywhere.
+        Dim Response As New RealMatrix(10, 3, ".complex")
+        For i As Integer = 1 To 10
+            Response(i, 1) = i
+            Response(i, 2) = 2 * Math.Cos(0.2 * i + 0.1)
+            Response(i, 3) = 2 * Math.Sin(0.2 * i + 0.1)
+        Next
+        Dim Fit As New PostProcessorModule.Post_TektronixFit
+        Fit.setPullDownSelections = {0, -1, -1}
+        Dim ML As New MechanismList(Response.Vector(1), 6.95, -0.01)
+        Dim Result As RealMatrix = CType(Fit.getRealMatrix({New Input(2.0), New Input(4.0), New Input(Response)}, ML, Nothing)(0), RealMatrix)
+        Assert.False(ML.FatalError)
+        For i As Integer = 1 To 10
+            Near(1, Result(i, 2), 0.000000001)
+            Near(0, Result(i, 3), 0.000000001)
+        Next
+    End Sub
 End Class
