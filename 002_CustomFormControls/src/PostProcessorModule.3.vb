@@ -222,7 +222,7 @@ Partial Public Module PostProcessorModule
         'Initialize and test MatLab 
         Try
             Dim myMatLabApp As New MLApp.MLApp
-            myMatLabApp.Execute("cd " & MatLabDir)
+            myMatLabApp.Execute("cd('" & MatLabDir.Replace("'", "''") & "')")
             ' The script run here is the main file name plus "_Initialize", which must match
             ' myMatLabIFileName. Renaming either file breaks this call.
             myMatLabApp.Execute(Path.GetFileNameWithoutExtension(myMatLabFileName) & "_Initialize")

@@ -748,7 +748,7 @@ Partial Public Module PostProcessorModule
                     If IsNothing(myMatLab) Then
                         myMatLab = New MLApp.MLApp
                     End If
-                    myMatLab.Execute("cd " & myDLL_Name)
+                    myMatLab.Execute("cd('" & myDLL_Name.Replace("'", "''") & "')")
                     ' MATLAB runs a script by its name without the extension.
                     myMatLab.Execute(IO.Path.GetFileNameWithoutExtension(myMatLabFileName))
                 Catch ex As Exception

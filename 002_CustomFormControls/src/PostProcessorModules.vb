@@ -140,7 +140,7 @@ Partial Public Module PostProcessorModule
                 If IsNothing(myMatLab) Then       ' Create the MatLab automation object, if necc.
                     myMatLab = New MLApp.MLApp
                 End If
-                myMatLab.Execute("cd " & MatLabPath1)
+                myMatLab.Execute("cd('" & MatLabPath1.Replace("'", "''") & "')")
                 myMatLab.Execute(Path.GetFileNameWithoutExtension(myMatLabFileName))
             Catch ex As Exception
 
@@ -385,7 +385,7 @@ Partial Public Module PostProcessorModule
                 If IsNothing(myMatLab) Then       ' Create the MatLab automation object, if necc.
                     myMatLab = New MLApp.MLApp
                 End If
-                myMatLab.Execute("cd " & MatLabPath1)
+                myMatLab.Execute("cd('" & MatLabPath1.Replace("'", "''") & "')")
                 myMatLab.Execute(Path.GetFileNameWithoutExtension(myMatLabFileName))
             Catch ex As Exception
 
@@ -638,7 +638,7 @@ Partial Public Module PostProcessorModule
                 If IsNothing(myMatLab) Then       ' Create the MatLab automation object, if necc.
                     myMatLab = New MLApp.MLApp
                 End If
-                myMatLab.Execute("cd " & MatLabPath1)
+                myMatLab.Execute("cd('" & MatLabPath1.Replace("'", "''") & "')")
                 myMatLab.Execute(Path.GetFileNameWithoutExtension(myMatLabFileName))
             Catch ex As Exception
 
