@@ -1,5 +1,6 @@
 ' Rules the part-A post-processors rest on: the Levenberg-Marquardt fit, the FFT pair, the PDP
-' metrics, the calibrate/uncalibrate round trip and the cross-talk phase adjustment.
+' metrics, the calibrate/uncalibrate round trip, the reverberation spread and the cross-talk phase
+' adjustment.
 Public Class PostATests
 
     ' An input as the post-processors read it (late bound): a matrix through getSParams and a
@@ -123,6 +124,17 @@ Public Class PostATests
     End Sub
 
     <Fact>
+    Public Sub ProfileBelowTheGainFloorStillGivesThePeakTime()
+        ' Relative powers 1e-8 and 2.5e-9, all under the 60 dB floor of 1e-6.
+        Dim Weak As RealMatrix = TwoPath(0)
+        For i As Integer = 1 To Weak.NRows
+            Weak(i, 2) = 0.0001 * Weak(i, 2)
+        Next
+        Dim V As RealMatrix = Metrics(Weak, 0.8)
+        Near(10, V(15, 2))
+    End Sub
+
+    <Fact>
     Public Sub UncalibratingAndRecalibratingWithTheSameCalibrationLeavesTheMeasurement()
         Const NF As Integer = 3
         Dim Cal As New RealMatrix(NF, 33, ".s4p")
@@ -148,6 +160,41 @@ Public Class PostATests
         For i As Integer = 1 To NF
             For c As Integer = 1 To 9
                 Near(Meas(i, c), Result(i, c), 0.000000001)
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub IdenticalReverberationFilesHaveNoSpreadAfterCorrection()
+        Const NF As Integer = 3
+        Dim Cal As New RealMatrix(NF, 33, ".s4p")
+        Dim Meas As New RealMatrix(NF, 9, ".s2p")
+        For i As Integer = 1 To NF
+            Cal(i, 1) = i : Meas(i, 1) = i
+            For c As Integer = 2 To 33
+                Cal(i, c) = 0.05 * Math.Sin(c * i)
+            Next
+            For Each c As Integer In {6, 18, 16, 28}
+                Cal(i, c) = 0.9 + 0.01 * i
+            Next
+            For c As Integer = 2 To 9
+                Meas(i, c) = 0.3 * Math.Cos(c + i)
+            Next
+        Next
+        Dim Folder As String = Path.Combine(Path.GetTempPath(), "reverb_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Folder)
+        For k As Integer = 1 To 4
+            Meas.Write(Path.Combine(Folder, "r" & k.ToString & ".s2p"), Nothing)
+        Next
+        ' Conventional calibration model, "Correct uncalibrated data and add uncertainties".
+        Dim Reverb As New PostProcessorModule.Post_AddUncertaintiesToReverb
+        Reverb.setPullDownSelections = {1, 1, -1}
+        Reverb.setTextBoxContents = Folder & "\*.s2p"
+        Dim Results() As Object = Reverb.getRealMatrix({New Input(Cal), New Input(Cal)}, New MechanismList(Meas.Vector(1), 6.95, -0.01), Nothing)
+        Dim Spread As RealMatrix = CType(Results(2), RealMatrix)
+        For i As Integer = 1 To NF
+            For c As Integer = 2 To 9
+                Near(0, Spread(i, c), 0.000000001)
             Next
         Next
     End Sub
