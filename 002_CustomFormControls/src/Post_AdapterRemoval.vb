@@ -18,6 +18,10 @@ Partial Public Module PostProcessorModule
             ' message remains.
             If Matrix1.NCols <> 32 + 1 Then MechanismList1.ErrorReport = "The first input to the PELSALIO Adapter Post Processor was not a 4x4 scattering-parameter matrix"
             If Matrix2.NCols <> 32 + 1 Then MechanismList1.ErrorReport = "The second input to the PELSALIO Adapter Post Processor was not a 4x4 scattering-parameter matrix"
+            If Matrix1.NCols <> 32 + 1 Or Matrix2.NCols <> 32 + 1 Then
+                MechanismList1.FatalError = True
+                Return ToArray(Matrix1)
+            End If
             If Matrix2.NRows <> Matrix1.NRows Then MechanismList1.ErrorReport = "The first and second inputs to the PELSALIO Adapter Post Processor do not have the same number of rows"
             ' Frequencies are compared for exact equality, so both inputs must carry identical
             ' frequency values, not values that merely agree within rounding.
@@ -125,6 +129,10 @@ Partial Public Module PostProcessorModule
             ' Each failed check overwrites ErrorReport, so only the last failing message is kept.
             If Matrix1.NCols <> 32 + 1 Then MechanismList1.ErrorReport = "The first input to the PELSALIO Adapter Post Processor was not a 4x4 scattering-parameter matrix"
             If Matrix2.NCols <> 32 + 1 Then MechanismList1.ErrorReport = "The second input to the PELSALIO Adapter Post Processor was not a 4x4 scattering-parameter matrix"
+            If Matrix1.NCols <> 32 + 1 Or Matrix2.NCols <> 32 + 1 Then
+                MechanismList1.FatalError = True
+                Return ToArray(Matrix1)
+            End If
             If Matrix2.NRows <> Matrix1.NRows Then MechanismList1.ErrorReport = "The first and second inputs to the PELSALIO Adapter Post Processor do not have the same number of rows"
             Dim Freqs As Boolean = True
             For vbtemp_i As Integer = 1 To Matrix1.NRows
@@ -355,8 +363,11 @@ Partial Public Module PostProcessorModule
                                       ByVal MultipleModelInput() As Object) As Object()
             Dim Matrix1 As RealMatrix = MechValues(0).getSParams(MechanismList1)
 
-            ' Only records a message in ErrorReport.
-            If Matrix1.NCols <> 32 + 1 Then MechanismList1.ErrorReport = "The input was not a 4x4 scattering-parameter matrix"
+            If Matrix1.NCols <> 32 + 1 Then
+                MechanismList1.ErrorReport = "The input was not a 4x4 scattering-parameter matrix"
+                MechanismList1.FatalError = True
+                Return ToArray(Matrix1)
+            End If
 
             Dim Results As New RealMatrix(Matrix1.NRows, 9, ".s2p")
             Dim CS1 As New ComplexMatrix(2, 2)
