@@ -67,7 +67,7 @@ Partial Public Module PostProcessorModule
             Dim numfnctns As Integer = 0
             Dim fvals As New ComplexMatrix(sFiles.NRows, 1)
             Dim lnfitFunc2 As New ComplexMatrix(sFiles.NRows, 1)
-            Me.mMax = sFiles.NRows
+            Me.mMax = 0
             Me.mMin = 1
 
             For f = 1 To sFiles.NRows
@@ -102,10 +102,15 @@ Partial Public Module PostProcessorModule
                 ' ends on the last row strictly below frmin, so the window includes one point
                 ' under frmin. For example, 1, 2, 3, 4, 5 GHz with frmin 2.5 and freqmax 4 gives
                 ' rows 2 to 4. If no row is below frmin, mMin stays 1; if no row is at or below
-                ' freqmax, mMax stays NRows.
+                ' freqmax, mMax stays 0 and the window is refused below.
                 If sFiles.Element(f, 1) <= freqmax Then Me.mMax = f
                 If sFiles.Element(f, 1) < frmin Then Me.mMin = f
             Next
+            If Me.mMin > Me.mMax Then
+                MechanismList1.ErrorReport = "Max frequency must be greater than min frequency."
+                MechanismList1.FatalError = True
+                Return ToArray(sFiles)
+            End If
 
 
             ' myPullDownSelection1 picks the basis columns, with frequency in GHz. 1 is a
