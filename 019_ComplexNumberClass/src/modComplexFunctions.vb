@@ -2210,6 +2210,9 @@ Public Module modComplexFunctions
         Do
             ss = sr.ReadLine
             If ss Is Nothing Then
+                If NRowsPrelim > 0 Then
+                    Exit Do
+                End If
                 Throw New System.ApplicationException("Complex Number Class:modComplexFunctions:Read: Unable to read file " & FileName)
             End If
             GetNums(ss, Nums, NumCol)
@@ -2270,16 +2273,19 @@ Public Module modComplexFunctions
         sr.Dispose()
         sr = New IO.StreamReader(FileName)
 
-        ' NumCol still holds the count from the last data line, which the first pass proved equal
+        ' NRowsReally holds the count from the first data line, which the first pass proved equal
         ' to all the others.
-        A.ReDimension(NRowsPrelim, NumCol)
+        A.ReDimension(NRowsPrelim, NRowsReally)
         ' With True this returns the number of value pairs, k*k for k ports: 3 columns give 1 and
         ' 9 columns give 4. Any other count gives 0, and rows are then stored unconverted,
         ' frequency included.
-        Dim NumberOfPorts As Integer = NumberOfPortsFromNumberOfColumns(NumCol, True)
+        Dim NumberOfPorts As Integer = NumberOfPortsFromNumberOfColumns(NRowsReally, True)
 
         Do
             ss = sr.ReadLine
+            If ss Is Nothing Then
+                Exit Do
+            End If
             GetNums(ss, Nums, NumCol)
 
             If NumCol <> 0 Then
@@ -2358,6 +2364,9 @@ Public Module modComplexFunctions
         Do
             ss = sr.ReadLine
             If ss Is Nothing Then
+                If NRowsPrelim > 0 Then
+                    Exit Do
+                End If
                 Throw New System.ApplicationException("Complex Number Class:modComplexFunctions:Read: Unable to read file " & FileName)
             End If
             GetNums(ss, Nums, NumCol)
@@ -2433,6 +2442,9 @@ Public Module modComplexFunctions
 
         Do
             ss = sr.ReadLine
+            If ss Is Nothing Then
+                Exit Do
+            End If
             GetNums(ss, Nums, NumCol)
 
             If NumCol <> 0 Then
@@ -2519,6 +2531,9 @@ Public Module modComplexFunctions
         Do
             ss = sr.ReadLine
             If ss Is Nothing Then
+                If NRowsPrelim > 0 Then
+                    Exit Do
+                End If
                 Throw New System.ApplicationException("Complex Number Class:modComplexFunctions:Read: Unable to read file " & FileName)
             End If
             GetNums(ss, Nums, NumCol)
@@ -2598,6 +2613,9 @@ Public Module modComplexFunctions
 
         Do
             ss = sr.ReadLine
+            If ss Is Nothing Then
+                Exit Do
+            End If
             GetNums(ss, Nums, NumCol)
 
             If NumCol <> 0 Then
