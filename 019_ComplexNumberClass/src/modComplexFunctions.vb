@@ -2213,6 +2213,7 @@ Public Module modComplexFunctions
                 If NRowsPrelim > 0 Then
                     Exit Do
                 End If
+                sr.Close()
                 Throw New System.ApplicationException("Complex Number Class:modComplexFunctions:Read: Unable to read file " & FileName)
             End If
             GetNums(ss, Nums, NumCol)
@@ -2235,6 +2236,7 @@ Public Module modComplexFunctions
 
                 If NRowsReally <> NumCol Then
                     MsgBox("Offending lines are $" & LastLine & "$" & ss, MsgBoxStyle.Exclamation, "Fatal read error: modComplexFunctions: Read")
+                    sr.Close()
                     Throw New System.ApplicationException("Number of columns in file " & FileName & " changed")
                 End If
                 LastLine = ss
@@ -2367,6 +2369,7 @@ Public Module modComplexFunctions
                 If NRowsPrelim > 0 Then
                     Exit Do
                 End If
+                sr.Close()
                 Throw New System.ApplicationException("Complex Number Class:modComplexFunctions:Read: Unable to read file " & FileName)
             End If
             GetNums(ss, Nums, NumCol)
@@ -2385,24 +2388,28 @@ Public Module modComplexFunctions
                 ' continuation lines are read directly, so no blank or comment line may fall
                 ' inside a record.
                 If Not NumCol = 9 Then
+                    sr.Close()
                     Throw New System.ApplicationException("Number of columns in file " & FileName & " is incorrect.")
                 End If
                 ss = sr.ReadLine
                 GetNums(ss, Nums, NumCol)
 
                 If Not NumCol = 8 Then
+                    sr.Close()
                     Throw New System.ApplicationException("Number of columns in file " & FileName & " is incorrect.")
                 End If
                 ss = sr.ReadLine
                 GetNums(ss, Nums, NumCol)
 
                 If Not NumCol = 8 Then
+                    sr.Close()
                     Throw New System.ApplicationException("Number of columns in file " & FileName & " is incorrect.")
                 End If
                 ss = sr.ReadLine
                 GetNums(ss, Nums, NumCol)
 
                 If Not NumCol = 8 Then
+                    sr.Close()
                     Throw New System.ApplicationException("Number of columns in file " & FileName & " is incorrect.")
                 End If
                 NRowsPrelim += 1
@@ -2534,6 +2541,7 @@ Public Module modComplexFunctions
                 If NRowsPrelim > 0 Then
                     Exit Do
                 End If
+                sr.Close()
                 Throw New System.ApplicationException("Complex Number Class:modComplexFunctions:Read: Unable to read file " & FileName)
             End If
             GetNums(ss, Nums, NumCol)
@@ -2550,6 +2558,7 @@ Public Module modComplexFunctions
             Else
                 ' Fewer than 7 numbers cannot be the first line of a record for 3 or more ports.
                 If NumCol < 7 Then
+                    sr.Close()
                     Throw New System.ApplicationException("Number of columns in file " & FileName & " is incorrect.")
                 End If
 
@@ -2559,11 +2568,13 @@ Public Module modComplexFunctions
                     ' extension must be .s<NP>p exactly, e.g. .s3p for 7 numbers.
                     NP = (NumCol - 1) / 2
                     If IO.Path.GetExtension(FileName).ToLower <> ".s" & NP.ToString & "p" Then
+                        sr.Close()
                         Throw New System.ApplicationException("File extension in file " & FileName & " is incorrect.")
                     End If
                 End If
 
                 If NumCol <> LineTestLength Then
+                    sr.Close()
                     Throw New System.ApplicationException("Number of columns in file " & FileName & " is incorrect.")
                 End If
 
@@ -2573,6 +2584,7 @@ Public Module modComplexFunctions
                     ss = sr.ReadLine
                     GetNums(ss, Nums, NumCol)
                     If NumCol <> LineTestLength - 1 Then
+                        sr.Close()
                         Throw New System.ApplicationException("Number of columns in file " & FileName & " is incorrect.")
                     End If
                 Next i
