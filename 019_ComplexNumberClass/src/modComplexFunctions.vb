@@ -2812,18 +2812,20 @@ Public Module modComplexFunctions
         Dim br As New IO.BinaryReader(fs)
 
         ' The counts are read as Int32, so they must have been written from Integer values.
-        nr = br.ReadInt32()
-        nc = br.ReadInt32()
-        A.ReDimension(nr, nc)
+        Try
+            nr = br.ReadInt32()
+            nc = br.ReadInt32()
+            A.ReDimension(nr, nc)
 
-        For ii As Integer = 1 To nr
-            For jj As Integer = 1 To nc
-                A.Re(ii, jj) = br.ReadDouble()
-                A.Im(ii, jj) = br.ReadDouble()
+            For ii As Integer = 1 To nr
+                For jj As Integer = 1 To nc
+                    A.Re(ii, jj) = br.ReadDouble()
+                    A.Im(ii, jj) = br.ReadDouble()
+                Next
             Next
-        Next
-
-        br.Close()
+        Finally
+            br.Close()
+        End Try
 
     End Sub
 
