@@ -267,25 +267,27 @@ Partial Public Class Measurement
         Dim myPane As ZedGraph.GraphPane = Me.ZedGraphControl1.GraphPane
 
         'Determine the type of bitmap to use based on the extension.
+        Using Img As System.Drawing.Image = myPane.GetImage()
         Select Case System.IO.Path.GetExtension(FileName).ToLower
             Case ".tif", ".tiff"
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Tiff)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Tiff)
             Case ".emf"
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Emf)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Emf)
             Case ".wmf"
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Wmf)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Wmf)
             Case ".bmp"
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Bmp)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Bmp)
             Case ".gif"
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Gif)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Gif)
             Case ".jpg", ".jpeg"
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Jpeg)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Jpeg)
             Case ".png"
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Png)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Png)
             ' Unknown extensions are still saved as PNG under the given name.
             Case Else
-                myPane.GetImage().Save(FileName, System.Drawing.Imaging.ImageFormat.Png)
+                Img.Save(FileName, System.Drawing.Imaging.ImageFormat.Png)
         End Select
+        End Using
         ' The data goes to a .txt file with the same base name beside the image, for example
         ' plot.png gives plot.txt.
         Dim TxtFileName As String = System.IO.Path.GetDirectoryName(FileName) & "\" & System.IO.Path.GetFileNameWithoutExtension(FileName) & ".txt"
