@@ -92,4 +92,24 @@ Public Class FileTests
             Next
         Next
     End Sub
+
+    <Fact>
+    Public Sub ComplexFileEndingWithABlankAndACommentLineReadsWhole()
+        Dim FileName = Path.Combine(Dir, "z.txt")
+        File.WriteAllLines(FileName, {"! z", "1 2 3 4", "5 6 7 8", "", "! end"})
+        Dim Z As New ComplexMatrix(1, 1)
+        modComplexFunctions.Read(Z, FileName)
+        Assert.Equal(2, Z.NRows)
+        Assert.Equal(2, Z.NCols)
+        Near(7, Z.Re(2, 2))
+        Near(8, Z.Im(2, 2))
+    End Sub
+
+    <Fact>
+    Public Sub ReadingAMissingFileThrowsInsteadOfWaiting()
+        Dim FileName = Path.Combine(Dir, "missing.s2p")
+        Dim Reading = Threading.Tasks.Task.Run(Sub() modComplexFunctions.Read(New RealMatrix(1, 1), FileName))
+        Assert.Same(Reading, Threading.Tasks.Task.WhenAny(Reading, Threading.Tasks.Task.Delay(10000)).Result)
+        Assert.IsType(Of FileNotFoundException)(Reading.Exception.InnerException)
+    End Sub
 End Class
