@@ -94,6 +94,20 @@ Public Class FileTests
     End Sub
 
     <Fact>
+    Public Sub TouchstoneFileEndingWithABlankLineReadsWhole()
+        Dim FileName = Path.Combine(Dir, "dut.s2p")
+        Dim M = TwoPort()
+        M.Write(FileName)
+        File.AppendAllText(FileName, vbLf)
+        Dim R As New RealMatrix(1, 1)
+        R.Read(FileName)
+        Assert.Equal(2, R.NRows)
+        For j = 1 To 9
+            Near(M(2, j), R(2, j), 1.0E-12)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ComplexFileEndingWithABlankAndACommentLineReadsWhole()
         Dim FileName = Path.Combine(Dir, "z.txt")
         File.WriteAllLines(FileName, {"! z", "1 2 3 4", "5 6 7 8", "", "! end"})
