@@ -208,6 +208,11 @@ Partial Public Class Measurement
                 MenuFile = SaveFileDialog1.FileName
             End If
         Else
+            If InStr(Path.GetExtension(MenuFile).ToLower, "_archive") = 0 Then
+                SaveFileDialog1.FilterIndex = 1
+            Else
+                SaveFileDialog1.FilterIndex = 2
+            End If
             Dim myDir = Path.GetTempPath.ToLower
             If InStr(MenuFile.ToLower, myDir) > 0 Then
                 If MsgBox("You are trying to save to the temporary directory." & vbNewLine & _
@@ -216,8 +221,8 @@ Partial Public Class Measurement
                 "Do you wish to continue with the menu save?", MsgBoxStyle.OkCancel Or MsgBoxStyle.Question, FileType) = MsgBoxResult.Cancel Then Exit Sub
             End If
         End If
-        ' When no dialog was shown, this uses the FilterIndex left by the last use of
-        ' SaveFileDialog1. A plain Save therefore keeps the previous menu or archive choice.
+        ' When no dialog was shown, FilterIndex is set from the menu file's extension, so a
+        ' plain Save keeps an archive as an archive.
         Select Case SaveFileDialog1.FilterIndex
             Case 1
                 SaveMenu(Me, MenuStrip1, MenuFile, "MenuItem", Nothing, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, Nothing)
