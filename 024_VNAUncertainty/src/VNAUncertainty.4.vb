@@ -403,9 +403,8 @@ Partial Public Class VNAUncertainty
                     .FilterIndex = 2
                 End If
 
-                ' Overwrite prompting is limited to Save As; a first Save of a new menu does not
-                ' prompt.
-                .OverwritePrompt = SaveAs
+                ' An overwrite prompt is shown whenever a file name is chosen in the dialog.
+                .OverwritePrompt = True
                 If My.Computer.FileSystem.DirectoryExists(CurrentSaveDirectory) Then
                     .InitialDirectory = CurrentSaveDirectory
                     If MenuFile <> "" Then
