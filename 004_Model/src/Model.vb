@@ -141,9 +141,8 @@ Public Class Model
                 SaveFileDialog1.DefaultExt = MenuExtension & "_archive"
                 SaveFileDialog1.FilterIndex = 2
             End If
-            ' The overwrite prompt appears only for Save As. A plain Save reaches the dialog only
-            ' when the file does not exist yet.
-            SaveFileDialog1.OverwritePrompt = SaveAs
+            ' An overwrite prompt is shown whenever a file name is chosen in the dialog.
+            SaveFileDialog1.OverwritePrompt = True
             If My.Computer.FileSystem.DirectoryExists(Me.CurrentSaveDirectory) Then
                 SaveFileDialog1.InitialDirectory = Me.CurrentSaveDirectory
                 If Me.MenuFile <> "" Then

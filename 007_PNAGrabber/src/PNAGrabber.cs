@@ -154,9 +154,8 @@ namespace PNAGrabber
                 SaveFileDialog1.Filter = "Menu File|*." + DefExt;
                 SaveFileDialog1.DefaultExt = DefExt;
                 SaveFileDialog1.FilterIndex = 1;
-                // The overwrite prompt is shown only for Save As. A plain Save whose file has
-                // disappeared writes without asking.
-                SaveFileDialog1.OverwritePrompt = SaveAs;
+                // An overwrite prompt is shown whenever a file name is chosen in the dialog.
+                SaveFileDialog1.OverwritePrompt = true;
 
                 // The initial folder and name are set only when CurrentSaveDirectory exists.
                 // Otherwise the dialog keeps its previous folder and name.

@@ -78,9 +78,8 @@ Public Class PostProcessorListForm
                 SaveFileDialog1.DefaultExt = MenuExt & "_archive"
                 SaveFileDialog1.FilterIndex = 2
             End If
-            ' Overwrite confirmation is only asked on Save As. A plain Save that reaches the
-            ' dialog writes without asking.
-            SaveFileDialog1.OverwritePrompt = (SaveAs)
+            ' An overwrite prompt is shown whenever a file name is chosen in the dialog.
+            SaveFileDialog1.OverwritePrompt = True
             If My.Computer.FileSystem.DirectoryExists(CurrentSaveDirectory) Then
                 SaveFileDialog1.InitialDirectory = CurrentSaveDirectory
                 If Not MenuFile = "" Then SaveFileDialog1.FileName = System.IO.Path.GetFileName(MenuFile)
