@@ -161,14 +161,19 @@ Public Class Model
             Me.MenuFile = SaveFileDialog1.FileName 'Only create name once a menu is first saved
 
         Else 'We already have a file name, so the only question is whether or not this goes to the temporary directory
+            If (InStr(System.IO.Path.GetExtension(MenuFile).ToLower, "_archive") = 0) Then
+                SaveFileDialog1.FilterIndex = 1
+            Else
+                SaveFileDialog1.FilterIndex = 2
+            End If
             Dim TempString As String = System.IO.Path.GetTempPath.ToLower
             If InStr(Me.MenuFile.ToLower, TempString) > 0 Then
                 If MsgBox("You are trying to save to the temporary directory." & vbCrLf & "The menu may have been created to allow you to browse an archive file." & vbCrLf & "If you wish to update an archive, save the menu and later drag and drop it into the front panel of the open archive." & vbCrLf & "Do you wish to continue with the menu save?", vbOKCancel + vbQuestion, WhatToCall) = vbCancel Then Return
             End If
         End If
 
-        ' On a plain Save of an existing file the dialog is not shown. FilterIndex then still
-        ' holds the choice from the last time the dialog was used, or 1 if it was never shown.
+        ' On a plain Save of an existing file the dialog is not shown. FilterIndex is then set
+        ' from the menu file's extension.
         Select Case SaveFileDialog1.FilterIndex
             Case 1 'Save menu with setup only
                 CustomFormControls.MenuModule.SaveMenu(Me, Me.MenuStrip1, Me.MenuFile, "MenuItem", Nothing, Nothing, Me.ArchiveDoc, My.Application.Info.Version.ToString, Nothing)

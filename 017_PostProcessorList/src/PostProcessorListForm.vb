@@ -101,6 +101,11 @@ Public Class PostProcessorListForm
                 MenuFile = SaveFileDialog1.FileName
             End If
         Else
+            If InStr(System.IO.Path.GetExtension(MenuFile).ToLower, "_archive") = 0 Then
+                SaveFileDialog1.FilterIndex = 1
+            Else
+                SaveFileDialog1.FilterIndex = 2
+            End If
             Dim tempPath As String = System.IO.Path.GetTempPath.ToLower
             If InStr(MenuFile.ToLower, tempPath) > 0 Then
                 If MsgBox("You are trying to save to the temporary directory." & vbCrLf & _
@@ -111,8 +116,8 @@ Public Class PostProcessorListForm
                 End If
             End If
         End If
-        ' FilterIndex is only set when the dialog is shown. On a direct Save it keeps the last
-        ' value chosen, or 1 if the dialog was never shown, which selects the plain menu format.
+        ' On a direct Save FilterIndex is set from the menu file's extension, so an archive stays
+        ' an archive.
         Select Case SaveFileDialog1.FilterIndex
             Case 1
                 CustomFormControls.MenuModule.SaveMenu(Me, MenuStrip1, MenuFile, "MenuItem", Nothing, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, Nothing)
