@@ -199,10 +199,7 @@ namespace PNAGrabber
                 //--temporary folder.  This situation can occur when the user is 
                 //--browsing a file archive and has done a menu save as operation.
                 string TmpDir = System.IO.Path.GetTempPath().ToLower(); 
-                // This path checks the file name still held by the save dialog from an earlier
-                // dialog, not MenuFile. It can therefore warn, or stay silent, based on a name the
-                // dialog kept from before.
-                if (Strings.InStr(SaveFileDialog1.FileName.ToLower(), TmpDir) > 0)
+                if (Strings.InStr(MenuFile.ToLower(), TmpDir) > 0)
                 {
                     if (Interaction.MsgBox("You are trying to save to the temporary directory.\r\nThe menu may have been created to allow you to browse an archive file.\r\nIf you wish to update an archive, save the menu and later drag and drop it into the front panel of the open archive.\r\nDo you wish to continue with the menu save?", MsgBoxStyle.Question | MsgBoxStyle.OkCancel, ProgramName) == MsgBoxResult.Cancel)
                     {
