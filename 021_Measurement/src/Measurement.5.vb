@@ -624,10 +624,10 @@ Partial Public Class Measurement
             ' 10000 stands for "no finite degrees of freedom" and always selects the Gaussian
             ' curve below.
             EffectiveDof = 10000
-            ' EffectiveDof = Σu⁴ / Σ(u⁴/ν), where the denominator only counts items with ν > 0.
-            ' For example, two equal contributions with ν = 10 and 30 give 2/(1/10 + 1/30) = 15.
+            ' EffectiveDof = (Σu²)² / Σ(u⁴/ν), where the denominator only counts items with ν > 0.
+            ' For example, two equal contributions with ν = 10 and 30 give 4/(1/10 + 1/30) = 30.
             ' If no item has a positive ν, the value stays at 10000.
-            If SumVar2dof > 0 Then EffectiveDof = SumVar2 / SumVar2dof
+            If SumVar2dof > 0 Then EffectiveDof = SumVar ^ 2 / SumVar2dof
 
             '''J. Distributions from the sensitivity analysis
             Dim xCurve As New RealMatrix(1000, 1)
