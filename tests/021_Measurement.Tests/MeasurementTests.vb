@@ -115,6 +115,31 @@ Public Class MeasurementTests
     End Sub
 
     <Fact>
+    Public Sub TwoEqualSensitivityItemsOfFourDegreesOfFreedomWidenTheBoundsByTheStudentTOfEight()
+        Dim M As New Global.Measurement.Measurement
+        M.Show()
+        M.StartNewMenu("Tests", "1.0", "")
+        M.StuffMainFile(Nom)
+        M.StuffCVFile(P1, "m0", 4)
+        M.StuffCVFile(S2P("p1b.s2p", 0.02, 0), "m1", 4)
+        M.SaveMenuHere(Path.Combine(Dir, "dut.meas"))
+        Pick(M, 1, 1, 1)
+        Dim txt = Path.Combine(Dir, "s21.txt")
+        M.SaveDataToDisk(txt)
+        Dim rows = File.ReadAllLines(txt).Where(Function(l) Not l.StartsWith("!")).
+            Select(Function(l) l.Split(ControlChars.Tab).Select(Function(v) Double.Parse(v)).ToArray()).ToArray()
+        ' Effective degrees of freedom (u² + u²)² / (u⁴ / 4 + u⁴ / 4) = 8.
+        Dim k = 2.306004 ' Student t at 97.5 % with 8 degrees of freedom
+        For f = 1 To 3
+            Dim n = Mag(0.9 - 0.02 * f, -0.1)
+            Dim u = Math.Sqrt(2) * (Mag(0.92 - 0.02 * f, -0.1) - n)
+            Near(n + k * u, rows(f - 1)(4), 0.00001)
+            Near(n - k * u, rows(f - 1)(5), 0.00001)
+        Next
+        M.Close()
+    End Sub
+
+    <Fact>
     Public Sub ArchiveSavedAsHoldsTheDataWhenTheFilesAreGone()
         Dim A = Loaded(P1, P2)
         Dim arch = Path.Combine(Dir, "dut.meas_archive")
