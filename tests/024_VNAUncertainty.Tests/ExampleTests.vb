@@ -25,4 +25,27 @@ Public Class ExampleTests
             If Corrected.NPorts = 2 Then Assert.True(Abs(Corrected.SMatrix(f)(2, 1) - New Complex(0.6, -0.3)) < 0.00001)
         Next
     End Sub
+
+    <Fact>
+    Public Sub PlainSaveOfAnOpenedArchiveEmbedsADUTMeasurementAddedFromDisk()
+        ' Outside the temporary folder, where a plain Save asks first.
+        Dim Folder As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "vnasave_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Folder)
+        Dim Archive As String = Path.Combine(Folder, "SOL_new.vnauncert_archive")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SOL_new.vnauncert_archive"), Archive)
+        Dim Dut2 As String = Path.Combine(Folder, "dut2_raw.s1p")
+        File.WriteAllLines(Dut2, {"# GHz S RI R 50", "1 0.2 0.1", "2 0.2 0.2", "3 0.2 0.3", "4 0.2 0.4", "5 0.2 0.5"})
+        Const Flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim Form As New Global.VNAUncertainty.VNAUncertainty With {.OutsideDLLPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c)}
+        Form.Show()
+        Form.myOpenMenu(Archive)
+        Dim DUTList As Object = Form.GetType().GetField("flvDUT", Flags).GetValue(Form)
+        DUTList.GetType().GetMethod("AddToList").Invoke(DUTList, {Dut2, -1, False})
+        CType(Form.GetType().GetProperty("SaveToolStripMenuItem", Flags).GetValue(Form), Windows.Forms.ToolStripMenuItem).PerformClick()
+        Form.Close()
+        Dim Doc As New Xml.XmlDocument
+        Doc.Load(Archive)
+        Assert.Equal(2, Doc.SelectNodes("//DUTMeasurements/Item/SubItem/FileMeasurement").Count)
+        Directory.Delete(Folder, True)
+    End Sub
 End Class
