@@ -130,6 +130,7 @@ Public Class SumOfParameters
             End If
             MenuFile = SaveFileDialog1.FileName
         Else
+            If InStr(System.IO.Path.GetExtension(MenuFile).ToLower, "_archive") = 0 Then SaveFileDialog1.FilterIndex = 1 Else SaveFileDialog1.FilterIndex = 2
             Dim TempDirectoryString As String = System.IO.Path.GetTempPath.ToLower
             If InStr(MenuFile.ToLower, TempDirectoryString) > 0 Then
                 If MsgBox("You are trying to save to the temporary directory." & vbCrLf &
@@ -139,8 +140,8 @@ Public Class SumOfParameters
             End If
         End If
 
-        ' On a plain Save to an existing file no dialog is shown, so the format is whatever
-        ' FilterIndex the last save dialog left, 1 by default.
+        ' On a plain Save to an existing file no dialog is shown, so FilterIndex is set from the
+        ' extension of MenuFile.
         Select Case SaveFileDialog1.FilterIndex
             Case 1
                 CustomFormControls.MenuModule.SaveMenu(Me, MenuStrip1, MenuFile, "MenuItem", Nothing, Nothing, ArchiveDoc, My.Application.Info.Version.ToString, Nothing)
