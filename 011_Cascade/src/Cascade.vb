@@ -152,6 +152,7 @@ Public Class Cascade
             End If
             MenuFile = SaveFileDialog1.FileName
         Else
+            If InStr(IO.Path.GetExtension(MenuFile).ToLower, "_archive") = 0 Then SaveFileDialog1.FilterIndex = 1 Else SaveFileDialog1.FilterIndex = 3
             Dim TempDirectory As String = IO.Path.GetTempPath.ToLower
             If InStr(MenuFile.ToLower, TempDirectory) > 0 Then
                 If MsgBox("You are trying to save to the temporary directory." + Chr(13) + Chr(10) + "The menu may have been created to allow you to browse an archive file." + _
@@ -159,7 +160,7 @@ Public Class Cascade
                           Chr(13) + Chr(10) + "Do you wish to continue with the menu save?", MsgBoxStyle.OkCancel Or MsgBoxStyle.Question, FriendlyName) = MsgBoxResult.Cancel Then Exit Sub
             End If
         End If
-        ' When the dialog was skipped, FilterIndex keeps whatever the last save dialog left.
+        ' When the dialog was skipped, FilterIndex is set from the extension of MenuFile.
         ' Indices 1 and 2 write the menu file directly. Index 3 builds and expands an archive
         ' document, then reopens it so that ArchiveDoc and the title come from the saved archive.
         Select Case SaveFileDialog1.FilterIndex
