@@ -223,7 +223,7 @@ Public Class U2722A
             If (port = "Output2") And smu2_enable = True Then
                 cmd = "CN2"
                 hp4142Driver.Send(cmd)
-                cmd = "DV2," & smu2Vrange & "," & V_Level & "," & smu2CurrentLimit
+                cmd = "DV2," & smu2Vrange & "," & V_Level.ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & smu2CurrentLimit.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 hp4142Driver.Send(cmd)
 
             End If
@@ -251,14 +251,14 @@ Public Class U2722A
                 cmd = "CN1"
                 hp4142Driver.Send(cmd)
                 ' C_Level in mA goes out in A, with the stored voltage limit as compliance.
-                cmd = "DI1," & smu1Crange & "," & C_Level / 1000 & "," & smu1VoltageLimit
+                cmd = "DI1," & smu1Crange & "," & (C_Level / 1000).ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & smu1VoltageLimit.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 hp4142Driver.Send(cmd)
             End If
 
             If (port = "Output2") And (smu2_enable = True) Then
                 cmd = "CN2"
                 hp4142Driver.Send(cmd)
-                cmd = "DI2," & smu2Crange & "," & C_Level / 1000 & "," & smu2VoltageLimit
+                cmd = "DI2," & smu2Crange & "," & (C_Level / 1000).ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & smu2VoltageLimit.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 hp4142Driver.Send(cmd)
             End If
 
