@@ -209,6 +209,19 @@ Public Class Calibrations
         Calibrate(6, {{"thru", "Thru", ""}, {"short", "Termination (S21=S12=0)", ""}, {"open", "Termination (S21=S12=0)", ""}, {"load", "Termination (S21=S12=0)", ""}})
     End Sub
 
+    ''' <summary>
+    ''' Terminations whose defined reflections differ between the ports: each port's rows must use
+    ''' that port's definition.
+    ''' </summary>
+    <Fact>
+    Public Sub LSRecoversTheErrorBoxesFromDifferentReflectsOnEachPort()
+        WriteStandard("shortopen", Reflect(C(-1, 0), C(1, 0)))
+        WriteStandard("openshort", Reflect(C(1, 0), C(-1, 0)))
+        WriteStandard("mismatch", Reflect(C(0.2, 0.1), C(-0.3, 0.2)))
+        WriteStandard("thru", Line(0))
+        Calibrate(6, {{"thru", "Thru", ""}, {"shortopen", "Termination (S21=S12=0)", ""}, {"openshort", "Termination (S21=S12=0)", ""}, {"mismatch", "Termination (S21=S12=0)", ""}})
+    End Sub
+
     <Fact>
     Public Sub TSMRecoversTheErrorBoxes()
         WriteSOL(True)
