@@ -222,6 +222,17 @@ Public Class Calibrations
         Calibrate(6, {{"thru", "Thru", ""}, {"shortopen", "Termination (S21=S12=0)", ""}, {"openshort", "Termination (S21=S12=0)", ""}, {"mismatch", "Termination (S21=S12=0)", ""}})
     End Sub
 
+    ''' <summary>
+    ''' A 5 cm line as the reciprocal thru turns its transmission past ninety degrees at 2 and 3 GHz.
+    ''' </summary>
+    <Fact>
+    Public Sub UserDLLEngineRecoversTheErrorBoxesWithALongReciprocalThru()
+        WriteSOL(True)
+        WriteStandard("line5", Line(5))
+        Calibrate(7, {{"short", "Termination (S21=S12=0)", ""}, {"open", "Termination (S21=S12=0)", ""}, {"load", "Termination (S21=S12=0)", ""}, {"line5", "Reciprocal thru", ""}},
+                  DLLPath:=Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UserDLL.dll"))
+    End Sub
+
     <Fact>
     Public Sub TSMRecoversTheErrorBoxes()
         WriteSOL(True)
