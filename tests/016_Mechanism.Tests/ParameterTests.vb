@@ -13,5 +13,8 @@ Public Class ParameterTests
         Dim Support As New CustomFormControls.MechanismSuppport(Doc)
         Assert.Equal(0.0025, Support.MechanismValue(), 12)
         Assert.Equal("Length", Doc.SelectSingleNode("/Parameter/Controls/DescriptiveName").Attributes("ControlText").Value)
+        ' Correlations follow the saved mechanism name, here the descriptive name (StartNewMenu sets
+        ' the override).
+        Assert.Equal("Length", Doc.SelectSingleNode("/Parameter/Controls/MechanismName").Attributes("ControlText").Value)
     End Sub
 End Class
