@@ -261,6 +261,7 @@ Public Class Model
         flvHorizFiles.AddImages()
         ' A new model must not pass the previously opened archive to later SaveMenu calls.
         Me.ArchiveDoc = Nothing
+        CheckFrequencies()
         Application.DoEvents()
     End Sub
 
