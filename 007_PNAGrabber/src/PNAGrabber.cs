@@ -358,7 +358,6 @@ namespace PNAGrabber
                 // from the file do not react as if the user had edited them. DoEvents lets the
                 // queued control events drain before the suspension is lifted.
                 SuspendChangeHandler = true;
-                string[] SingleMenuOut=null;
                 ArchiveDoc = CustomFormControls.MenuModule.OpenMenuReturnArchive(this, MenuStrip1, ref MenuFile, true, "MenuItem", false, null) ;
                 Application.DoEvents();
                 SuspendChangeHandler = false;
