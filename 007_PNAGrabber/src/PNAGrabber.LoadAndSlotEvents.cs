@@ -569,25 +569,25 @@ namespace PNAGrabber
             string tag = Conversions.ToString(NewLateBinding.LateGet(sender, null, "tag", new object[] {}, null, null, null));
             string newname = "";
             int StandardNumber = -1;
-            string e1f1 = "", e1f2 = "", e1f3 = "", e1f4 = "";
-            string e2f1 = "", e2f2 = "", e2f3 = "", e2f4 = "";
-            string e3f1 = "", e3f2 = "";
+            string ECal1 = "", ECal2 = "", ECal3 = "", ECal4 = "";
+            string PCal1 = "", PCal2 = "", PCal3 = "", PCal4 = "";
+            string Bias1 = "", Bias2 = "";
             switch (tag)
             {
                 case "1":
                     {
                         newname = TextBox1.Text;
                         StandardNumber = ComboBox1.SelectedIndex;
-                        e1f1 = ecs1_1.Text;
-                        e1f2 = ecs2_1.Text;
-                        e1f3 = ecs3_1.Text;
-                        e1f4 = ecs4_1.Text;
-                        e2f1 = pcs1_1.Text;
-                        e2f2 = pcs2_1.Text;
-                        e2f3 = pcs3_1.Text;
-                        e2f4 = pcs4_1.Text;
-                        e3f1 = bcs1_1.Text;
-                        e3f2 = bcs2_1.Text;
+                        ECal1 = ecs1_1.Text;
+                        ECal2 = ecs2_1.Text;
+                        ECal3 = ecs3_1.Text;
+                        ECal4 = ecs4_1.Text;
+                        PCal1 = pcs1_1.Text;
+                        PCal2 = pcs2_1.Text;
+                        PCal3 = pcs3_1.Text;
+                        PCal4 = pcs4_1.Text;
+                        Bias1 = bcs1_1.Text;
+                        Bias2 = bcs2_1.Text;
                         break;
                     }
 
@@ -595,16 +595,16 @@ namespace PNAGrabber
                     {
                         newname = TextBox2.Text;
                         StandardNumber = ComboBox2.SelectedIndex;
-                        e1f1 = ecs1_2.Text;
-                        e1f2 = ecs2_2.Text;
-                        e1f3 = ecs3_2.Text;
-                        e1f4 = ecs4_2.Text;
-                        e2f1 = pcs1_2.Text;
-                        e2f2 = pcs2_2.Text;
-                        e2f3 = pcs3_2.Text;
-                        e2f4 = pcs4_2.Text;
-                        e3f1 = bcs1_2.Text;
-                        e3f2 = bcs2_2.Text;
+                        ECal1 = ecs1_2.Text;
+                        ECal2 = ecs2_2.Text;
+                        ECal3 = ecs3_2.Text;
+                        ECal4 = ecs4_2.Text;
+                        PCal1 = pcs1_2.Text;
+                        PCal2 = pcs2_2.Text;
+                        PCal3 = pcs3_2.Text;
+                        PCal4 = pcs4_2.Text;
+                        Bias1 = bcs1_2.Text;
+                        Bias2 = bcs2_2.Text;
                         break;
                     }
 
@@ -612,16 +612,16 @@ namespace PNAGrabber
                     {
                         newname = TextBox3.Text;
                         StandardNumber = ComboBox3.SelectedIndex;
-                        e1f1 = ecs1_3.Text;
-                        e1f2 = ecs2_3.Text;
-                        e1f3 = ecs3_3.Text;
-                        e1f4 = ecs4_3.Text;
-                        e2f1 = pcs1_3.Text;
-                        e2f2 = pcs2_3.Text;
-                        e2f3 = pcs3_3.Text;
-                        e2f4 = pcs4_3.Text;
-                        e3f1 = bcs1_3.Text;
-                        e3f2 = bcs2_3.Text;
+                        ECal1 = ecs1_3.Text;
+                        ECal2 = ecs2_3.Text;
+                        ECal3 = ecs3_3.Text;
+                        ECal4 = ecs4_3.Text;
+                        PCal1 = pcs1_3.Text;
+                        PCal2 = pcs2_3.Text;
+                        PCal3 = pcs3_3.Text;
+                        PCal4 = pcs4_3.Text;
+                        Bias1 = bcs1_3.Text;
+                        Bias2 = bcs2_3.Text;
                         break;
                     }
 
@@ -629,16 +629,16 @@ namespace PNAGrabber
                     {
                         newname = TextBox4.Text;
                         StandardNumber = ComboBox4.SelectedIndex;
-                        e1f1 = ecs1_4.Text;
-                        e1f2 = ecs2_4.Text;
-                        e1f3 = ecs3_4.Text;
-                        e1f4 = ecs4_4.Text;
-                        e2f1 = pcs1_4.Text;
-                        e2f2 = pcs2_4.Text;
-                        e2f3 = pcs3_4.Text;
-                        e2f4 = pcs4_4.Text;
-                        e3f1 = bcs1_4.Text;
-                        e3f2 = bcs2_4.Text;
+                        ECal1 = ecs1_4.Text;
+                        ECal2 = ecs2_4.Text;
+                        ECal3 = ecs3_4.Text;
+                        ECal4 = ecs4_4.Text;
+                        PCal1 = pcs1_4.Text;
+                        PCal2 = pcs2_4.Text;
+                        PCal3 = pcs3_4.Text;
+                        PCal4 = pcs4_4.Text;
+                        Bias1 = bcs1_4.Text;
+                        Bias2 = bcs2_4.Text;
                         break;
                     }
 
@@ -646,16 +646,16 @@ namespace PNAGrabber
                     {
                         newname = TextBox5.Text;
                         StandardNumber = ComboBox5.SelectedIndex;
-                        e1f1 = ecs1_5.Text;
-                        e1f2 = ecs2_5.Text;
-                        e1f3 = ecs3_5.Text;
-                        e1f4 = ecs4_5.Text;
-                        e2f1 = pcs1_5.Text;
-                        e2f2 = pcs2_5.Text;
-                        e2f3 = pcs3_5.Text;
-                        e2f4 = pcs4_5.Text;
-                        e3f1 = bcs1_5.Text;
-                        e3f2 = bcs2_5.Text;
+                        ECal1 = ecs1_5.Text;
+                        ECal2 = ecs2_5.Text;
+                        ECal3 = ecs3_5.Text;
+                        ECal4 = ecs4_5.Text;
+                        PCal1 = pcs1_5.Text;
+                        PCal2 = pcs2_5.Text;
+                        PCal3 = pcs3_5.Text;
+                        PCal4 = pcs4_5.Text;
+                        Bias1 = bcs1_5.Text;
+                        Bias2 = bcs2_5.Text;
                         break;
                     }
 
@@ -663,16 +663,16 @@ namespace PNAGrabber
                     {
                         newname = TextBox6.Text;
                         StandardNumber = ComboBox6.SelectedIndex;
-                        e1f1 = ecs1_6.Text;
-                        e1f2 = ecs2_6.Text;
-                        e1f3 = ecs3_6.Text;
-                        e1f4 = ecs4_6.Text;
-                        e2f1 = pcs1_6.Text;
-                        e2f2 = pcs2_6.Text;
-                        e2f3 = pcs3_6.Text;
-                        e2f4 = pcs4_6.Text;
-                        e3f1 = bcs1_6.Text;
-                        e3f2 = bcs2_6.Text;
+                        ECal1 = ecs1_6.Text;
+                        ECal2 = ecs2_6.Text;
+                        ECal3 = ecs3_6.Text;
+                        ECal4 = ecs4_6.Text;
+                        PCal1 = pcs1_6.Text;
+                        PCal2 = pcs2_6.Text;
+                        PCal3 = pcs3_6.Text;
+                        PCal4 = pcs4_6.Text;
+                        Bias1 = bcs1_6.Text;
+                        Bias2 = bcs2_6.Text;
                         break;
                     }
 
@@ -680,16 +680,16 @@ namespace PNAGrabber
                     {
                         newname = TextBox7.Text;
                         StandardNumber = ComboBox7.SelectedIndex;
-                        e1f1 = ecs1_7.Text;
-                        e1f2 = ecs2_7.Text;
-                        e1f3 = ecs3_7.Text;
-                        e1f4 = ecs4_7.Text;
-                        e2f1 = pcs1_7.Text;
-                        e2f2 = pcs2_7.Text;
-                        e2f3 = pcs3_7.Text;
-                        e2f4 = pcs4_7.Text;
-                        e3f1 = bcs1_7.Text;
-                        e3f2 = bcs2_7.Text;
+                        ECal1 = ecs1_7.Text;
+                        ECal2 = ecs2_7.Text;
+                        ECal3 = ecs3_7.Text;
+                        ECal4 = ecs4_7.Text;
+                        PCal1 = pcs1_7.Text;
+                        PCal2 = pcs2_7.Text;
+                        PCal3 = pcs3_7.Text;
+                        PCal4 = pcs4_7.Text;
+                        Bias1 = bcs1_7.Text;
+                        Bias2 = bcs2_7.Text;
                         break;
                     }
 
@@ -697,16 +697,16 @@ namespace PNAGrabber
                     {
                         newname = TextBox8.Text;
                         StandardNumber = ComboBox8.SelectedIndex;
-                        e1f1 = ecs1_8.Text;
-                        e1f2 = ecs2_8.Text;
-                        e1f3 = ecs3_8.Text;
-                        e1f4 = ecs4_8.Text;
-                        e2f1 = pcs1_8.Text;
-                        e2f2 = pcs2_8.Text;
-                        e2f3 = pcs3_8.Text;
-                        e2f4 = pcs4_8.Text;
-                        e3f1 = bcs1_8.Text;
-                        e3f2 = bcs2_8.Text;
+                        ECal1 = ecs1_8.Text;
+                        ECal2 = ecs2_8.Text;
+                        ECal3 = ecs3_8.Text;
+                        ECal4 = ecs4_8.Text;
+                        PCal1 = pcs1_8.Text;
+                        PCal2 = pcs2_8.Text;
+                        PCal3 = pcs3_8.Text;
+                        PCal4 = pcs4_8.Text;
+                        Bias1 = bcs1_8.Text;
+                        Bias2 = bcs2_8.Text;
                         break;
                     }
 
@@ -714,16 +714,16 @@ namespace PNAGrabber
                     {
                         newname = TextBox9.Text;
                         StandardNumber = ComboBox9.SelectedIndex;
-                        e1f1 = ecs1_9.Text;
-                        e1f2 = ecs2_9.Text;
-                        e1f3 = ecs3_9.Text;
-                        e1f4 = ecs4_9.Text;
-                        e2f1 = pcs1_9.Text;
-                        e2f2 = pcs2_9.Text;
-                        e2f3 = pcs3_9.Text;
-                        e2f4 = pcs4_9.Text;
-                        e3f1 = bcs1_9.Text;
-                        e3f2 = bcs2_9.Text;
+                        ECal1 = ecs1_9.Text;
+                        ECal2 = ecs2_9.Text;
+                        ECal3 = ecs3_9.Text;
+                        ECal4 = ecs4_9.Text;
+                        PCal1 = pcs1_9.Text;
+                        PCal2 = pcs2_9.Text;
+                        PCal3 = pcs3_9.Text;
+                        PCal4 = pcs4_9.Text;
+                        Bias1 = bcs1_9.Text;
+                        Bias2 = bcs2_9.Text;
                         break;
                     }
 
@@ -731,16 +731,16 @@ namespace PNAGrabber
                     {
                         newname = TextBox10.Text;
                         StandardNumber = ComboBox10.SelectedIndex;
-                        e1f1 = ecs1_10.Text;
-                        e1f2 = ecs2_10.Text;
-                        e1f3 = ecs3_10.Text;
-                        e1f4 = ecs4_10.Text;
-                        e2f1 = pcs1_10.Text;
-                        e2f2 = pcs2_10.Text;
-                        e2f3 = pcs3_10.Text;
-                        e2f4 = pcs4_10.Text;
-                        e3f1 = bcs1_10.Text;
-                        e3f2 = bcs2_10.Text;
+                        ECal1 = ecs1_10.Text;
+                        ECal2 = ecs2_10.Text;
+                        ECal3 = ecs3_10.Text;
+                        ECal4 = ecs4_10.Text;
+                        PCal1 = pcs1_10.Text;
+                        PCal2 = pcs2_10.Text;
+                        PCal3 = pcs3_10.Text;
+                        PCal4 = pcs4_10.Text;
+                        Bias1 = bcs1_10.Text;
+                        Bias2 = bcs2_10.Text;
                         break;
                     }
 
@@ -748,16 +748,16 @@ namespace PNAGrabber
                     {
                         newname = TextBox11.Text;
                         StandardNumber = ComboBox11.SelectedIndex;
-                        e1f1 = ecs1_11.Text;
-                        e1f2 = ecs2_11.Text;
-                        e1f3 = ecs3_11.Text;
-                        e1f4 = ecs4_11.Text;
-                        e2f1 = pcs1_11.Text;
-                        e2f2 = pcs2_11.Text;
-                        e2f3 = pcs3_11.Text;
-                        e2f4 = pcs4_11.Text;
-                        e3f1 = bcs1_11.Text;
-                        e3f2 = bcs2_11.Text;
+                        ECal1 = ecs1_11.Text;
+                        ECal2 = ecs2_11.Text;
+                        ECal3 = ecs3_11.Text;
+                        ECal4 = ecs4_11.Text;
+                        PCal1 = pcs1_11.Text;
+                        PCal2 = pcs2_11.Text;
+                        PCal3 = pcs3_11.Text;
+                        PCal4 = pcs4_11.Text;
+                        Bias1 = bcs1_11.Text;
+                        Bias2 = bcs2_11.Text;
                         break;
                     }
 
@@ -765,16 +765,16 @@ namespace PNAGrabber
                     {
                         newname = TextBox12.Text;
                         StandardNumber = ComboBox12.SelectedIndex;
-                        e1f1 = ecs1_12.Text;
-                        e1f2 = ecs2_12.Text;
-                        e1f3 = ecs3_12.Text;
-                        e1f4 = ecs4_12.Text;
-                        e2f1 = pcs1_12.Text;
-                        e2f2 = pcs2_12.Text;
-                        e2f3 = pcs3_12.Text;
-                        e2f4 = pcs4_12.Text;
-                        e3f1 = bcs1_12.Text;
-                        e3f2 = bcs2_12.Text;
+                        ECal1 = ecs1_12.Text;
+                        ECal2 = ecs2_12.Text;
+                        ECal3 = ecs3_12.Text;
+                        ECal4 = ecs4_12.Text;
+                        PCal1 = pcs1_12.Text;
+                        PCal2 = pcs2_12.Text;
+                        PCal3 = pcs3_12.Text;
+                        PCal4 = pcs4_12.Text;
+                        Bias1 = bcs1_12.Text;
+                        Bias2 = bcs2_12.Text;
                         break;
                     }
 
@@ -782,16 +782,16 @@ namespace PNAGrabber
                     {
                         newname = TextBox13.Text;
                         StandardNumber = ComboBox13.SelectedIndex;
-                        e1f1 = ecs1_13.Text;
-                        e1f2 = ecs2_13.Text;
-                        e1f3 = ecs3_13.Text;
-                        e1f4 = ecs4_13.Text;
-                        e2f1 = pcs1_13.Text;
-                        e2f2 = pcs2_13.Text;
-                        e2f3 = pcs3_13.Text;
-                        e2f4 = pcs4_13.Text;
-                        e3f1 = bcs1_13.Text;
-                        e3f2 = bcs2_13.Text;
+                        ECal1 = ecs1_13.Text;
+                        ECal2 = ecs2_13.Text;
+                        ECal3 = ecs3_13.Text;
+                        ECal4 = ecs4_13.Text;
+                        PCal1 = pcs1_13.Text;
+                        PCal2 = pcs2_13.Text;
+                        PCal3 = pcs3_13.Text;
+                        PCal4 = pcs4_13.Text;
+                        Bias1 = bcs1_13.Text;
+                        Bias2 = bcs2_13.Text;
                         break;
                     }
 
@@ -799,21 +799,21 @@ namespace PNAGrabber
                     {
                         newname = TextBox14.Text;
                         StandardNumber = ComboBox14.SelectedIndex;
-                        e1f1 = ecs1_14.Text;
-                        e1f2 = ecs2_14.Text;
-                        e1f3 = ecs3_14.Text;
-                        e1f4 = ecs4_14.Text;
-                        e2f1 = pcs1_14.Text;
-                        e2f2 = pcs2_14.Text;
-                        e2f3 = pcs3_14.Text;
-                        e2f4 = pcs4_14.Text;
-                        e3f1 = bcs1_14.Text;
-                        e3f2 = bcs2_14.Text;
+                        ECal1 = ecs1_14.Text;
+                        ECal2 = ecs2_14.Text;
+                        ECal3 = ecs3_14.Text;
+                        ECal4 = ecs4_14.Text;
+                        PCal1 = pcs1_14.Text;
+                        PCal2 = pcs2_14.Text;
+                        PCal3 = pcs3_14.Text;
+                        PCal4 = pcs4_14.Text;
+                        Bias1 = bcs1_14.Text;
+                        Bias2 = bcs2_14.Text;
                         break;
                     }
             }
             newname = DirectoryPath.Text + "\\" + newname;
-            MeasureStandard(DirectoryPath.Text + @"\" + newname, StandardNumber, e1f1, e1f2, e1f3, e1f4, e3f1, e3f2, e2f1, e2f2, e2f3, e2f4);
+            MeasureStandard(DirectoryPath.Text + @"\" + newname, StandardNumber, ECal1, ECal2, ECal3, ECal4, Bias1, Bias2, PCal1, PCal2, PCal3, PCal4);
             Enabled = true;
             RefreshScreen();
         }
