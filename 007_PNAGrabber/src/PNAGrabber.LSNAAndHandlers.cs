@@ -264,7 +264,7 @@ namespace PNAGrabber
 			int Sources = 0;
 			int[] ThePorts = new int[5];
 			int[] pList = new int[5];
-			string[] ThevCal = new string[5];
+			string[] SourceECals = new string[5];
 
 			pList[0] = 2;
 			if (LSNA_CG_Port.SelectedIndex >= 0) {
@@ -290,7 +290,7 @@ namespace PNAGrabber
 				if (pList[port] != pList[0]) {
 					Sources++;
 					ThePorts[Sources] = pList[port];
-					ThevCal[Sources] = ECals[port];
+					SourceECals[Sources] = ECals[port];
 				}
 			}
 
@@ -306,7 +306,7 @@ namespace PNAGrabber
 					Meas_List[2] = "b" + ThePorts[0].ToString() + "," + ThePorts[FromPList].ToString();
 
 					string TmpDataFile = global::PNAGrabber.My.MyProject.Computer.FileSystem.GetTempFileName();
-					myPNA.MeasurePNADataSegment(TmpDataFile, MeasC, Meas_List, ThevCal[FromPList], WaitAfterMeasurement: false, IncludeFrequencies: true, PowerMeterMeasurement: false);
+					myPNA.MeasurePNADataSegment(TmpDataFile, MeasC, Meas_List, SourceECals[FromPList], WaitAfterMeasurement: false, IncludeFrequencies: true, PowerMeterMeasurement: false);
 					Complex_Number_Class.RealMatrix TmpMatrix = new Complex_Number_Class.RealMatrix(1, 1);
 					TmpMatrix.Read(TmpDataFile);
 					if (ToPList == 1 & FromPList == 1) {
