@@ -70,7 +70,6 @@ Public Class CombineSolution
         ' Zero-filled accumulator of 12 * NFreq rows. For example, 3 frequencies give 36 rows.
         Dim Solutions As New RealMatrix(12 * NFreq, 1)
 
-        Dim S As New ComplexMatrix(12 * NFreq, 1)
         Dim JSigma As New RealMatrix(1, 1)
         Dim JSigmaBD As New RealMatrix(1, 1)
         Dim JSigmaAvg As New RealMatrix(NFreq * 12, 1)
@@ -282,14 +281,8 @@ Public Class CombineSolution
     Sub PlotGains(ShowGraph As Boolean, Optional ByVal WorkingDir As String = "")
         If WorkingDir = "" Then WorkingDir = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData + "\Temp"
         Dim Sol As New RealMatrix(1, 1)
-        Dim Unc As New RealMatrix(1, 1)
         Dim Extract As New RealMatrix(NFreq, 1)
         Dim ExtractC(1) As String
-        Dim ExtractIAvg As New RealMatrix(NFreq, 1)
-        Dim ExtractQAvg As New RealMatrix(NFreq, 1)
-        Dim ExtractIUnc As New RealMatrix(NFreq, 1)
-        Dim ExtractQUnc As New RealMatrix(NFreq, 1)
-        Dim ExtractCovariance As New ComplexMatrix(0, 0)
         ExtractC(0) = "!PELSALIO CalibrateDUT Plus"
 
         Read(Sol, WorkingDir + "\Solution.txt")
@@ -318,14 +311,8 @@ Public Class CombineSolution
     Sub PlotS(Index As Int32, ShowGraph As Boolean, Optional ByVal WorkingDir As String = "")
         If WorkingDir = "" Then WorkingDir = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData + "\Temp"
         Dim Sol As New RealMatrix(1, 1)
-        Dim Unc As New RealMatrix(1, 1)
         Dim Extract As New RealMatrix(NFreq, 1)
         Dim ExtractC(1) As String
-        Dim ExtractIAvg As New RealMatrix(NFreq, 1)
-        Dim ExtractQAvg As New RealMatrix(NFreq, 1)
-        Dim ExtractIUnc As New RealMatrix(NFreq, 1)
-        Dim ExtractQUnc As New RealMatrix(NFreq, 1)
-        Dim ExtractCovariance As New ComplexMatrix(0, 0)
         ExtractC(0) = "!PELSALIO CalibrateDUT Plus"
 
         Read(Sol, WorkingDir + "\Solution.txt")

@@ -250,9 +250,8 @@ Partial Public Class Form1
                 ' NFreq comes from the rows of the solution vector, so the covariance file needs
                 ' at least as many rows. This method sets NFreq only in this mode.
                 NFreq = ST_Solution.NRows
-                Dim Covariance, JSigma As RealMatrix
+                Dim Covariance As RealMatrix
                 Covariance = New RealMatrix(40, 40, "")
-                JSigma = New RealMatrix(40, 40, "")
                 ' Index 0 is unused. Frequency i is stored in element i, matching covariance row
                 ' i.
                 ReDim ST_JSigma_Store(0 To NFreq)

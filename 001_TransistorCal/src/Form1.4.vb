@@ -310,12 +310,8 @@ Partial Public Class Form1
     Sub PlotS(ByVal Index As Integer, ByVal ShowGraph As Boolean, Optional ByVal WorkingDir As String = "", Optional ByVal AddFileName As String = "")
         If WorkingDir = "" Then WorkingDir = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Temp"
         Dim Solution As RealMatrix = New RealMatrix(1, 1)
-        Dim Uvalues As RealMatrix = New RealMatrix(1, 1)
-        Dim CorrectedValues As RealMatrix = New RealMatrix(1, 1)
         Dim SFinal As RealMatrix = New RealMatrix(NFreq, 1)
         Dim CorrectedHeader(1) As String
-        Dim ErrorStandardUncertainty As RealMatrix = New RealMatrix(NFreq, 1)
-        Dim vm As RealMatrix = New RealMatrix(NFreq, 1)
         Dim vz As ComplexMatrix = New ComplexMatrix(NFreq, 1)
         ' Create and save .s2p file
         CorrectedHeader(0) = "!PELSALIO CalibrateDUT Plus"

@@ -259,7 +259,6 @@ Partial Public Class Form1
         Dim OutputStrings(1) As String
         Dim Y As New RealMatrix(NFreq, 1)
         Dim Z As New RealMatrix(NFreq, 1)
-        Dim CC As New ComplexMatrix(NFreq, 1)
         Dim PlotComplex As Plot
 
         OutputStrings(0) = "!PELSALIO CalibrateDUT Plus"
@@ -330,13 +329,8 @@ Partial Public Class Form1
     Public Sub PlotGains(ShowGraph As Boolean, Optional WorkingDir As String = "")
         If WorkingDir = "" Then WorkingDir = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Temp" 'For debugging use working dir indicated
         Dim Sol As New RealMatrix(1, 1)
-        Dim JSigma4 As New RealMatrix(1, 1)
-        Dim JSigmaBD4 As New RealMatrix(1, 1)
         Dim X As New RealMatrix(NFreq, 1)
         Dim OutputStrings(1) As String
-        Dim Y As New RealMatrix(NFreq, 1)
-        Dim StdUncReal As New RealMatrix(NFreq, 1)
-        Dim CC As New ComplexMatrix(NFreq, 1)
         Dim PlotComplex As Plot
 
         OutputStrings(0) = "!PELSALIO CalibrateDUT Plus"
