@@ -271,11 +271,11 @@ Partial Public Class Form1
     ''' frequencies; Index 1..12 selects it within the block.
     ''' </summary>
     Public Function GetValues(ByRef Solutions As RealMatrix, ByVal Index As Integer) As RealMatrix
-        Dim Tuv As New RealMatrix(NFreq, 1, "")
+        Dim Values As New RealMatrix(NFreq, 1, "")
         For [iF] As Integer = 1 To NFreq
-            Tuv.Element([iF], 1) = Solutions.Element(Index + 12 * ([iF] - 1), 1)
+            Values.Element([iF], 1) = Solutions.Element(Index + 12 * ([iF] - 1), 1)
         Next
-        Return Tuv
+        Return Values
     End Function
 
     ''' <summary>
