@@ -188,8 +188,7 @@ namespace E8364C_Driver{
       get
       {
         Tmv testInstance = new Tmv();
-        UnitOfMeasurement BaseUnitTest = testInstance._BaseUnit;
-        return BaseUnitTest.DerivableUnitSymbols;
+        return testInstance._BaseUnit.DerivableUnitSymbols;
       }
     }
 

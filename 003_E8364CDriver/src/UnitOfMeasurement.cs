@@ -153,8 +153,7 @@ namespace E8364C_Driver {
             // Always goes through the base unit. For example, 2 GHz becomes 2e9 Hz, and asking for
             // MHz then gives 2000 MHz.
             double BaseValue = GetBaseValue(Value, FromUnitModifier);
-            double ReturnValue = GetValue(BaseValue, ToUnitModifier);
-            return ReturnValue;
+            return GetValue(BaseValue, ToUnitModifier);
         }
 
         public class UnitConversionException : SystemException {
