@@ -306,9 +306,7 @@ namespace gpib_Driver
             Error = Visa32.viFindRsrc(Session, address, out _Session, out numOfInstr, instDesc);
             // An instrument counts as present when the returned descriptor is longer than four
             // characters.
-            bool returnStatus = (instDesc.Length > 4) ? true : false;
-            
-            return returnStatus;
+            return instDesc.Length > 4;
         }
         /// <summary>
         /// This value is shared by all instances and is separate from the per-instance Timeout that
