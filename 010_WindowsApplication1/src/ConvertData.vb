@@ -237,14 +237,14 @@ Public Class ConvertData
         Dim zero As New Complex_Number_Class.RealMatrix(fileT.NRows, 1)
         ' The imaginary unit, so re + fi * im builds each complex column.
         Dim fi As New Complex_Number_Class.Complex(0, 1)
-        Dim GR, GF, T, Tu, A12, A21 As Complex_Number_Class.ComplexMatrix
+        Dim GR, GF, T12, T21, A12, A21 As Complex_Number_Class.ComplexMatrix
         GR = New Complex_Number_Class.ComplexMatrix(fileT.NRows, 1)
         GF = New Complex_Number_Class.ComplexMatrix(fileT.NRows, 1)
         A12 = New Complex_Number_Class.ComplexMatrix(fileT.NRows, 1)
         A21 = New Complex_Number_Class.ComplexMatrix(fileT.NRows, 1)
-        T = New Complex_Number_Class.ComplexMatrix(fileT.NRows, 1)
-        Tu = New Complex_Number_Class.ComplexMatrix(fileT.NRows, 1)
-        T = file12.Vector(2) + (fi * file12.Vector(3)) ' T12 real and imag.
+        T12 = New Complex_Number_Class.ComplexMatrix(fileT.NRows, 1)
+        T21 = New Complex_Number_Class.ComplexMatrix(fileT.NRows, 1)
+        T12 = file12.Vector(2) + (fi * file12.Vector(3)) ' T12 real and imag.
         ' In the usual two-port column order (frequency, S11, S21, S12, S22), columns 6 and 7 are
         ' S12 and columns 4 and 5 are S21.
         A12 = fileT.Vector(6) + (fi * fileT.Vector(7)) ' A12 real and imag of thru file.
@@ -252,12 +252,12 @@ Public Class ConvertData
         ' the A12 and A21 files need at least fileT.NRows rows on the same frequency grid.
         ' Frequencies are never compared.
         For i = 1 To fileT.NRows
-            GR.Element(i, 1) = T.Element(i, 1) / A12.Element(i, 1) ' GR = T12/A12 from Thru file.
+            GR.Element(i, 1) = T12.Element(i, 1) / A12.Element(i, 1) ' GR = T12/A12 from Thru file.
         Next
-        Tu = file21.Vector(2) + (fi * file21.Vector(3)) ' T21 real and imag.
+        T21 = file21.Vector(2) + (fi * file21.Vector(3)) ' T21 real and imag.
         A21 = fileT.Vector(4) + (fi * fileT.Vector(5)) ' A21 real and imag of thru file.
         For i = 1 To fileT.NRows
-            GF.Element(i, 1) = Tu.Element(i, 1) / A21.Element(i, 1)
+            GF.Element(i, 1) = T21.Element(i, 1) / A21.Element(i, 1)
         Next
         ' The layout is frequency, GR in columns 2 and 3, GF in 4 and 5, then four zero columns 6
         ' to 9.
