@@ -16,14 +16,14 @@ Public Class Model
     ''' sets it around restoring a file.
     ''' </summary>
     Dim SuspendChangeHandler As Boolean = True 'Suspend handling of change events - used to suspend action while form is updated
-    Dim CurrentSaveDirectory As String = "" 'Directory of last accessed menu or model file
-    Dim MenuFile As String = "" 'Full path an model file for this form
-    Dim OriginalMenuFile As String = ""
-    Dim flvHorizFiles As CustomFormControls.FLV_FixedDetailsList 'Holds list of fixed in input/output files
     ''' <summary>
     ''' The folder of the last opened, saved or added file. Dialogs start there only if it still
     ''' exists.
     ''' </summary>
+    Dim CurrentSaveDirectory As String = "" 'Directory of last accessed menu or model file
+    Dim MenuFile As String = "" 'Full path an model file for this form
+    Dim OriginalMenuFile As String = ""
+    Dim flvHorizFiles As CustomFormControls.FLV_FixedDetailsList 'Holds list of fixed in input/output files
     Dim mivChecked As CustomFormControls.MenuItemView 'This menu holds the check menu item
     Dim Mechanisms() As CustomFormControls.MechanismSuppport
     Dim myModel1 As Object
