@@ -202,15 +202,15 @@ Partial Public Module PostProcessorModule
             Next
 
             Dim ErrorReportRealMatrix As New RealMatrix(1, 1, "")
-            Dim ErrorReport As String
-            ErrorReport = "" 'empty so far
+            Dim MatLabDir As String
+            MatLabDir = "" 'empty so far
             ' The default of -1, never set, also takes this branch. Only selection 2 runs the
             ' built-in formula.
             If myPullDownSelection3 <= 1 Then 'send to or call from Matlab
 
                 If myFirstPass Then 'run initialization routine
                     MatLabInit(MechanismList1, MechValues, myMatLabInit, myMatLabMain, _
-                    myMatLabSubs, myPullDownSelection3, myTextBoxContents, myMatLabFileName, myMatLabPath, ErrorReport)
+                    myMatLabSubs, myPullDownSelection3, myTextBoxContents, myMatLabFileName, myMatLabPath, MatLabDir)
                     ' Returns before myFirstPass is cleared, so initialization runs again on the
                     ' next call.
                     If MechanismList1.FatalError Then Return ToArray(ErrorReportRealMatrix)
@@ -231,7 +231,7 @@ Partial Public Module PostProcessorModule
                     If IsNothing(myMatLab) Then
                         myMatLab = New MLApp.MLApp
                     End If
-                    myMatLab.Execute("cd('" & Replace(ErrorReport, "'", "''") & "')")
+                    myMatLab.Execute("cd('" & Replace(MatLabDir, "'", "''") & "')")
                     ' Runs the main script by its bare name, without path or extension.
                     myMatLab.Execute(System.IO.Path.GetFileNameWithoutExtension(myMatLabFileName))
                 Catch ex As Exception
@@ -505,15 +505,15 @@ Partial Public Module PostProcessorModule
             G.Vector(1) = Voltages.Vector(1)
 
             Dim ErrorReportRealMatrix As New RealMatrix(1, 1, "")
-            Dim ErrorReport As String
-            ErrorReport = "" 'empty so far
+            Dim MatLabDir As String
+            MatLabDir = "" 'empty so far
             ' The default of -1 also goes to MATLAB here. Selections 2 and 3 use the built-in
             ' formula.
             If myPullDownSelection3 <= 1 Then 'send to or call from Matlab
 
                 If myFirstPass Then 'run initialization routine
                     MatLabInit(MechanismList1, MechValues, myMatLabInit, myMatLabMain, _
-                    myMatLabSubs, myPullDownSelection3, myTextBoxContents, myMatLabFileName, myMatLabPath, ErrorReport)
+                    myMatLabSubs, myPullDownSelection3, myTextBoxContents, myMatLabFileName, myMatLabPath, MatLabDir)
                     ' Returns before myFirstPass is cleared, so initialization runs again on the
                     ' next call.
                     If MechanismList1.FatalError Then Return ToArray(ErrorReportRealMatrix)
@@ -534,7 +534,7 @@ Partial Public Module PostProcessorModule
                     If IsNothing(myMatLab) Then
                         myMatLab = New MLApp.MLApp
                     End If
-                    myMatLab.Execute("cd('" & Replace(ErrorReport, "'", "''") & "')")
+                    myMatLab.Execute("cd('" & Replace(MatLabDir, "'", "''") & "')")
                     myMatLab.Execute(System.IO.Path.GetFileNameWithoutExtension(myMatLabFileName))
                 Catch ex As Exception
                     MechanismList1.FatalError = True
