@@ -714,7 +714,7 @@ Partial Public Module PostProcessorModule
             ' FatalError.
             Dim output2 As New RealMatrix(1, 1, "")
 
-            Dim myDLL_Name As String = ""
+            Dim MatLabDir As String = ""
 
 
             ' Selections 0 and 1 go here, and so does the initial value -1 when no selection has
@@ -724,7 +724,7 @@ Partial Public Module PostProcessorModule
                 ' without FatalError, so a failed initialisation is tried again on the next call.
                 If myFirstPass Then
                     Call MatLabInit(MechanismList1, MechValues, myMatLabInit,
-                            myMatLabMain, myMatLabSubs, myPullDownSelection3, myTextBoxContents, myMatLabFileName, myMatLabPath, myDLL_Name)
+                            myMatLabMain, myMatLabSubs, myPullDownSelection3, myTextBoxContents, myMatLabFileName, myMatLabPath, MatLabDir)
                     If MechanismList1.FatalError Then
                         Return ToArray(output2)
                     Else
@@ -748,7 +748,7 @@ Partial Public Module PostProcessorModule
                     If IsNothing(myMatLab) Then
                         myMatLab = New MLApp.MLApp
                     End If
-                    myMatLab.Execute("cd('" & myDLL_Name.Replace("'", "''") & "')")
+                    myMatLab.Execute("cd('" & MatLabDir.Replace("'", "''") & "')")
                     ' MATLAB runs a script by its name without the extension.
                     myMatLab.Execute(IO.Path.GetFileNameWithoutExtension(myMatLabFileName))
                 Catch ex As Exception
