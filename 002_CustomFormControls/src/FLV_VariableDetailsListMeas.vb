@@ -419,15 +419,15 @@ Public Class FLV_VariableDetailsListMeas
 
             'If the index is valid, insert the item in the specified loxation.
             If moveIndex <> -1 Then
-                Dim SUVitem As ListViewItem
-                SUVitem = CType(e.Data.GetData(GetType(ListViewItem)), _
+                Dim draggedItem As ListViewItem
+                draggedItem = CType(e.Data.GetData(GetType(ListViewItem)), _
                     ListViewItem)
 
                 'The objects are actually copied at the target index, and
                 'then removed from their origial index.
-                If SUVitem IsNot Nothing Then
-                    Me.Items.Insert(moveIndex, CType(SUVitem.Clone, ListViewItem))
-                    Me.Items.Remove(SUVitem)
+                If draggedItem IsNot Nothing Then
+                    Me.Items.Insert(moveIndex, CType(draggedItem.Clone, ListViewItem))
+                    Me.Items.Remove(draggedItem)
                 End If
             End If
         End If
