@@ -100,8 +100,7 @@ Partial Public Module PostProcessorModule
                 Results.SMatrix(vbtemp_i) = CT12
             Next
 
-            Dim Temp As Object = CType(Results, Object) : Dim Output As Object() = ToArray(Temp) : Results = CType(Temp, RealMatrix)
-            Return Output
+            Return ToArray(Results)
 
         End Function
     End Class
@@ -204,8 +203,7 @@ Partial Public Module PostProcessorModule
                 Results.SMatrix(vbtemp_i) = CT_S
             Next
 
-            Dim Temp As Object = CType(Results, Object) : Dim Output As Object() = ToArray(Temp) : Results = CType(Temp, RealMatrix)
-            Return Output
+            Return ToArray(Results)
 
         End Function
 
@@ -402,9 +400,7 @@ Partial Public Module PostProcessorModule
                 Results.SMatrix(vbtemp_i) = CS1
             Next
 
-            Dim Temp As Object = CType(Results, Object) : Dim Output As Object() = ToArray(Temp) : Results = CType(Temp, RealMatrix)
-
-            Return Output
+            Return ToArray(Results)
 
         End Function
         ''' <summary>
