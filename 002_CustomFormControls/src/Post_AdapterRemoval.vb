@@ -26,8 +26,8 @@ Partial Public Module PostProcessorModule
             ' Frequencies are compared for exact equality, so both inputs must carry identical
             ' frequency values, not values that merely agree within rounding.
             Dim Freqs As Boolean = True
-            For vbtemp_i As Integer = 1 To Matrix1.NRows
-                If Matrix1.Element(vbtemp_i, 1) <> Matrix2.Element(vbtemp_i, 1) Then Freqs = False
+            For iFreq As Integer = 1 To Matrix1.NRows
+                If Matrix1.Element(iFreq, 1) <> Matrix2.Element(iFreq, 1) Then Freqs = False
             Next
             If Freqs = False Then MechanismList1.ErrorReport = "The frequencies in the first and second inputs to the PELSALIO Adapter Removal Post Processor do not have the same inputs"
 
@@ -40,20 +40,20 @@ Partial Public Module PostProcessorModule
             ' S1 holds the previous row's S21 for sign tracking. Starting it at 1+0j makes the
             ' first row keep an S21 whose real part is zero or positive.
             Dim S1, S2 As Complex_Number_Class.Complex : S1 = New Complex(1.0, 0.0) : S2 = New Complex(1.0, 0.0)
-            For vbtemp_i As Integer = 1 To Matrix1.NRows
+            For iFreq As Integer = 1 To Matrix1.NRows
 
                 ' First error box. Column pairs 2/3, 18/19, 6/7 and 22/23 become (1,1), (2,1),
                 ' (1,2) and (2,2). Both inputs are read from the same pairs, so CS1 and CS2
                 ' describe the same port.
-                CS1.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 2), Matrix1.Element(vbtemp_i, 3))
-                CS1.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 19 - 1), Matrix1.Element(vbtemp_i, 20 - 1))
-                CS1.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 7 - 1), Matrix1.Element(vbtemp_i, 8 - 1))
-                CS1.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 23 - 1), Matrix1.Element(vbtemp_i, 24 - 1))
+                CS1.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 2), Matrix1.Element(iFreq, 3))
+                CS1.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 19 - 1), Matrix1.Element(iFreq, 20 - 1))
+                CS1.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 7 - 1), Matrix1.Element(iFreq, 8 - 1))
+                CS1.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 23 - 1), Matrix1.Element(iFreq, 24 - 1))
 
-                CS2.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 2), Matrix2.Element(vbtemp_i, 3))
-                CS2.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 19 - 1), Matrix2.Element(vbtemp_i, 20 - 1))
-                CS2.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 7 - 1), Matrix2.Element(vbtemp_i, 8 - 1))
-                CS2.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 23 - 1), Matrix2.Element(vbtemp_i, 24 - 1))
+                CS2.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 2), Matrix2.Element(iFreq, 3))
+                CS2.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 19 - 1), Matrix2.Element(iFreq, 20 - 1))
+                CS2.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 7 - 1), Matrix2.Element(iFreq, 8 - 1))
+                CS2.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 23 - 1), Matrix2.Element(iFreq, 24 - 1))
 
                 ' In T-matrix form a cascade is a matrix product, so inverse(T1) times T2 removes
                 ' the first calibration's box from the second.
@@ -63,15 +63,15 @@ Partial Public Module PostProcessorModule
 
                 ' Second error box, reusing CS1 and CS2 after the first estimate is computed.
                 ' Pairs 32/33, 16/17, 28/29 and 12/13 become (1,1), (2,1), (1,2) and (2,2).
-                CS1.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 2 + 30), Matrix1.Element(vbtemp_i, 3 + 30))
-                CS1.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 16), Matrix1.Element(vbtemp_i, 17))
-                CS1.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 28), Matrix1.Element(vbtemp_i, 29))
-                CS1.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 12), Matrix1.Element(vbtemp_i, 13))
+                CS1.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 2 + 30), Matrix1.Element(iFreq, 3 + 30))
+                CS1.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 16), Matrix1.Element(iFreq, 17))
+                CS1.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 28), Matrix1.Element(iFreq, 29))
+                CS1.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 12), Matrix1.Element(iFreq, 13))
 
-                CS2.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 2 + 30), Matrix2.Element(vbtemp_i, 3 + 30))
-                CS2.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 16), Matrix2.Element(vbtemp_i, 17))
-                CS2.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 28), Matrix2.Element(vbtemp_i, 29))
-                CS2.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 12), Matrix2.Element(vbtemp_i, 13))
+                CS2.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 2 + 30), Matrix2.Element(iFreq, 3 + 30))
+                CS2.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 16), Matrix2.Element(iFreq, 17))
+                CS2.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 28), Matrix2.Element(iFreq, 29))
+                CS2.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 12), Matrix2.Element(iFreq, 13))
 
                 CT1 = Complex_Number_Class.modComplexFunctions.TFromS(CS1)
                 CT2 = Complex_Number_Class.modComplexFunctions.TFromS(CS2)
@@ -97,7 +97,7 @@ Partial Public Module PostProcessorModule
                 ' Forces reciprocity by setting S21 and S12 to their mean.
                 CT12.Element(2, 1) = 0.5 * (CT12.Element(2, 1) + CT12.Element(1, 2))
                 CT12.Element(1, 2) = CT12.Element(2, 1)
-                Results.SMatrix(vbtemp_i) = CT12
+                Results.SMatrix(iFreq) = CT12
             Next
 
             Return ToArray(Results)
@@ -134,9 +134,9 @@ Partial Public Module PostProcessorModule
             End If
             If Matrix2.NRows <> Matrix1.NRows Then MechanismList1.ErrorReport = "The first and second inputs to the PELSALIO Adapter Post Processor do not have the same number of rows"
             Dim Freqs As Boolean = True
-            For vbtemp_i As Integer = 1 To Matrix1.NRows
+            For iFreq As Integer = 1 To Matrix1.NRows
                 ' Exact equality, so both inputs must share identical frequency values.
-                If Matrix1.Element(vbtemp_i, 1) <> Matrix2.Element(vbtemp_i, 1) Then Freqs = False
+                If Matrix1.Element(iFreq, 1) <> Matrix2.Element(iFreq, 1) Then Freqs = False
             Next
             If Freqs = False Then MechanismList1.ErrorReport = "The frequencies in the first and second inputs to the PELSALIO Adapter Removal Post Processor do not have the same inputs"
 
@@ -147,19 +147,19 @@ Partial Public Module PostProcessorModule
             ' Starting S1 at 1+0j makes the first row keep an S21 whose real part is zero or
             ' positive.
             Dim S1, S2 As Complex_Number_Class.Complex : S1 = New Complex(1.0, 0.0) : S2 = New Complex(1.0, 0.0)
-            For vbtemp_i As Integer = 1 To Matrix1.NRows
+            For iFreq As Integer = 1 To Matrix1.NRows
 
                 ' First error box. Pairs 2/3, 18/19, 6/7 and 22/23 become (1,1), (2,1), (1,2) and
                 ' (2,2) in both CS1 and CS2.
-                CS1.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 2), Matrix1.Element(vbtemp_i, 3))
-                CS1.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 19 - 1), Matrix1.Element(vbtemp_i, 20 - 1))
-                CS1.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 7 - 1), Matrix1.Element(vbtemp_i, 8 - 1))
-                CS1.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 23 - 1), Matrix1.Element(vbtemp_i, 24 - 1))
+                CS1.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 2), Matrix1.Element(iFreq, 3))
+                CS1.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 19 - 1), Matrix1.Element(iFreq, 20 - 1))
+                CS1.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 7 - 1), Matrix1.Element(iFreq, 8 - 1))
+                CS1.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 23 - 1), Matrix1.Element(iFreq, 24 - 1))
 
-                CS2.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 2), Matrix2.Element(vbtemp_i, 3))
-                CS2.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 19 - 1), Matrix2.Element(vbtemp_i, 20 - 1))
-                CS2.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 7 - 1), Matrix2.Element(vbtemp_i, 8 - 1))
-                CS2.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 23 - 1), Matrix2.Element(vbtemp_i, 24 - 1))
+                CS2.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 2), Matrix2.Element(iFreq, 3))
+                CS2.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 19 - 1), Matrix2.Element(iFreq, 20 - 1))
+                CS2.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 7 - 1), Matrix2.Element(iFreq, 8 - 1))
+                CS2.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 23 - 1), Matrix2.Element(iFreq, 24 - 1))
 
                 CT1 = Complex_Number_Class.modComplexFunctions.TFromS(CS1)
                 CT2 = Complex_Number_Class.modComplexFunctions.TFromS(CS2)
@@ -168,15 +168,15 @@ Partial Public Module PostProcessorModule
 
                 ' Second error box. Pairs 32/33, 16/17, 28/29 and 12/13 become (1,1), (2,1), (1,2)
                 ' and (2,2).
-                CS1.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 2 + 30), Matrix1.Element(vbtemp_i, 3 + 30))
-                CS1.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 16), Matrix1.Element(vbtemp_i, 17))
-                CS1.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 28), Matrix1.Element(vbtemp_i, 29))
-                CS1.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 12), Matrix1.Element(vbtemp_i, 13))
+                CS1.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 2 + 30), Matrix1.Element(iFreq, 3 + 30))
+                CS1.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 16), Matrix1.Element(iFreq, 17))
+                CS1.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 28), Matrix1.Element(iFreq, 29))
+                CS1.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 12), Matrix1.Element(iFreq, 13))
 
-                CS2.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 2 + 30), Matrix2.Element(vbtemp_i, 3 + 30))
-                CS2.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 16), Matrix2.Element(vbtemp_i, 17))
-                CS2.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 28), Matrix2.Element(vbtemp_i, 29))
-                CS2.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(vbtemp_i, 12), Matrix2.Element(vbtemp_i, 13))
+                CS2.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 2 + 30), Matrix2.Element(iFreq, 3 + 30))
+                CS2.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 16), Matrix2.Element(iFreq, 17))
+                CS2.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 28), Matrix2.Element(iFreq, 29))
+                CS2.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix2.Element(iFreq, 12), Matrix2.Element(iFreq, 13))
 
                 CT1 = Complex_Number_Class.modComplexFunctions.TFromS(CS1)
                 CT2 = Complex_Number_Class.modComplexFunctions.TFromS(CS2)
@@ -200,7 +200,7 @@ Partial Public Module PostProcessorModule
                 S1 = CT_S.Element(2, 1)
                 CT_S.Element(2, 1) = 0.5 * (CT_S.Element(2, 1) + CT_S.Element(1, 2))
                 CT_S.Element(1, 2) = CT_S.Element(2, 1)
-                Results.SMatrix(vbtemp_i) = CT_S
+                Results.SMatrix(iFreq) = CT_S
             Next
 
             Return ToArray(Results)
@@ -375,12 +375,12 @@ Partial Public Module PostProcessorModule
             ' Starting S1 at 1+0j makes the first tracked row keep an S21 whose real part is zero
             ' or positive.
             Dim S1, S2 As Complex_Number_Class.Complex : S1 = New Complex(1.0, 0.0) : S2 = New Complex(1.0, 0.0)
-            For vbtemp_i As Integer = 1 To Matrix1.NRows
+            For iFreq As Integer = 1 To Matrix1.NRows
 
-                CS1.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 2), Matrix1.Element(vbtemp_i, 3))
-                CS1.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 19 - 1), Matrix1.Element(vbtemp_i, 20 - 1))
-                CS1.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 7 - 1), Matrix1.Element(vbtemp_i, 8 - 1))
-                CS1.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(vbtemp_i, 23 - 1), Matrix1.Element(vbtemp_i, 24 - 1))
+                CS1.Element(1, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 2), Matrix1.Element(iFreq, 3))
+                CS1.Element(2, 1) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 19 - 1), Matrix1.Element(iFreq, 20 - 1))
+                CS1.Element(1, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 7 - 1), Matrix1.Element(iFreq, 8 - 1))
+                CS1.Element(2, 2) = Complex_Number_Class.modComplexFunctions.toComplex(Matrix1.Element(iFreq, 23 - 1), Matrix1.Element(iFreq, 24 - 1))
 
                 ' Reciprocity is enforced before the sign check. Because both entries are then
                 ' equal, flipping both keeps them equal.
@@ -397,7 +397,7 @@ Partial Public Module PostProcessorModule
                     End If
                     S1 = CS1.Element(2, 1)
                 End If
-                Results.SMatrix(vbtemp_i) = CS1
+                Results.SMatrix(iFreq) = CS1
             Next
 
             Return ToArray(Results)
