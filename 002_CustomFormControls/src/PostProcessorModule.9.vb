@@ -20,7 +20,7 @@ Partial Public Module PostProcessorModule
 
             Dim Temp As Post_FitMeasuredData = CType(b.Deserialize(a), Post_FitMeasuredData)
             If Not IsNothing(Me.myModel) Then Temp.myModel = Me.myModel.clone
-            Return CType(Temp, Object)
+            Return Temp
         End Function
 
         ''' <summary>

@@ -215,7 +215,7 @@ Partial Public Module PostProcessorModule
             Dim b As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
             b.Serialize(a, Me)
             a.Seek(0, System.IO.SeekOrigin.Begin)
-            Return CType(b.Deserialize(a), Object)
+            Return b.Deserialize(a)
         End Function
 
         Public ReadOnly Property getAllMultipleMeasurementsAtOnce() As Boolean
@@ -411,7 +411,7 @@ Partial Public Module PostProcessorModule
             Dim b As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
             b.Serialize(a, Me)
             a.Seek(0, System.IO.SeekOrigin.Begin)
-            Return CType(b.Deserialize(a), Object)
+            Return b.Deserialize(a)
         End Function
         Public Sub New()
             Me.myPullDownSelection1 = -1
