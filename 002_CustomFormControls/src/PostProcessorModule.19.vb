@@ -55,17 +55,17 @@ Partial Public Module PostProcessorModule
                     ' Mixed-mode conversion needs an even, nonzero port count. Otherwise the
                     ' single-ended S-parameters are returned unchanged under the .sNp extension.
                     If 2 * (nport \ 2) = nport And nport > 0 Then
-                        Dim one As New Complex_Number_Class.Complex(1.0 / Math.Sqrt(2.0), 0)
+                        Dim OneOverSqrt2 As New Complex_Number_Class.Complex(1.0 / Math.Sqrt(2.0), 0)
                         Dim Qterm As New Complex_Number_Class.ComplexMatrix(nport, nport)
                         Dim QInverse As New Complex_Number_Class.ComplexMatrix(nport, nport)
                         ' Pairs ports (2i-1, 2i). Row i takes their difference and row i + n/2
                         ' their sum, each scaled by 1/sqrt(2). For 4 ports, rows 1 and 2 are
                         ' differences of ports (1,2) and (3,4), and rows 3 and 4 are the sums.
                         For i As Integer = 1 To nport \ 2
-                            Qterm.Element(i, 2 * i - 1) = one
-                            Qterm.Element(i, 2 * i) = -one
-                            Qterm.Element(i + nport \ 2, 2 * i - 1) = one
-                            Qterm.Element(i + nport \ 2, 2 * i) = one
+                            Qterm.Element(i, 2 * i - 1) = OneOverSqrt2
+                            Qterm.Element(i, 2 * i) = -OneOverSqrt2
+                            Qterm.Element(i + nport \ 2, 2 * i - 1) = OneOverSqrt2
+                            Qterm.Element(i + nport \ 2, 2 * i) = OneOverSqrt2
                         Next
                         ' Each row has unit length and the rows are mutually orthogonal, so this
                         ' inverse equals the transpose of Qterm.
