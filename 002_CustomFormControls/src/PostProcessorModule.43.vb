@@ -346,8 +346,8 @@ Partial Public Module PostProcessorModule
                             MeasS22.Element(i, 3) * MeasS22.Element(i, 3)
 
                 ' Keeps the uncorrected power so the final ratio measures only the applied errors.
-                Dim junk As Double
-                junk = PwrIn
+                Dim RawPwrIn As Double
+                RawPwrIn = PwrIn
 
                 ' Only a warning is reported and FatalError is not set, so the computation
                 ' continues without any linearity contribution.
@@ -372,7 +372,7 @@ Partial Public Module PostProcessorModule
                 ' amplitude rather than a power. Example: raw 1.0, Zycs 0.002, Zers 0.006, all
                 ' other terms neutral gives 1.002 * 1.006 = 1.008012, stored as about 1.004. Abs
                 ' keeps Sqrt from a negative ratio, and a raw power of zero gives NaN or infinity.
-                S_PM.Element(i, 4) = Math.Sqrt(Math.Abs(PwrIn / junk))
+                S_PM.Element(i, 4) = Math.Sqrt(Math.Abs(PwrIn / RawPwrIn))
 
             Next
 
