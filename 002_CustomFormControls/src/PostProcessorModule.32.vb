@@ -157,7 +157,7 @@ Partial Public Module PostProcessorModule
                 ' This is the number of whole 2*pi turns in the estimate's imaginary part. Integer
                 ' conversion rounds it: GammaDeltaLEstimate.Im = 20 gives 20/6.283 = 3.18, so 3, and the loop
                 ' below tries offsets 0 to 4.
-                Dim RemTmp6 As Integer = GammaDeltaLEstimate.Im / (2 * Math.PI)
+                Dim WholeTurns As Integer = GammaDeltaLEstimate.Im / (2 * Math.PI)
                 ABCDline = New Complex_Number_Class.Complex(0, 0)
                 ' arcCosh only fixes gamma*L up to its sign and multiples of 2*pi*j. The loop
                 ' below keeps whichever branch lies nearest the estimate GammaDeltaLEstimate.
@@ -168,7 +168,7 @@ Partial Public Module PostProcessorModule
                 ArcSh = arcSinh(Complex_Number_Class.modComplexFunctions.Sqrt(Sin.Element(1, 2) * Sin.Element(2, 1)))
                 Dim ArcS As New Complex_Number_Class.Complex(ArcSh.Re, ArcSh.Im)
 
-                For XX1 As Integer = 0 To RemTmp6 + 1
+                For XX1 As Integer = 0 To WholeTurns + 1
                     If Complex_Number_Class.modComplexFunctions.Abs(toComplex(0, 2 * XX1 * Math.PI) + ABCDline - GammaDeltaLEstimate) < Complex_Number_Class.modComplexFunctions.Abs(ArcCh - GammaDeltaLEstimate) Then
                         ArcCh = toComplex(0, 2 * XX1 * Math.PI) + ABCDline
                     End If
