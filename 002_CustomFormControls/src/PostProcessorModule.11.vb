@@ -68,9 +68,7 @@ Partial Module PostProcessorModule
         ReadOnly Property getTitle() As String
             Get
 
-                Dim ueAsString As String = "Improved version of PELSALIO physical-model fitting routine."
-
-                Return ueAsString
+                Return "Improved version of PELSALIO physical-model fitting routine."
 
             End Get
         End Property
