@@ -244,7 +244,7 @@ Partial Public Module PostProcessorModule
                 Dim Response As New RealMatrix(myMeas.NRows, myMeas.NCols, myMeas.DataType)
                 Response.Fill(myMeas)
                 Dim Finc As Double
-                Dim Wveln As Double
+                Dim k0 As Double
                 Dim Beta As Double
                 Dim SubThermConst As Double
                 ' Each row is one frequency point, with the frequency in GHz in column 1.
@@ -254,7 +254,7 @@ Partial Public Module PostProcessorModule
                     Response.Element(r, 1) = Finc 'Frequency
                     ' This is the free-space wavenumber in rad/m, not a wavelength: 10 GHz gives
                     ' about 209.6.
-                    Wveln = 2 * PI * (Finc * 1000000000) / c0 'Wavelength in air
+                    k0 = 2 * PI * (Finc * 1000000000) / c0 'Wavenumber in air
                     SubThermConst = SubRelDielConst 'substrate permittivity with line factor
                     ' With no substrate the spacer alone fills the path. With no spacer the
                     ' substrate value from the line above is kept.
@@ -274,11 +274,11 @@ Partial Public Module PostProcessorModule
                             h2 = SubThick
                             h1 = SpacerThick
                         End If
-                        Dim cond_a As Double = Math.Sqrt(er - sr) * Wveln 'Root term
+                        Dim cond_a As Double = Math.Sqrt(er - sr) * k0 'Root term
                         Dim cond_fcutofflower As Double = 0
                         ' With lower >= sqrt((er-sr)k0^2 - (pi/(2 h1))^2), midterm2*h1 stays at or
                         ' below pi/2, keeping Tan on its first branch.
-                        Dim cond_fcutoff As Double = (er - sr) * Wveln * Wveln - 1 / (h1 * h1) * (PI * PI / 4) 'Cutoff term
+                        Dim cond_fcutoff As Double = (er - sr) * k0 * k0 - 1 / (h1 * h1) * (PI * PI / 4) 'Cutoff term
                         If (cond_fcutoff > 0) Then
                             cond_fcutofflower = Math.Sqrt(cond_fcutoff) 'Lower root bound
                         End If
@@ -292,7 +292,7 @@ Partial Public Module PostProcessorModule
                         ' lower bound, otherwise the upper bound comes down.
                         While (cond_a - cond_fcutofflower > CondTol)
                             midterm = (cond_a + cond_fcutofflower) / 2 'Compute  midterm
-                            midterm2 = Math.Sqrt((er - sr) * Wveln * Wveln - midterm * midterm)
+                            midterm2 = Math.Sqrt((er - sr) * k0 * k0 - midterm * midterm)
                             midtermtotal = midterm2 / er * Math.Tan(midterm2 * h1) - midterm / sr * Math.Tanh(midterm * h2)
                             If (midtermtotal > 0) Then
                                 cond_fcutofflower = midterm
@@ -301,15 +301,15 @@ Partial Public Module PostProcessorModule
                             End If
                         End While
                         midterm = (cond_a + cond_fcutofflower) / 2
-                        midterm2 = Math.Sqrt((er - sr) * Wveln * Wveln - midterm * midterm)
+                        midterm2 = Math.Sqrt((er - sr) * k0 * k0 - midterm * midterm)
                         ' Because midterm2^2 = (er-sr)k0^2 - midterm^2, mider1 and mider2 are
                         ' algebraically equal; both are the propagation constant along the line.
-                        Dim mider1 As Double = Math.Sqrt(er * Wveln * Wveln - midterm2 * midterm2)
-                        Dim mider2 As Double = Math.Sqrt(sr * Wveln * Wveln + midterm * midterm)
+                        Dim mider1 As Double = Math.Sqrt(er * k0 * k0 - midterm2 * midterm2)
+                        Dim mider2 As Double = Math.Sqrt(sr * k0 * k0 + midterm * midterm)
                         Dim effectivedielconst As Double = (mider1 + mider2) / 2
                         ' Dividing the squared propagation constant by k0^2 gives the effective
                         ' relative permittivity.
-                        SubThermConst = effectivedielconst * effectivedielconst / (Wveln * Wveln)
+                        SubThermConst = effectivedielconst * effectivedielconst / (k0 * k0)
                     End If
                     ' Despite the name this is the guided wavelength in metres, so LineLength must
                     ' be in metres. With a single layer, a zero frequency gives an infinite Beta
