@@ -126,11 +126,6 @@ Partial Public Class Measurement
         ' call receives the whole array.
         PerturbedSparams(0) = TempMatrix0
 
-        Dim MyDataType As String = TempMatrix0.DataType
-        Dim Ports_NCols As Integer = TempMatrix0.NRows * (TempMatrix0.NCols - 1)
-
-        Dim DataElements(Imax_cal_files - 1, Ports_NCols - 1) As Double
-
         'Load up the perturbed S-parameters
         For i = 1 To Imax_cal_files
             Dim TempMatrix1 As Complex_Number_Class.RealMatrix

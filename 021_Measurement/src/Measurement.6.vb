@@ -59,17 +59,11 @@ Partial Public Class Measurement
         Dim PerturbationSize As Integer = flvPerturbedSParams.Items.Count
 
         Dim TransformedPerturbedResults As New RealMatrix(TransformedUnperturbedResult.NRows, 1, "")
-        Dim Mean As New RealMatrix(TransformedUnperturbedResult.NRows, 1, "")
-        Dim Sigma As New RealMatrix(TransformedUnperturbedResult.NRows, 1, "")
-        Dim Sigmas As New RealMatrix(TransformedUnperturbedResult.NRows, 1, "")
         Dim Variance As New RealMatrix(TransformedUnperturbedResult.NRows, 1, "")
         Dim SensitivityTopBudget As New RealMatrix(TransformedUnperturbedResult.NRows, 1, "")
-        Dim Complex_Variance As New RealMatrix(TransformedUnperturbedResult.NRows, 1, "")
         Dim degreesoffreedom As New RealMatrix(TransformedUnperturbedResult.NRows, 1, "")
 
 
-
-        Dim MonteCarloFilteredResults As New RealMatrix(MonteCarloSize, TransformedUnperturbedResult.NRows, "")
 
         'prepare for standard deviation and Ninetyfive percentile confidence interval
         myDeviations.ReDimension(myResult.NRows, PerturbationSize + 1)
@@ -183,7 +177,6 @@ Partial Public Class Measurement
                     tmp = tmp ^ 2
                     Variance.Element(I, 1) = Variance.Element(I, 1) + tmp
                     tmp = tmp ^ 2 'fourth power
-                    Complex_Variance.Element(I, 1) = Complex_Variance.Element(I, 1) + tmp
                     If dof > 0 Then
                         ' Files with zero or unreadable dof add to the sum of squares but not to
                         ' this one, so they act as infinite dof.
