@@ -197,8 +197,8 @@ Partial Public Class Measurement
                     myMDIFtemplate = New MDIF
                     myMDIFtemplate.Read(flvMeasSParams.Items(0).SubItems(1).Text)
                 Else
-                    Dim myMinimum As New FileMeasurementSupport(ArchiveDoc, CType(flvMeasSParams.Items(0).SubItems(1).Tag, Xml.XmlElement))
-                    myMDIFtemplate = myMinimum.getMDIF
+                    Dim ArchivedFileSupport As New FileMeasurementSupport(ArchiveDoc, CType(flvMeasSParams.Items(0).SubItems(1).Tag, Xml.XmlElement))
+                    myMDIFtemplate = ArchivedFileSupport.getMDIF
                 End If
             End If
         End If
