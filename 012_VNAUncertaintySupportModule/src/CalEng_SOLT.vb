@@ -240,9 +240,7 @@ Imports Complex_Number_Class
         GammaMeasured1T = Complex_Number_Class.modComplexFunctions.Transpose(GammaMeasured1)
         GammaLoad2T = Complex_Number_Class.modComplexFunctions.Transpose(GammaLoad2)
         GammaMeasured2T = Complex_Number_Class.modComplexFunctions.Transpose(GammaMeasured2)
-        Dim mySolutionI As New RealMatrix(MechanismList1.FrequencyList.NRows, 33, ".solution")
         Dim mySolutionI_Complex As New ComplexMatrix(MechanismList1.FrequencyList.NRows, 16)
-        Dim myPreSolution As RealMatrix = MechanismList1.PreSolution
         For myFreq = 1 To MechanismList1.FrequencyList.NRows
             For temp_n = 1 To 16
                 ' PreSolution holds 16 complex values as re/im column pairs starting at column 2.
@@ -311,8 +309,6 @@ Imports Complex_Number_Class
                         Dim Shared_Thru_S11_Num As New Complex(Numerical_thru(ReciprocalStandCount).Element(myFrequency, 4), Numerical_thru(ReciprocalStandCount).Element(myFrequency, 5))
                         Dim Shared_Thru_S21_Num As New Complex(Numerical_thru(ReciprocalStandCount).Element(myFrequency, 6), Numerical_thru(ReciprocalStandCount).Element(myFrequency, 7))
                         Shared_Thru_GammaOUT_Loadside_Numerical(ReciprocalStandCount) = Sqrt(Shared_Thru_S11_Num / Shared_Thru_S21_Num) ' we use the matched thru to trace the 1 port cal. All errors(mismatch,drift...) are compansated in the ABCD and symmetry of thru path will be introduced through normalize(CalcFactor) !!!
-                        Dim Shared_Thru_GammaIn1_Loadside_Numerical As New Complex(0, 0) ' Reciprocal thru is going to be used to include any asymmetric effects
-                        Dim Shared_Thru_GammaIn2_Loadside_Numerical As New Complex(0, 0)
                         Dim Defined_Thru_S11_Num As New Complex(DefinedThru(ReciprocalStandCount).Element(myFrequency, 4), DefinedThru(ReciprocalStandCount).Element(myFrequency, 5)) ' The defined reciprocal thu is going to only account for the symmetry (presence and/or absence!!-due drift, uncompensated) in the system in an average sense
                         Dim Defined_Thru_S21_Num As New Complex(DefinedThru(ReciprocalStandCount).Element(myFrequency, 6), DefinedThru(ReciprocalStandCount).Element(myFrequency, 7))
                         Dim Defined_Thru_S12_Num As New Complex(DefinedThru(ReciprocalStandCount).Element(myFrequency, 2), DefinedThru(ReciprocalStandCount).Element(myFrequency, 3))
@@ -321,22 +317,11 @@ Imports Complex_Number_Class
                         ' If CalcFactor is zero, the divisions that follow are not finite.
                         CalcFactor = (1 - S22 * Defined_Thru_S12_Num - GammaIn1 * Defined_Thru_S22_Num - S22 * GammaIn1 * (Defined_Thru_S21_Num * Defined_Thru_S11_Num - Defined_Thru_S12_Num * Defined_Thru_S22_Num))
                         Dim Shared_Thru_GammaOUT_Loadside_Numerical_Normalized As Complex = GammaOut1 * Defined_Thru_S11_Num * (GammaIn2 * Shared_Thru_GammaOUT_Loadside_Numerical(ReciprocalStandCount)) / CalcFactor
-                        Shared_Thru_GammaIn1_Loadside_Numerical = GammaOut1 * Defined_Thru_S21_Num * (GammaIn2 / Shared_Thru_GammaOUT_Loadside_Numerical(ReciprocalStandCount)) / CalcFactor
-                        Dim CalcFactorSimple As New Complex(0, 0)
                         ' Flips the root so the normalized value keeps a non-negative real part
                         ' relative to the measured column 4-5 value.
                         If (Shared_Thru_GammaOUT_Loadside_Numerical_Normalized / Shared_Thru_S11_Num).Re < 0 Then ' In case we are wrong with what we 1) condisder as gamma_out and what is gamma_in
                             Shared_Thru_GammaOUT_Loadside_Numerical(ReciprocalStandCount) = -Shared_Thru_GammaOUT_Loadside_Numerical(ReciprocalStandCount)
                         End If
-
-
-                        ' This determine the numerical solution for the thru for redefinition of the short error at the sources side(Gamma IN), and for the open error at the Load side (Gamma Out) since both have shared S21 and S12 terms
-                        Dim GammaOUT_Loadside_Numerical As New Complex(0, 0)
-                        Dim GammaIN_Loadside_Numerical As New Complex(0, 0)
-                        GammaOUT_Loadside_Numerical = GammaOut1 * Defined_Thru_S11_Num * (GammaIn2 * Shared_Thru_GammaOUT_Loadside_Numerical(ReciprocalStandCount)) / CalcFactor
-                        GammaIN_Loadside_Numerical = GammaOut1 * Defined_Thru_S21_Num * (GammaIn2 / Shared_Thru_GammaOUT_Loadside_Numerical(ReciprocalStandCount)) / CalcFactor
-                        Dim Gamma1_Loadside_NegativeNumerical As Complex = Shared_Thru_GammaOUT_Loadside_Numerical_Normalized / GammaOUT_Loadside_Numerical
-                        Dim Gamma2_Loadside_NegativeNumerical As Complex = Shared_Thru_GammaIn1_Loadside_Numerical / GammaIN_Loadside_Numerical
 
                     End If
                 Next
@@ -354,8 +339,6 @@ Imports Complex_Number_Class
                         ReciprocalStandCount += 1
                         Dim Shared_Thru_S11_Num As New Complex(Numerical_thru(ReciprocalStandCount).Element(myFrequency, 4), Numerical_thru(ReciprocalStandCount).Element(myFrequency, 5))
                         Dim Shared_Thru_S21_Num As New Complex(Numerical_thru(ReciprocalStandCount).Element(myFrequency, 6), Numerical_thru(ReciprocalStandCount).Element(myFrequency, 7))
-                        Dim Shared_Thru_S12_Num As New Complex(Numerical_thru(ReciprocalStandCount).Element(myFrequency, 2), Numerical_thru(ReciprocalStandCount).Element(myFrequency, 3))
-                        Dim Shared_Thru_S22_Num As New Complex(Numerical_thru(ReciprocalStandCount).Element(myFrequency, 8), Numerical_thru(ReciprocalStandCount).Element(myFrequency, 9))
                         Dim Defined_Thru_S21_Num As New Complex(0, 0)
                         Dim Defined_Thru_S12_Num As New Complex(0, 0)
                         Dim Defined_Thru_S11_Num1 As New Complex(DefinedThru(ReciprocalStandCount).Element(myFrequency, 4), DefinedThru(ReciprocalStandCount).Element(myFrequency, 5))
@@ -382,7 +365,6 @@ Imports Complex_Number_Class
                             Case Else
                         End Select
 
-                        Dim Defined_Thru_temp As Complex
                         ' The ratio root and the product root together give back S21 up to sign.
                         ' With the values above: sqrt(0.9/0.4) = 1.5, sqrt(0.36) = 0.6, and
                         ' 1.5*0.6 = 0.9.
@@ -391,12 +373,10 @@ Imports Complex_Number_Class
                         ' The first thru-type standard fixes the sign so that the product of the
                         ' two roots equals +S21 rather than -S21.
                         If ReciprocalStandCount = 1 Then ' A21
-                            Defined_Thru_temp = New Complex(1, 0)
                             If (Defined_Thru_S21_Num / (Shared_Thru_Gamma2_Loadside_Numerical(ReciprocalStandCount) * Shared_Thru_GammaOUT_Loadside_Numerical(ReciprocalStandCount))).Re < 0 Then
                                 Shared_Thru_GammaOUT_Loadside_Numerical(ReciprocalStandCount) = -Shared_Thru_GammaOUT_Loadside_Numerical(ReciprocalStandCount) ' only makes sense to pick 1 sign so I used A21
                             End If
                         Else
-                            Defined_Thru_temp = New Complex(1, 0)
                             ' Later standards are aligned to the first. Otherwise roots of
                             ' opposite sign would cancel in the average; for example, +0.5 and
                             ' -0.5 average to 0.
@@ -407,12 +387,6 @@ Imports Complex_Number_Class
                                 Shared_Thru_GammaOUT_Loadside_Numerical(ReciprocalStandCount) = -Shared_Thru_GammaOUT_Loadside_Numerical(ReciprocalStandCount)
                             End If
                         End If
-                        Dim Shared_Thru_Gamma1 As New Complex(0, 0)
-                        Dim Shared_Thru_Gamma2 As New Complex(0, 0)
-                        Shared_Thru_Gamma1 = GammaOut1 * (GammaIn2 * Shared_Thru_GammaOUT_Loadside_Numerical(ReciprocalStandCount)) / CalcFactor
-                        Shared_Thru_Gamma2 = GammaOut1 * (GammaIn2 / Shared_Thru_GammaOUT_Loadside_Numerical(ReciprocalStandCount)) / CalcFactor
-                        Dim Shared_Thru_Gamma1_Numerical = Defined_Thru_S21_Num / Shared_Thru_Gamma1
-                        Dim Shared_Thru_Gamma2_Numerical = Defined_Thru_S12_Num / Shared_Thru_Gamma2
 
                     End If
                 Next
@@ -515,7 +489,6 @@ Imports Complex_Number_Class
         End If
         Dim M As New ComplexMatrix(G_in.NRows, 3)
         Dim X As New ComplexMatrix(G_in.NRows, 1)
-        Dim Error_Matrix As New ComplexMatrix(G_in.NRows, 1)
         Dim i As Integer
         For i = 1 To G_in.NRows
             ' Row i states -S11 - G_in*G_L*S22 + G_L*Ds = -G_in, which is the model above
