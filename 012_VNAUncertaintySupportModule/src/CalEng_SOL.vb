@@ -110,7 +110,6 @@ Public Class CalEng_SOL
         For calCount As Integer = 1 To MechanismList1.FrequencyList.NRows
             Dim S11_Temp As New Complex(0, 0)
             Dim S22_Temp As New Complex(0, 0)
-            Dim Ds_Temp As New Complex(0, 0)
             Dim S21S12_Temp As New Complex(0, 0)
             'Get an SOLT from only one port:
             Unterm(S11_Temp, S22_Temp, S21S12_Temp, S11_Thru_Port1_Act_Transpose.Vector(calCount), S11_Thru_Port1_Cal_Transpose.Vector(calCount))
@@ -153,7 +152,6 @@ Public Class CalEng_SOL
                        ByVal G_in As ComplexMatrix, ByVal G_L As ComplexMatrix)
         Dim G_Mat As New ComplexMatrix(G_in.NRows, 3)
         Dim Beta_Vec As New ComplexMatrix(G_in.NRows, 1)
-        Dim Result As New ComplexMatrix(G_in.NRows, 1)
         For count As Integer = 1 To G_in.NRows
             Beta_Vec.Element(count, 1) = -G_in.Element(count, 1)
             G_Mat.Element(count, 1) = toComplex(-1, 0)

@@ -868,7 +868,6 @@ Public Class CalEng_StatistiCAL
                     Dim ReflectRatio As Complex_Number_Class.Complex
                     Dim ForwardToss As Complex_Number_Class.Complex = New Complex_Number_Class.Complex(ForwardS4.Element(I, 6), ForwardS4.Element(I, 7))
                     Dim PreResult As Complex_Number_Class.Complex = New Complex_Number_Class.Complex(PreResultS4.Element(I, 6), PreResultS4.Element(I, 7))
-                    Dim WrongForNow As Complex_Number_Class.Complex = New Complex_Number_Class.Complex(0, 0)
                     ReflectRatio = ForwardToss / PreResult
                     If ReflectRatio.Re < 0 Then
                         ForwardS4.Element(I, 6) = -ForwardS4.Element(I, 6)

@@ -952,9 +952,6 @@ Imports Complex_Number_Class
         ' line.
         Call Cal12tier(MechanismList1.FrequencyList, Lfix, stdev, Lrefset, Zrefset, W, Gamrflat, Eps_temp, A, B, Cp, R, FIT, Zeff, Stdeveff, 0, MechanismList1, NReflects)
 
-        Dim StdErr As New RealMatrix(MechanismList1.FrequencyList.NRows, 9, ".s2p")
-        Dim StdErrEff As New RealMatrix(MechanismList1.FrequencyList.NRows, 9, ".s2p")
-
         Dim NeedsSecondAdapt As Integer = 0
         ' The value 2 is the Caltype that Cmpsadapt checks.
         If MechanismList1.SecondtierCalibration Then NeedsSecondAdapt = 2
