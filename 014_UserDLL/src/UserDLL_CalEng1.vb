@@ -186,9 +186,7 @@ Partial Public Class UserDLL_CalEng1
         SZoutputOpen_Transpose = Transpose(SZoutputOpen)
         SZoutputThrough_Transpose = Transpose(SZoutputThrough)
 
-        Dim Lsolution As New RealMatrix(MechanismList1.FrequencyList.NRows, 33, ".solution")
         Dim SolutionVector As New ComplexMatrix(MechanismList1.FrequencyList.NRows, 16)
-        Dim SinverseSolution As RealMatrix = MechanismList1.PreSolution
 
         'Load the previous solution into the solution vector
         For i = 1 To MechanismList1.FrequencyList.NRows   'Each frequency is done separately
@@ -266,8 +264,6 @@ Partial Public Class UserDLL_CalEng1
                         ' two possible signs.
                         TmatrixS_11solutionArray(ithru) = Sqrt(S21bar / S12bar)
 
-                        Dim S11barP As New Complex(0, 0)
-                        Dim S11barN As New Complex(0, 0)
                         Dim S21def As New Complex(SZThru(ithru).Element(i, 4), SZThru(ithru).Element(i, 5))
                         Dim S12def As New Complex(SZThru(ithru).Element(i, 6), SZThru(ithru).Element(i, 7))
                         Dim S11def As New Complex(SZThru(ithru).Element(i, 2), SZThru(ithru).Element(i, 3))
@@ -278,8 +274,6 @@ Partial Public Class UserDLL_CalEng1
                         ' S-parameter columns are 2-3 S11, 4-5 S21, 6-7 S12, 8-9 S22.
                         Denominator = 1 - (TmatrixS_12Solution1 * S11def) - (TmatrixS_11solution * S22def) - (TmatrixS_12Solution1 * TmatrixS_11solution * ((S12def * S21def) - (S11def * S22def)))
                         Dim S21barP As Complex = TmatrixS_21Solution1 * (TmatrixS_21solution * TmatrixS_11solutionArray(ithru)) * S21def / Denominator
-                        Dim S21barN As Complex = TmatrixS_21Solution1 * (TmatrixS_21solution / TmatrixS_11solutionArray(ithru)) / Denominator
-                        Dim TMaxDiff As New Complex(0, 0)
 
                         'Choose the branch of the square root that reproduces the measured transmission
                         If (S21barP / S21bar).Re < 0 Then
@@ -309,8 +303,6 @@ Partial Public Class UserDLL_CalEng1
                         'Measured S-parameters of the thru after switch term correction
                         Dim S21bar As New Complex(SThru(ithru).Element(i, 4), SThru(ithru).Element(i, 5))
                         Dim S12bar As New Complex(SThru(ithru).Element(i, 6), SThru(ithru).Element(i, 7))
-                        Dim S11bar As New Complex(SThru(ithru).Element(i, 2), SThru(ithru).Element(i, 3))
-                        Dim S22bar As New Complex(SThru(ithru).Element(i, 8), SThru(ithru).Element(i, 9))
                         Dim Forward As New Complex(0, 0)
                         Dim Reverse As New Complex(0, 0)
                         'Defined S-parameters of the thru
@@ -405,7 +397,6 @@ Partial Public Class UserDLL_CalEng1
         Dim MyPhaseInfo As New ComplexMatrix(G_in.NRows, 3)
         Dim MyPhaseKnown As New ComplexMatrix(G_in.NRows, 1)
         Dim i As Integer
-        Dim Junk As New ComplexMatrix(G_in.NRows, 1)
 
         For i = 1 To G_in.NRows
             MyPhaseKnown.Element(i, 1) = -G_in.Element(i, 1)
