@@ -584,8 +584,6 @@ Public Class TBC
 
         ' The first file's FileMeasurement node sets the expected column and row counts for every
         ' scope file.
-        SubElem = TBCNode.SelectSingleNode("Item[@Index='0']/SubItem[@Index='1']")
-        Dim ScopeExt As String = IO.Path.GetExtension(SubElem.GetAttribute("Text"))
         SubElem = TBCNode.SelectSingleNode("Item[@Index='0']/SubItem[@Index='1']/FileMeasurement")
         ' NCols is read from the first file's metadata before any file is loaded, so the format is
         ' rejected early.
