@@ -1107,7 +1107,6 @@ Imports System.IO
                     For item = 1 To NRows
                         Dim OriginalSParam As New ComplexMatrix(NPorts, NPorts)
                         Dim NewSParam As New ComplexMatrix(NPorts, NPorts)
-                        Dim DummyComplex As New Complex(0.0#, 0.0#)
                         NewSParam.Fill(SMatrix(item))
                         Dim RawSParams As New ComplexMatrix(2 * NPorts, 2 * NPorts)
 
