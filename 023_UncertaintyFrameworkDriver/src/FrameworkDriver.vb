@@ -1356,7 +1356,6 @@ Public Class FrameworkDriver
                 Dim S0P_nu3 As New RealMatrix(NFrequency * (ncols - 1), NFrequency * (ncols - 1), "")
                 S0P_nu2 = 1 / (Count1 * (Q2 - 1)) * Y0 * Transpose(Y0)
                 S0P_nu3 = Q2 * YSp * Transpose(YSp)
-                Dim S0P_Suu As New RealMatrix(NFrequency * (ncols - 1), NFrequency * (ncols - 1), "")
                 ' A negative determinant shows the between-group covariance estimate is not
                 ' positive definite, so only a warning is given.
                 If alglib.rmatrixdet((1 / Q2 * (S0P_nu3 - S0P_nu2)).Rarray) < 0 Then
