@@ -95,7 +95,6 @@ Partial Public Class VNAUncertainty
         ' used to create file trees.
 
         Dim namesArray = New String() {".s2p", ".meas", ".meas_archive", ".model", ".model_archive", ".cascade", ".cascade_archive"}
-        Dim namesArray1 = New String() {".s2p", ".meas", ".meas_archive", ".model", ".model_archive", ".cascade", ".cascade_archive", ".s1p"}
         ' Ten entries (upper bound 9). Indices 0 to 7 hold ".w1p" to ".w8p", index 8 holds ".meas"
         ' and index 9 holds ".meas_archive".
         Dim namesArray2 = New String(9) {}
