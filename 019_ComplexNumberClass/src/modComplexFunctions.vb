@@ -2724,12 +2724,12 @@ Public Module modComplexFunctions
 
             If Not (S = Nothing Or S = "") Then
                 Do
-                    Dim Tester As Integer = InStr(S, " ")
-                    If Tester > 0 Then
-                        Dim s1 As String = Left(S, Tester - 1).Trim
+                    Dim SpacePosition As Integer = InStr(S, " ")
+                    If SpacePosition > 0 Then
+                        Dim s1 As String = Left(S, SpacePosition - 1).Trim
                         ' Trim absorbs runs of spaces, so several separators between numbers are
                         ' fine.
-                        S = Right(S, Len(S) - Tester).Trim   'The part of the string after the space
+                        S = Right(S, Len(S) - SpacePosition).Trim   'The part of the string after the space
                         ' Parsing stops at the first token that is not a number, and the values
                         ' before it are kept. A line that starts with text therefore gives 0
                         ' values and is treated as a header.
