@@ -854,7 +854,7 @@ Imports Complex_Number_Class
         Dim AddThru As Integer = 0
         For Kcal As Integer = 1 To myCalibrationModels.Count
             If myIgnoreCalibrationModels(Kcal - 1) = False Then
-                Dim TemrS As New RealMatrix(MechanismList1.FrequencyList.NRows, 9, ".s2p")
+                Dim SwitchCorrectedS As New RealMatrix(MechanismList1.FrequencyList.NRows, 9, ".s2p")
                 Select Case myCalibrationStdTypes(Kcal - 1)
                     Case "Reflect (S11=S22)", "Thru", "Line (gamma unknown)"
                         Smeas = myCalibrationMeasurements(Kcal - 1).getSParams(MechanismList1)
@@ -863,7 +863,7 @@ Imports Complex_Number_Class
                         ' measurement.
                         If MechanismList1.InitializeFlag Then
                             InitialModels(Kcal - 1) = Me.EquivalentDefinition(myCalibrationModels(Kcal - 1), MechanismList1, -1, -1)
-                            TemrS = Smeas.SwitchTermCorrection(Smeas, MechanismList1)
+                            SwitchCorrectedS = Smeas.SwitchTermCorrection(Smeas, MechanismList1)
                         Else
                             ' Later runs calibrate, add the change of the standard's model
                             ' since initialization, then uncalibrate. This turns a model
@@ -877,7 +877,7 @@ Imports Complex_Number_Class
                             Smeas.DataType = ".s2p"
                             Smeas.UnCalibrate(MechanismList1, InternalCrosstalkModel)
 
-                            TemrS = Smeas.SwitchTermCorrection(Smeas, MechanismList1)
+                            SwitchCorrectedS = Smeas.SwitchTermCorrection(Smeas, MechanismList1)
                         End If
 
 
@@ -885,19 +885,19 @@ Imports Complex_Number_Class
                 Select Case myCalibrationStdTypes(Kcal - 1)
                     Case "Reflect (S11=S22)"
                         AddReflect = AddReflect + 1
-                        W(NLines + 1 + AddReflect) = TemrS
+                        W(NLines + 1 + AddReflect) = SwitchCorrectedS
                         We(NLines + 1 + AddReflect) = Me.EquivalentDefinition(myCalibrationModels(Kcal - 1), MechanismList1, -1, -1)
                         ' Only the first frequency row of the reflect definition is used.
                         Gamrflat.Element(NLines + 1 + AddReflect, 1) = toComplex(We(NLines + 1 + AddReflect).Element(1, 2), We(NLines + 1 + AddReflect).Element(1, 3))
                         Lfix.Element(NLines + 1 + AddReflect, 1) = (myCalibrationLengths(Kcal - 1).MechanismValue(MechanismList1) * 100)
                     Case "Thru"
-                        W(NLines + 1) += TemrS
+                        W(NLines + 1) += SwitchCorrectedS
                         We(NLines + 1) += Me.EquivalentDefinition(myCalibrationModels(Kcal - 1), MechanismList1, -1, -1)
 
                         Lfix.Element(NLines + 1, 1) += (myCalibrationLengths(Kcal - 1).MechanismValue(MechanismList1) * 100)
                     Case "Line (gamma unknown)"
                         AddThru = AddThru + 1
-                        W(AddThru) = TemrS
+                        W(AddThru) = SwitchCorrectedS
                         We(AddThru) = Me.EquivalentDefinition(myCalibrationModels(Kcal - 1), MechanismList1, -1, -1)
                         Lfix.Element(AddThru, 1) = (myCalibrationLengths(Kcal - 1).MechanismValue(MechanismList1) * 100)
                 End Select
