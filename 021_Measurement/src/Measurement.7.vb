@@ -240,7 +240,7 @@ Partial Public Class Measurement
         ' For example, the band 2 to 5 has major circles at 3, 4 and 5, each split into 5 minor
         ' steps of 0.2.
         Dim MajorGrad() As Double = {0.05, 0.1, 0.1, 0.2, 1, 5, 10, 30}
-        Dim NumerOfMinorGrads() As Integer = {5, 5, 2, 2, 5, 5, 5, 3}
+        Dim NumberOfMinorGrads() As Integer = {5, 5, 2, 2, 5, 5, 5, 3}
         Dim Count As Integer
         Dim LowerLevel As Double, RVal As Double, MinorGrad As Double, Radius As Double
         Dim Angle0 As Double, Angle1 As Double, AngleSave As Double, XVal As Double
@@ -289,7 +289,7 @@ Partial Public Class Measurement
         For j As Integer = 0 To 7
             ' circles of constant resistance
             Count = CInt((Level(j) - LowerLimit) / MajorGrad(j)) - 1
-            MinorGrad = MajorGrad(j) / NumerOfMinorGrads(j)
+            MinorGrad = MajorGrad(j) / NumberOfMinorGrads(j)
             For k As Integer = 0 To Count
 
                 LowerLevel = LowerLimit + k * MajorGrad(j)
@@ -298,7 +298,7 @@ Partial Public Class Measurement
 
                 If UseGradientLines Then
 
-                    For m As Integer = 1 To (NumerOfMinorGrads(j) - 1)
+                    For m As Integer = 1 To (NumberOfMinorGrads(j) - 1)
                         RVal = LowerLevel + m * MinorGrad
 
                         ' A constant-r circle has radius 1/(1+r) and centre r/(1+r) on the real
@@ -382,7 +382,7 @@ Partial Public Class Measurement
                     PrevLevel = Level(j - 1)
 
                     If UseGradientLines Then
-                        For m As Integer = 1 To (NumerOfMinorGrads(j) - 1)
+                        For m As Integer = 1 To (NumberOfMinorGrads(j) - 1)
                             RVal = LowerLevel + m * MinorGrad
                             Radius = 1 / (1 + RVal)
                             Center(0) = 1 - Radius
@@ -462,7 +462,7 @@ Partial Public Class Measurement
                 RVal = Level(j)
 
                 If UseGradientLines Then
-                    For m As Integer = 1 To (NumerOfMinorGrads(j) - 1)
+                    For m As Integer = 1 To (NumberOfMinorGrads(j) - 1)
                         XVal = LowerLevel + m * MinorGrad
 
                         ' A constant-x circle has centre (1, 1/x) and radius 1/x. For x = 1 that
@@ -552,7 +552,7 @@ Partial Public Class Measurement
                     PrevLevelX = Level(j - 1)
 
                     If UseGradientLines Then
-                        For m As Integer = 1 To (NumerOfMinorGrads(j) - 1)
+                        For m As Integer = 1 To (NumberOfMinorGrads(j) - 1)
                             XVal = LowerLevel + m * MinorGrad
 
 

@@ -951,7 +951,7 @@ Public Class FrameworkDriver
         myErrorReport = ""
         Dim RootElem = doc.DocumentElement
         Dim ControlElem As XmlElement = RootElem.SelectSingleNode("Controls/MultipleMeasurements")
-        Dim DoMultipleMeasurementssList As Boolean = False
+        Dim DoMultipleMeasurementsList As Boolean = False
         Dim ResultsDirectory_Text As String
         Dim NMultipleMeasurements As Integer
         Dim EpsEffR As Double
@@ -960,7 +960,7 @@ Public Class FrameworkDriver
         If Not IsNothing(ControlElem) Then
             Dim myAttribute As String = ControlElem.GetAttribute("Visible")
             If Not IsNothing(myAttribute) Then
-                DoMultipleMeasurementssList = (myAttribute = "True")
+                DoMultipleMeasurementsList = (myAttribute = "True")
             End If
         End If
         ControlElem = RootElem.SelectSingleNode("Controls/getAllMultipleMeasurementsAtOnceCheckBox")
@@ -1008,7 +1008,7 @@ Public Class FrameworkDriver
         End If
         ' Each list item runs in its own subfolder named after the item's first column. It passes
         ' its index as MultipleModelInputIndex and its file as the measurement file name.
-        If DoMultipleMeasurementssList And Not myGetAllMultipleMeasurementsAtOnce Then
+        If DoMultipleMeasurementsList And Not myGetAllMultipleMeasurementsAtOnce Then
             If NMultipleMeasurements <= 0 Then
                 MsgBox("No items in multiple measurement list.", MsgBoxStyle.Exclamation, "Post-processor error")
                 Exit Sub
