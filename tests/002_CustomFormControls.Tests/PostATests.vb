@@ -134,11 +134,10 @@ Public Class PostATests
         Near(10, V(15, 2))
     End Sub
 
-    <Fact>
-    Public Sub UncalibratingAndRecalibratingWithTheSameCalibrationLeavesTheMeasurement()
-        Const NF As Integer = 3
-        Dim Cal As New RealMatrix(NF, 33, ".s4p")
-        Dim Meas As New RealMatrix(NF, 9, ".s2p")
+    ' A 4x4 calibration and a .s2p measurement over NF frequencies.
+    Private Shared Sub CalibrationAndMeasurement(ByVal NF As Integer, ByRef Cal As RealMatrix, ByRef Meas As RealMatrix)
+        Cal = New RealMatrix(NF, 33, ".s4p")
+        Meas = New RealMatrix(NF, 9, ".s2p")
         For i As Integer = 1 To NF
             Cal(i, 1) = i : Meas(i, 1) = i
             For c As Integer = 2 To 33
@@ -152,6 +151,13 @@ Public Class PostATests
                 Meas(i, c) = 0.3 * Math.Cos(c + i)
             Next
         Next
+    End Sub
+
+    <Fact>
+    Public Sub UncalibratingAndRecalibratingWithTheSameCalibrationLeavesTheMeasurement()
+        Const NF As Integer = 3
+        Dim Cal As RealMatrix = Nothing, Meas As RealMatrix = Nothing
+        CalibrationAndMeasurement(NF, Cal, Meas)
         Dim AU As New PostProcessorModule.Post_AddUncertainties
         AU.setPullDownSelections = {1, 0, 0}
         Dim ML As New MechanismList(Meas.Vector(1), 6.95, -0.01)
@@ -167,20 +173,8 @@ Public Class PostATests
     <Fact>
     Public Sub IdenticalReverberationFilesHaveNoSpreadAfterCorrection()
         Const NF As Integer = 3
-        Dim Cal As New RealMatrix(NF, 33, ".s4p")
-        Dim Meas As New RealMatrix(NF, 9, ".s2p")
-        For i As Integer = 1 To NF
-            Cal(i, 1) = i : Meas(i, 1) = i
-            For c As Integer = 2 To 33
-                Cal(i, c) = 0.05 * Math.Sin(c * i)
-            Next
-            For Each c As Integer In {6, 18, 16, 28}
-                Cal(i, c) = 0.9 + 0.01 * i
-            Next
-            For c As Integer = 2 To 9
-                Meas(i, c) = 0.3 * Math.Cos(c + i)
-            Next
-        Next
+        Dim Cal As RealMatrix = Nothing, Meas As RealMatrix = Nothing
+        CalibrationAndMeasurement(NF, Cal, Meas)
         Dim Folder As String = Path.Combine(Path.GetTempPath(), "reverb_" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(Folder)
         For k As Integer = 1 To 4
