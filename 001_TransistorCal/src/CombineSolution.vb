@@ -160,12 +160,12 @@ Public Class CombineSolution
         ' covariance; N = 3 divides by sqrt(2).
         JSigma /= Math.Sqrt(NumberToAverage - 1)
 
-        TransmissionUnc.AddCurve(Freq, GetTransmissionUnc(JSigmaAvg, JSigmaBDAvg), "Reproducability (between)", , , , True)
-        ReflectionUnc.AddCurve(Freq, GetReflectionUnc(JSigmaAvg, JSigmaBDAvg), "Reproducability (between)", , , , True)
-        UUnc.AddCurve(Freq, GetGainUnc(JSigmaAvg, JSigmaBDAvg, 9), "Reproducability (between)", , , , True)
-        magh21Unc.AddCurve(Freq, GetGainUnc(JSigmaAvg, JSigmaBDAvg, 10), "Reproducability (between)", , , , True)
-        MSGUnc.AddCurve(Freq, GetGainUnc(JSigmaAvg, JSigmaBDAvg, 11), "Reproducability (between)", , , , True)
-        GmaxUnc.AddCurve(Freq, GetGainUnc(JSigmaAvg, JSigmaBDAvg, 12), "Reproducability (between)", , , , True)
+        TransmissionUnc.AddCurve(Freq, GetTransmissionUnc(JSigma, New RealMatrix(12 * NFreq, 1)), "Reproducability (between)", , , , True)
+        ReflectionUnc.AddCurve(Freq, GetReflectionUnc(JSigma, New RealMatrix(12 * NFreq, 1)), "Reproducability (between)", , , , True)
+        UUnc.AddCurve(Freq, GetGainUnc(JSigma, New RealMatrix(12 * NFreq, 1), 9), "Reproducability (between)", , , , True)
+        magh21Unc.AddCurve(Freq, GetGainUnc(JSigma, New RealMatrix(12 * NFreq, 1), 10), "Reproducability (between)", , , , True)
+        MSGUnc.AddCurve(Freq, GetGainUnc(JSigma, New RealMatrix(12 * NFreq, 1), 11), "Reproducability (between)", , , , True)
+        GmaxUnc.AddCurve(Freq, GetGainUnc(JSigma, New RealMatrix(12 * NFreq, 1), 12), "Reproducability (between)", , , , True)
 
 
         TransmissionUnc.AddCurve(Freq, GetTransmissionUnc(JSigmaAvg, JSigmaBDAvg), "Repeatability of mean (within)", , , , True)

@@ -114,4 +114,39 @@ Public Class TransistorCalTests
         Assert.Equal(Path.Combine(Dir, "Pads.s2p"), Item(Of TextBox)(form, "TextEmbed_Pads").Text)
         Assert.Equal(0, Item(Of ComboBox)(form, "ComboBoxSwitch").SelectedIndex)
     End Sub
+
+    <Fact>
+    Public Sub CombiningSolutionsPlotsTheSpreadBetweenThemAsTheBetweenCurve()
+        ' Two solutions at one frequency: every value 1 and 3, within columns all 0.5, so the
+        ' between deviations are -1 and 1 (spread sqrt(2)) while the within curves give 0.5.
+        Dim Column = Function(n As Integer, v As Double)
+                         Dim M As New RealMatrix(n, 1)
+                         M.Fill(v)
+                         Return M
+                     End Function
+        Dim Folders = {1.0, 3.0}.Select(Function(v)
+                                            Dim f = Path.Combine(Dir, "Solution" & v)
+                                            Directory.CreateDirectory(f)
+                                            Write(Column(1, 1), Path.Combine(f, "Freq.txt"))
+                                            Write(Column(12, v), Path.Combine(f, "Solution.txt"))
+                                            Write(Column(12, 0.5), Path.Combine(f, "Jsigma.txt"))
+                                            Write(Column(12, 0), Path.Combine(f, "JsigmaBD.txt"))
+                                            Return f
+                                        End Function).ToArray()
+        Dim form As New TransistorCal.CombineSolution()
+        form.Show()
+        For Each f In Folders
+            Answer({f}, Sub() Item(Of Button)(form, "AddToList").PerformClick())
+        Next
+        Answer({}, Sub() Item(Of Button)(form, "Calculate").PerformClick())
+        Dim Plots = Application.OpenForms.OfType(Of Plot).ToArray()
+        For Each Axis In {"Standard Deviation of Transmission Coefficients", "Standard Deviation of U"}
+            Dim Pane = Item(Of Object)(Plots.First(Function(p) Item(Of Object)(p, "ZedGraphControl1").GraphPane.YAxis.Title.Text = Axis), "ZedGraphControl1").GraphPane
+            Near(Math.Sqrt(2), Pane.CurveList("Reproducability (between)").Points(0).Y, Axis)
+            Near(0.5, Pane.CurveList("Repeatability of mean (within)").Points(0).Y, Axis)
+        Next
+        For Each f In Application.OpenForms.Cast(Of Form).ToArray()
+            f.Close()
+        Next
+    End Sub
 End Class
