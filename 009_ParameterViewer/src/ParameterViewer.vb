@@ -57,9 +57,9 @@ Public Class ParameterViewer
     ''' Returns True when every listed file exists, or when the user chooses to continue anyway.
     ''' </summary>
     Private Function AllOKToSave() As Boolean
-        AllOKToSave = flvHorizFiles.AllFilesExist(Nothing, False)
+        AllOKToSave = flvHorizFiles.AllFilesExist(Nothing, False) Or Not myAskIfNotComplete
         ' Once the user accepts an incomplete form, the question is not asked again for the rest
-        ' of the session.
+        ' of the session, and saves go ahead without it.
         If Not AllOKToSave And myAskIfNotComplete Then
             AllOKToSave = MsgBox("Data on form incomplete. Continue?", vbInformation + vbOKCancel, Text) = vbOK
             If AllOKToSave Then myAskIfNotComplete = False

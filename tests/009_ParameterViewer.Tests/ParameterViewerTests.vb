@@ -69,4 +69,36 @@ Public Class ParameterViewerTests
             Directory.Delete(Dir, True)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub SaveStillWritesTheMenuOnceAnIncompleteFormIsAccepted()
+        Dim Dir = Path.Combine(Path.GetTempPath(), "PV" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Dir)
+        Try
+            Using Viewer As New Global.ParameterViewer.ParameterViewer
+                Viewer.Show()
+                Dim Length = ParameterFile(Dir, "Length", "2.5", 2)
+                Viewer.AddFileToParameterViewer(Length)
+                Dim MenuFile = Path.Combine(Dir, "List.parameterviewer")
+                Dim Menu = Function(Name As String) CType(Viewer.GetType().GetProperty(Name, Flags).GetValue(Viewer), ToolStripMenuItem)
+                Answer({MenuFile}, Sub() Menu("SaveAsToolStripMenuItem").PerformClick(), 1)
+                File.Delete(Length)
+                ' The user answers OK to the question on the now incomplete form, then saves again.
+                Using Ok As New Timer With {.Interval = 50}
+                    AddHandler Ok.Tick, Sub()
+                                            For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.GetType().Name = "MessageBoxForm").ToArray()
+                                                f.DialogResult = DialogResult.OK
+                                            Next
+                                        End Sub
+                    Ok.Start()
+                    Menu("SaveToolStripMenuItem").PerformClick()
+                    File.WriteAllText(MenuFile, "")
+                    Menu("SaveToolStripMenuItem").PerformClick()
+                End Using
+                Assert.Contains("Length.parameter", File.ReadAllText(MenuFile))
+            End Using
+        Finally
+            Directory.Delete(Dir, True)
+        End Try
+    End Sub
 End Class
