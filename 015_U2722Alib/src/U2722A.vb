@@ -396,18 +396,18 @@ Public Class U2722A
             viPtr.Close()
         Else
             If port = "Output1" Then
-                ' These are the offset codes and a limit already in A. The U272x branch instead
-                ' returns the driver's range values and the limit in mA. NPLC outputs are left
-                ' unchanged here.
+                ' These are the offset codes, while the U272x branch returns the driver's range
+                ' values. The limit is stored in A and returned in mA, as in that branch. NPLC
+                ' outputs are left unchanged here.
                 VoltageRange = smu1Vrange
                 CurrentRange = smu1Crange
                 VoltageLimit = smu1VoltageLimit
-                CurrentLimit = smu1CurrentLimit
+                CurrentLimit = smu1CurrentLimit * 1000
             ElseIf port = "Output2" Then
                 VoltageRange = smu2Vrange
                 CurrentRange = smu2Crange
                 VoltageLimit = smu2VoltageLimit
-                CurrentLimit = smu2CurrentLimit
+                CurrentLimit = smu2CurrentLimit * 1000
             Else
                 MsgBox("In U2722A lib: could not parse port")
                 Stop
