@@ -633,12 +633,12 @@ Partial Public Module PostProcessorModule
 
 
         ''' <summary>
-        ''' Sets NPorts to 2 and NCouplingTerms to 4, or to 3 when pull-down 2 is 2.
+        ''' Sets NPorts to 2 and NCouplingTerms to 4, or to 3 when pull-down 2 is 1 (symmetric model).
         ''' </summary>
         Private Sub FindCouplingTermIndices()
             NPorts = 2
             NCouplingTerms = 4
-            If myPullDownSelection2 = 2 Then
+            If myPullDownSelection2 = 1 Then
                 NCouplingTerms = 3
             End If
         End Sub

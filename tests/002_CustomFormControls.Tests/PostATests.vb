@@ -213,6 +213,15 @@ Public Class PostATests
     End Sub
 
     <Fact>
+    Public Sub SymmetricCouplingModelFitsThreeTermsSoFiveStandardsLeaveFourDegreesOfFreedom()
+        ' The second pull-down's index 1 is "Solve symmetric coupling model (S14=S23)".
+        Dim Coupling As New PostProcessorModule.Post_InternalCouplingModel
+        Coupling.setPullDownSelections = {0, 1, -1}
+        Assert.Equal(5, Coupling.NumberOfResidualParameters(5))
+        Assert.Equal(4, Coupling.NumberOfDegreesOfFreedom(5))
+    End Sub
+
+    <Fact>
     Public Sub TektronixFitWindowReachingBelowTheSweepStartsAtTheFirstRow()
         ' Magnitude 2 and phase 0.2 f + 0.1 at 1..10 GHz, fitted over 2 +/- 2 GHz: the line is
         ' removed and the magnitude normalized at the centre, leaving 1 everywhere.
