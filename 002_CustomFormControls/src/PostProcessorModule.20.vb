@@ -359,11 +359,12 @@ Partial Public Module PostProcessorModule
                 'if the value is less than zero do nothing
                 If myTRange >= 0 Then
                     ' A negative value skips normalization. The scan below takes column 1 as
-                    ' ascending and stops at the first row not below the target. Only an exact
-                    ' match normalizes; otherwise the response is returned unscaled.
+                    ' ascending and stops at the first row not below the target, or at the last
+                    ' row. Only an exact match normalizes; otherwise the response is returned
+                    ' unscaled.
                     Dim myFNormIndex As Integer = 1
                     'find the index number corresponding to the desired t=0
-                    While myComponentResponseRealMatrix.Element(myFNormIndex, 1) < myTRange
+                    While myFNormIndex < myComponentResponseRealMatrix.NRows AndAlso myComponentResponseRealMatrix.Element(myFNormIndex, 1) < myTRange
                         myFNormIndex += 1
                     End While
                     'if you've found a frequency equal to zero then set the response to 1 at t=0
