@@ -134,7 +134,7 @@ Partial Public Module PostProcessorModule
                         ' Only one measurement is perturbed per pass; the others keep their zero
                         ' transmission from the two lines above.
                         If J2 > 0 And J3 = J2 - 1 Then
-                            mySdut(J3).Element(1, 2) = -FudgeFactor * toComplex(myDeltaS(J3), myDeltaS(J3 + 1))
+                            mySdut(J3).Element(1, 2) = -FudgeFactor * toComplex(myDeltaS(2 * J3), myDeltaS(2 * J3 + 1))
                             mySdut(J3).Element(2, 1) = mySdut(J3).Element(1, 2)
                         End If
                     Next
