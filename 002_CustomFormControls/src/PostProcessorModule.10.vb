@@ -171,7 +171,7 @@ Partial Public Module PostProcessorModule
             Select Case myPullDownSelection3
                 Case 1
                     ' mMax becomes the last row at or below the upper bound and mMin the last row
-                    ' below the lower bound. Rows after mMin are fitted.
+                    ' below the lower bound. Rows after mMin up to mMax are fitted.
                     For counter = 1 To myRealMatrix0.NRows
                         If myRealMatrix0.Element(counter, 1) <= 0.02 Then mMax = counter
                         If myRealMatrix0.Element(counter, 1) < 0.005 Then mMin = counter
@@ -403,10 +403,10 @@ Partial Public Module PostProcessorModule
             myRealMatrix3 = myModel.getSParams(myMechanismListModel)
 
             Dim counter2 As Integer = 1
-            ' With a window chosen, rows up to and including mMin are excluded. This keeps the
-            ' residual count at NRows − mMin.
+            ' With a window chosen, rows up to and including mMin and rows after mMax are
+            ' excluded. This keeps the residual count at mMax − mMin.
             If myPullDownSelection3 > 0 Then counter2 = mMin + 1
-            For counter1 = counter2 To myRealMatrix0.NRows Step 1
+            For counter1 = counter2 To mMax Step 1
                 counter3 = 2
                 If myPullDownSelection1 < 2 Then
                     counter = counter + 1

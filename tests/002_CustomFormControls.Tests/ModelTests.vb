@@ -14,7 +14,7 @@ Public Class ModelTests
     End Sub
 
     ' A .model document picking (group, type) with the given mechanism values (base units).
-    Private Shared Function ModelDoc(group As Integer, type As Integer, ParamArray values() As Double) As XmlDocument
+    Friend Shared Function ModelDoc(group As Integer, type As Integer, ParamArray values() As Double) As XmlDocument
         Dim Mechs As New Text.StringBuilder
         For i = 0 To values.Length - 1
             Mechs.Append($"<Item Index=""{i}""><Cell Index=""0"" /><Cell Index=""1""><Parameter><Controls>" &

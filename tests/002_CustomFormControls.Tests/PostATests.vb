@@ -212,6 +212,36 @@ Public Class PostATests
         Near(Math.Cos(Phase), S(1, 5).Re) : Near(Math.Sin(Phase), S(1, 5).Im)
     End Sub
 
+    ' Shunt G = 0.01 S and C = 1 pF "measured" on ML's frequencies, then fitted with G free from
+    ' 0.005 over the window Window of the third pull-down.
+    Private Shared Function FitShuntG(ByVal Window As Integer, ByVal ML As MechanismList) As RealMatrix
+        Dim Doc As Xml.XmlDocument = ModelTests.ModelDoc(0, 6, 0.01, 0.000000000001)
+        Dim Measured As RealMatrix = New ModelSupport(Doc, "").getSParams(ML)
+        CType(Doc.SelectSingleNode("//Item[@Index='0']//MechanismValue"), Xml.XmlElement).SetAttribute("ControlText", "0.005")
+        CType(Doc.SelectSingleNode("//Item[@Index='0']//AllowCalAlgToVary"), Xml.XmlElement).SetAttribute("Checked", "True")
+        Dim FileName As String = Path.Combine(Path.GetTempPath(), "fit_" & Guid.NewGuid.ToString("N") & ".model")
+        Doc.Save(FileName)
+        Dim Fit As New PostProcessorModule.Post_FitMeasuredData
+        Fit.setPullDownSelections = {0, 0, Window}
+        Fit.setTextBoxContents = FileName
+        Return CType(Fit.getRealMatrix({New Input(Measured)}, ML, Nothing)(0), RealMatrix)
+    End Function
+
+    <Fact>
+    Public Sub FitWindowEndingBelowTheLastFrequencyFitsOnlyItsRows()
+        ' 1 to 13 GHz, fitted from 2 to 10 GHz: the model replaces the 1 GHz row with the measured value.
+        Dim F As RealMatrix = Grid(7, 2)
+        For i As Integer = 1 To 7
+            F(i, 1) += 1
+        Next
+        Dim ML As New MechanismList(F, 6.95, -0.01)
+        Dim Result As RealMatrix = FitShuntG(9, ML)
+        Dim Expected As RealMatrix = New ModelSupport(ModelTests.ModelDoc(0, 6, 0.01, 0.000000000001), "").getSParams(ML)
+        Assert.False(ML.FatalError)
+        Near(Expected(1, 2), Result(1, 2))
+        Near(Expected(1, 3), Result(1, 3))
+    End Sub
+
     <Fact>
     Public Sub SymmetricCouplingModelFitsThreeTermsSoFiveStandardsLeaveFourDegreesOfFreedom()
         ' The second pull-down's index 1 is "Solve symmetric coupling model (S14=S23)".
