@@ -164,9 +164,10 @@ Partial Public Module PostProcessorModule
             End If
             ' In ALGLIB a maximum of 0 iterations means no iteration limit.
             maxIterations = 0
-            ' With no frequency window chosen, every measured row takes part in the fit.
-            mMax = myRealMatrix0.NRows
-            mMin = myRealMatrix0.NRows
+            ' With no frequency window chosen, every measured row takes part in the fit. With one,
+            ' a window that no row reaches gives no rows.
+            mMax = If(myPullDownSelection3 > 0, 0, myRealMatrix0.NRows)
+            mMin = 0
 
             Select Case myPullDownSelection3
                 Case 1

@@ -252,6 +252,19 @@ Public Class PostATests
     End Sub
 
     <Fact>
+    Public Sub FitWindowStartingBelowTheFirstFrequencyFitsEveryRow()
+        ' 3 to 9 GHz, fitted from 2 to 10 GHz: every row is fitted and none is replaced.
+        Dim F As RealMatrix = Grid(4, 2)
+        For i As Integer = 1 To 4
+            F(i, 1) += 3
+        Next
+        Dim ML As New MechanismList(F, 6.95, -0.01)
+        Dim Result As RealMatrix = FitShuntG(9, ML)
+        Assert.False(ML.FatalError)
+        Near(New ModelSupport(ModelTests.ModelDoc(0, 6, 0.01, 0.000000000001), "").getSParams(ML)(1, 2), Result(1, 2))
+    End Sub
+
+    <Fact>
     Public Sub TektronixFitWindowReachingBelowTheSweepStartsAtTheFirstRow()
         ' Magnitude 2 and phase 0.2 f + 0.1 at 1..10 GHz, fitted over 2 +/- 2 GHz: the line is
         ' removed and the magnitude normalized at the centre, leaving 1 everywhere.
