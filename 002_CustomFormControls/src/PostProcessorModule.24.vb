@@ -87,9 +87,15 @@ Partial Public Module PostProcessorModule
             If myPullDownSelection2 = 2 Then
                 TimeTranslation = CType(MechValues(1).MechanismValue(MechanismList1), Double)
                 ' This is the shift that moves the centroid time, T0 + Centroid * DeltaT, onto the
-                ' requested time. The spectrum is then rebuilt from the input and inverted again.
+                ' requested time. The spectrum is then rebuilt from the input, scaled as above and
+                ' inverted again.
                 TimeTranslation = TimeTranslation - (T0 + Centroid(realinv) * DeltaT)
                 TranslateTime(ComplexArray, InputFrequency, MechanismList1, deltaF, T0 - TimeTranslation)
+                If myPullDownSelection1 = 0 Then
+                    For FrequencyIndex As Integer = 0 To MinTimeRecord - 1
+                        ComplexArray(FrequencyIndex) = ComplexArray(FrequencyIndex) * (NumberOfTimePoints * deltaF)
+                    Next
+                End If
                 alglib.fftr1dinv(ComplexArray, NumberOfTimePoints, realinv)
             End If
 

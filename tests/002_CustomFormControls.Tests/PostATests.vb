@@ -81,6 +81,28 @@ Public Class PostATests
         Next
     End Sub
 
+    <Fact>
+    Public Sub CentroidPlacementOnlyShiftsAFiniteEnergyPulse()
+        ' Bins 0 to 3 of an 8-point record: a shift turns the phases only, so the energy stays.
+        Dim Spectrum As New RealMatrix(4, 3, ".complex")
+        For i As Integer = 1 To 4
+            Spectrum(i, 1) = i - 1
+            Spectrum(i, 2) = 1 / i
+        Next
+        Dim ML As New MechanismList(Spectrum.Vector(1), 6.95, -0.01)
+        ML.TimeList = Grid(8, 0.125)
+        Dim Energy(2) As Double
+        For Each Placement As Integer In {0, 2}
+            Dim ToTime As New PostProcessorModule.Post_FrequencyToTime_FFT
+            ToTime.setPullDownSelections = {0, Placement, 0}
+            Dim W As RealMatrix = CType(ToTime.getRealMatrix({Nothing, New Input(0.3)}, ML, {New Input(Spectrum)})(0), RealMatrix)
+            For k As Integer = 1 To W.NRows
+                Energy(Placement) += W(k, 2) ^ 2
+            Next
+        Next
+        Near(Energy(0), Energy(2))
+    End Sub
+
     ' A power-delay profile on a 1 ns grid: pulses of relative power 1 at 10 ns and 0.25 at 30 ns,
     ' each of Gaussian shape with the given width (0 for single samples).
     Private Shared Function TwoPath(ByVal Width As Double) As RealMatrix
