@@ -134,7 +134,7 @@ Partial Public Module PostProcessorModule
         ''' Writes columns 2 and 3 of each input row, as real and imaginary parts, into bin CInt(f /
         ''' deltaF). Rows whose bin lies past the array end are dropped, and bins that no row
         ''' reaches are left as they were. A nonzero TimeTranslation multiplies each placed value by
-        ''' exp(i*2*pi*(kk-1)*deltaF*TimeTranslation), and zero skips the multiply.
+        ''' exp(i*2*pi*bin*deltaF*TimeTranslation), and zero skips the multiply.
         ''' </summary>
         Public Sub TranslateTime(ByRef FrequencyValues() As alglib.complex, ByRef FrequencyValuesInput As RealMatrix, ByRef MechanismList1 As MechanismList, ByVal deltaF As Double, ByVal TimeTranslation As Double)
             Dim FrequencyArrayLength As Integer = FrequencyValues.Count()
@@ -147,7 +147,7 @@ Partial Public Module PostProcessorModule
                     FrequencyValues(kindex).y = FrequencyValuesInput(kk, 3)
                     If TimeTranslation <> 0 Then
                         Dim phasearray = New Complex_Number_Class.Complex
-                        phasearray = modComplexFunctions.Exp(toComplex(0, Pi * 2 * (kk - 1) * deltaF * TimeTranslation))
+                        phasearray = modComplexFunctions.Exp(toComplex(0, Pi * 2 * kindex * deltaF * TimeTranslation))
                         Dim phase As New alglib.complex(phasearray.Re, phasearray.Im)
                         FrequencyValues(kindex) = phase * FrequencyValues(kindex)
                     End If

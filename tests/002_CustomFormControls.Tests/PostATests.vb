@@ -103,6 +103,27 @@ Public Class PostATests
         Near(Energy(0), Energy(2))
     End Sub
 
+    <Fact>
+    Public Sub MovingAPulseWhoseSpectrumStartsAboveZeroDelaysItsSamples()
+        ' Bins 1 to 3 of an 8-point record moved by 0.25 ns, two samples.
+        Dim Spectrum As New RealMatrix(3, 3, ".complex")
+        For i As Integer = 1 To 3
+            Spectrum(i, 1) = i
+            Spectrum(i, 2) = 1 / i
+        Next
+        Dim ML As New MechanismList(Spectrum.Vector(1), 6.95, -0.01)
+        ML.TimeList = Grid(8, 0.125)
+        Dim W(1) As RealMatrix
+        For Each Move As Integer In {0, 1}
+            Dim ToTime As New PostProcessorModule.Post_FrequencyToTime_FFT
+            ToTime.setPullDownSelections = {0, Move, 0}
+            W(Move) = CType(ToTime.getRealMatrix({Nothing, New Input(0.25)}, ML, {New Input(Spectrum)})(0), RealMatrix)
+        Next
+        For k As Integer = 1 To 8
+            Near(W(0)((k + 5) Mod 8 + 1, 2), W(1)(k, 2))
+        Next
+    End Sub
+
     ' A power-delay profile on a 1 ns grid: pulses of relative power 1 at 10 ns and 0.25 at 30 ns,
     ' each of Gaussian shape with the given width (0 for single samples).
     Private Shared Function TwoPath(ByVal Width As Double) As RealMatrix
