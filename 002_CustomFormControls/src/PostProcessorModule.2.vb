@@ -290,7 +290,7 @@ Partial Public Module PostProcessorModule
     End Sub
 
     'This subroutine replaces the Calibration sections of a multiport file with new values  
-    Private Sub UpdateMDM(ByVal FileNameIn As String, ByVal FileNameOut As String, ByRef Calibration_S4P As RealMatrix, ByRef SwitchTerms As RealMatrix)
+    Private Sub UpdateMDM(ByVal FileNameIn As String, ByVal FileNameOut As String, ByRef Calibration_S4P As RealMatrix, ByRef SwitchTerms As RealMatrix, ByVal MechanismList1 As MechanismList)
         Using StrReader As New IO.StreamReader(FileNameIn)
         Dim FirstLine As Boolean = True
         Dim StringLine As String
@@ -372,14 +372,14 @@ Partial Public Module PostProcessorModule
                             ' Before any ICCAP_VAR freq line has been read (or if it parsed to 0),
                             ' the first column of the row is taken as the frequency in Hz.
                             QS2P.Element(1, 1) = Val(Parts(0)) / 1000000000.0
-                            IO.File.AppendAllText(FileNameOut, UpdatedLine(QS2P, Parts, Calibration_S4P, SwitchTerms) + Comment + vbCrLf)
+                            IO.File.AppendAllText(FileNameOut, UpdatedLine(QS2P, Parts, Calibration_S4P, SwitchTerms, MechanismList1) + Comment + vbCrLf)
 
                         Else
                             ' Frequency holds the value from the most recent ICCAP_VAR freq line
                             ' and is never reset, so every later block uses it. For example, 2.4E9
                             ' Hz becomes 2.4.
                             QS2P.Element(1, 1) = Frequency / 1000000000.0
-                            IO.File.AppendAllText(FileNameOut, UpdatedLine(QS2P, Parts, Calibration_S4P, SwitchTerms) + Comment + vbCrLf)
+                            IO.File.AppendAllText(FileNameOut, UpdatedLine(QS2P, Parts, Calibration_S4P, SwitchTerms, MechanismList1) + Comment + vbCrLf)
 
                         End If
 
@@ -398,7 +398,7 @@ Partial Public Module PostProcessorModule
 
     'Once the update of the s2P is done, this creates a string that represents a new line that will be then replaced in the original file.
     'Note that this is supposed to be "almost" transparent to the user. The conversion should match the primary input file.
-    Private Function UpdatedLine(ByRef NewS As RealMatrix, ByRef Parts() As String, ByRef Calibration_S4P As RealMatrix, ByRef SwitchTerms As RealMatrix) As String
+    Private Function UpdatedLine(ByRef NewS As RealMatrix, ByRef Parts() As String, ByRef Calibration_S4P As RealMatrix, ByRef SwitchTerms As RealMatrix, ByVal MechanismList1 As MechanismList) As String
         Dim ForMechanismsOnlyDefaultMatrix As RealMatrix = New RealMatrix(1, 1, "")
         ForMechanismsOnlyDefaultMatrix.Element(1, 1) = NewS.Element(1, 1)
 
@@ -427,9 +427,13 @@ Partial Public Module PostProcessorModule
             End If
         Next
 
-        ' Execution goes on after the notice. With several matches the last matching row has been
-        ' copied, and with none the matrices keep whatever they were created with.
-        If goodfrequencies <> 1 Then
+        ' With several matches the last matching row has been copied and execution goes on after
+        ' the notice. With none there is no calibration: the run is refused and the row is not
+        ' calibrated.
+        If goodfrequencies = 0 Then
+            MechanismList1.ErrorReport = "Could not find a matching calibration frequency for " & NewS.Element(1, 1).ToString & " GHz."
+            MechanismList1.FatalError = True
+        ElseIf goodfrequencies <> 1 Then
             'Displays a notice to the user.
             MsgBox("Fatal Error: Could not find a unique matching calibration frequency", MsgBoxStyle.Exclamation, "UpdatedLine")
         End If
@@ -440,7 +444,7 @@ Partial Public Module PostProcessorModule
 
         ' NewS is read back after Calibrate, so the output uses the matrix values as they stand
         ' after this call.
-        NewS.Calibrate(PrecalibrationMechanism, True)
+        If goodfrequencies > 0 Then NewS.Calibrate(PrecalibrationMechanism, True)
 
         Dim Line As String = " "
 

@@ -185,13 +185,15 @@ Partial Public Module PostProcessorModule
                     ' and 3. ParentPath has no trailing backslash, so a folder named "..._temp2"
                     ' matches only for files in its subfolders.
                     If InStr(ParentPath.ToLower, "_temp2" & "\") > 0 Then
-                        UpdateMDM(FileName, NewMDM, NewRealMatrix4, NewRealMatrix5)
+                        UpdateMDM(FileName, NewMDM, NewRealMatrix4, NewRealMatrix5, MechanismList1)
                     Else
-                        UpdateMDM(FileName, NewMDM, NewRealMatrix2, NewRealMatrix3)
+                        UpdateMDM(FileName, NewMDM, NewRealMatrix2, NewRealMatrix3, MechanismList1)
                     End If
                 End If
             Next
 
+            ' A measured row with no matching calibration frequency refuses the run before ICCAP.
+            If MechanismList1.FatalError Then Return ToArray(MyMatrix)
 
             'now run ICCAP
             If System.IO.File.Exists(myICCAPPath & "\iccap_out.variables") Then
