@@ -77,9 +77,14 @@ Public Class CalEng_SOL
                 End If
             End If
         Next
-        ' This only warns and the fit still runs; with fewer than three standards the normal
-        ' matrix in Unterm is singular.
-        If standardCount < 3 Then MsgBox("Error: Fewer than three terminations with correct type in one-port calibration.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "CalEng_SOL:RunCalibration")
+        ' With fewer than three standards the normal matrix in Unterm is singular, so the run
+        ' stops here with FatalError set.
+        If standardCount < 3 Then
+            MsgBox("Error: Fewer than three terminations with correct type in one-port calibration.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "CalEng_SOL:RunCalibration")
+            MechanismList1.ErrorReport = "Error: Fewer than three terminations with correct type in one-port calibration."
+            MechanismList1.FatalError = True
+            Exit Sub
+        End If
         Dim S11_Thru_Port1_Cal As New ComplexMatrix(MechanismList1.FrequencyList.NRows, standardCount)
         Dim S11_Thru_Port1_Act As New ComplexMatrix(MechanismList1.FrequencyList.NRows, standardCount)
         For calCount As Integer = 1 To myCalibrationModels.Count

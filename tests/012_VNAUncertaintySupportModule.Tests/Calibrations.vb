@@ -240,6 +240,24 @@ Public Class Calibrations
         Calibrate(2, {{"thru", "Thru", ""}, {"short", "Termination (S21=S12=0)", ""}, {"load", "Termination (S21=S12=0)", ""}})
     End Sub
 
+    ''' <summary>
+    ''' Too few standards for the fit: the engine's message is shown and the run stops with FatalError
+    ''' and that message in the report, instead of fitting a singular system.
+    ''' </summary>
+    <Theory>
+    <InlineData(3, "open1", "Termination on port 1", "short1", "Termination on port 1")>
+    Public Sub TooFewStandardsStopTheRunWithAnError(Engine As Integer, First As String, FirstType As String, Second As String, SecondType As String)
+        WriteSOL(Engine = 6)
+        WriteStandard("thru", Line(0))
+        WriteStandard("dut", AddressOf Dut)
+        Dim Support As New VNAUncertaintySupport("", ""), ErrorReport As String = "", Messages As New List(Of String)
+        Support.Setup(0, Menu(Engine, {{First, FirstType, ""}, {Second, SecondType, ""}}), ErrorReport, "", Dir)
+        Dim ML As MechanismList = Support.MechanismListCV
+        Answer({}, Sub() Support.myCurrentCalibrationEngine.RunCalibration(0, "", Dir, Dir, ML), messages:=Messages)
+        Assert.True(ML.FatalError)
+        Assert.Equal(vbCrLf & Messages.Single, ML.ErrorReport)
+    End Sub
+
     <Fact>
     Public Sub MultilineTRLRecoversTheErrorBoxes()
         WriteStandard("short", Reflect(C(-1, 0), C(-1, 0)))
