@@ -229,6 +229,9 @@ Public Class CalEng_LS
         ' and a termination two, so a single termination is not enough.
         If (numEquations < 3) Then
             MsgBox("Error: There are not enough standards to compute the error boxes.", vbExclamation, "CalEng_SOL:RunCalibration")
+            MechanismList1.ErrorReport = "Error: There are not enough standards to compute the error boxes."
+            MechanismList1.FatalError = True
+            Exit Sub
         End If
 
         ' inside this subroutine, this is the output variables

@@ -246,6 +246,7 @@ Public Class Calibrations
     ''' </summary>
     <Theory>
     <InlineData(3, "open1", "Termination on port 1", "short1", "Termination on port 1")>
+    <InlineData(6, "short", "Termination (S21=S12=0)", "thru", "Thru")>
     Public Sub TooFewStandardsStopTheRunWithAnError(Engine As Integer, First As String, FirstType As String, Second As String, SecondType As String)
         WriteSOL(Engine = 6)
         WriteStandard("thru", Line(0))
