@@ -166,9 +166,10 @@ Public Class MDIF
                             Next
                         End If
                         ' Entry (j, i) marks block j as belonging to the sweep state that
-                        ' block i starts. Only block i itself and later blocks are ever marked
-                        ' in column i, so getSweepBlockList lists the starting block first.
-                        myElementsofSweepState(j, i) = Not _SweepVariantFound
+                        ' block i starts; a block that lacks a sweep variable belongs to none.
+                        ' Only block i itself and later blocks are ever marked in column i, so
+                        ' getSweepBlockList lists the starting block first.
+                        myElementsofSweepState(j, i) = Not _SweepVariantFound And myNotInSweepStates(j) = False
                     Next
                 End If
                 myElementsofSweepState(i, i) = True

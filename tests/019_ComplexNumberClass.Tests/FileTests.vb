@@ -93,6 +93,22 @@ Public Class FileTests
         Next
     End Sub
 
+    ' Block 1 lacks Vd, so it is in no sweep state, not in the one blocks 0 and 2 share.
+    <Fact>
+    Public Sub MdifBlockLackingASweepVariableJoinsNoSweepState()
+        Dim Sweep As New MDIF
+        For Each Names In {"Vg Vd", "Vg", "Vg Vd"}
+            Dim VARs As New HPList("VARs")
+            For Each Name In Names.Split(" "c)
+                VARs.AddToVariables("VAR " & Name & "(real) = 1")
+            Next
+            Sweep.AddBlock("S2P", VARs, New HPList("Attributes"), TwoPort())
+        Next
+        Assert.Equal(1, Sweep.ConfigureSweep({"Vg", "Vd"}))
+        Assert.Equal({0, 2}, Sweep.getSweepBlockList(0))
+        Assert.Equal({1}, Sweep.getSweepBlockList(-1))
+    End Sub
+
     <Fact>
     Public Sub TouchstoneFileEndingWithABlankLineReadsWhole()
         Dim FileName = Path.Combine(Dir, "dut.s2p")
