@@ -498,17 +498,17 @@ Imports System.Array
     End Property
     ''' <summary>
     ''' Snapshots the current state so a perturbed run can be undone by RefreshValuesFromCash.
-    ''' NewValue is copied into a fresh array, so later edits to NewValue leave the snapshot
-    ''' unchanged.
+    ''' The matrices and NewValue are copied into fresh arrays, so later edits to them leave the
+    ''' snapshot unchanged.
     ''' </summary>
     Public Sub StoreValuesToCash()
         myEpsEff_Cashed.ReDimension(myEpsEff.NRows, 3)
         myEpsEff_Cashed.Vector(1) = myEpsEff.Vector(1)
         myEpsEff_Cashed.Vector(2) = myEpsEff.Vector(2)
         myEpsEff_Cashed.Vector(3) = myEpsEff.Vector(3)
-        myPreSolution_Cashed = myPreSolution
-        mySwitchTerms_Cashed = mySwitchTerms
-        myIsolationTerms_Cashed = myIsolationTerms
+        myPreSolution_Cashed.Fill(myPreSolution)
+        mySwitchTerms_Cashed.Fill(mySwitchTerms)
+        myIsolationTerms_Cashed.Fill(myIsolationTerms)
         If Not myNewValue Is Nothing Then
             myNewValue_Cashed = New Double(myNewValue.GetLength(0) - 1) {}
             For i As Integer = 0 To myNewValue.GetLength(0) - 1
@@ -524,9 +524,9 @@ Imports System.Array
         myEpsEff.Vector(1) = myEpsEff_Cashed.Vector(1)
         myEpsEff.Vector(2) = myEpsEff_Cashed.Vector(2)
         myEpsEff.Vector(3) = myEpsEff_Cashed.Vector(3)
-        myPreSolution = myPreSolution_Cashed
-        mySwitchTerms = mySwitchTerms_Cashed
-        myIsolationTerms = myIsolationTerms_Cashed
+        myPreSolution.Fill(myPreSolution_Cashed)
+        mySwitchTerms.Fill(mySwitchTerms_Cashed)
+        myIsolationTerms.Fill(myIsolationTerms_Cashed)
         If Not myNewValue_Cashed Is Nothing Then
             For i As Integer = 0 To myNewValue.GetLength(0) - 1
                 myNewValue(i) = myNewValue_Cashed(i)

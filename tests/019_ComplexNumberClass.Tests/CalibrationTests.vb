@@ -44,4 +44,18 @@ Public Class CalibrationTests
             Near(Actual.SMatrix(i), Raw.SMatrix(i))
         Next
     End Sub
+
+    ' Terms changed in place after StoreValuesToCash leave the cache alone, and refreshing puts
+    ' the stored terms back.
+    <Fact>
+    Public Sub RefreshFromCacheRestoresTermsChangedInPlace()
+        Dim ML = ErrorModel()
+        ML.StoreValuesToCash()
+        Dim Stored = ML.PreSolution_SMatrix(1), Switch = ML.SwitchTerms
+        ML.PreSolution_SMatrix(1) = New ComplexMatrix(4, 4)
+        Switch(1, 2) = 0
+        ML.RefreshValuesFromCash()
+        Near(Stored, ML.PreSolution_SMatrix(1))
+        Near(0.1, ML.SwitchTerms(1, 2))
+    End Sub
 End Class
