@@ -171,7 +171,7 @@ Partial Public Module PostProcessorModule
                             ' The perturbed crosstalk target is the nominal residual scaled by
                             ' -NumUncertainty. The refit on this pass therefore measures how the
                             ' betas respond to this standard's lack of fit.
-                            mySdut(j).Element(1, 2) = -NumUncertainty * toComplex(DeltaS(j), DeltaS(j + 1))
+                            mySdut(j).Element(1, 2) = -NumUncertainty * toComplex(DeltaS(2 * j), DeltaS(2 * j + 1))
                             mySdut(j).Element(2, 1) = mySdut(j).Element(1, 2)
                         End If
                     Next j
