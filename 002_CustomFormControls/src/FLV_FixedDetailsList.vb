@@ -465,8 +465,9 @@ Public Class FLV_FixedDetailsList : Inherits ListView
         ' accepted.
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             MouseDropOK = True
-            ' An empty first extension accepts any file type.
-            If myFileExtensions(0) <> "" Then
+            ' No extension list (Nothing) or an empty first extension accepts any file type; an
+            ' empty list accepts none, as in AddToList.
+            If myFileExtensions IsNot Nothing AndAlso (myFileExtensions.Length = 0 OrElse myFileExtensions(0) <> "") Then
                 Dim MyStringArray() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
                 If MyStringArray.Count <> 1 Then
                     MouseDropOK = False

@@ -71,4 +71,19 @@ Public Class SupportTests
             Next
         Next
     End Sub
+
+    ''' <summary>
+    ''' The effect DragEnter leaves for one .s2p file dragged onto List.
+    ''' </summary>
+    Private Shared Function DragEnterEffect(List As ListView) As DragDropEffects
+        Dim e As New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {"a.s2p"}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
+        List.GetType().GetMethod("OnDragEnter", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(List, {e})
+        Return e.Effect
+    End Function
+
+    <Fact>
+    Public Sub DragEnterTakesAnyFileWithNoExtensionListAndNoneWithAnEmptyOne()
+        Assert.Equal(DragDropEffects.Copy, DragEnterEffect(New FLV_FixedDetailsList(Nothing)))
+        Assert.Equal(DragDropEffects.None, DragEnterEffect(New FLV_FixedDetailsList(New String() {})))
+    End Sub
 End Class
