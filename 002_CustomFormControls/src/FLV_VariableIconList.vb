@@ -290,8 +290,9 @@ Proceed:
         ' e.Effect is set to Copy.
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then  'This event handler enables your application to determine if the 
             Me.MouseDropOK = True
-            ' An empty first extension turns off validation, so any files are accepted.
-            If Me.myFileExtensions IsNot Nothing AndAlso Me.myFileExtensions(0) <> "" Then
+            ' An empty first extension turns off validation, so any files are accepted; an empty
+            ' list accepts none, as in AddToList.
+            If Me.myFileExtensions IsNot Nothing AndAlso (Me.myFileExtensions.Length = 0 OrElse Me.myFileExtensions(0) <> "") Then
                 Dim files() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
                 If files.Count > 0 Then
                     For iv As Integer = 0 To files.Count() - 1

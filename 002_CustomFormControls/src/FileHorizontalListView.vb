@@ -446,8 +446,9 @@ Public Class FileHorizontalListView
 
             'First examine the file information to determine if it is suitable
             MouseDropOK = True
-            ' Filtering runs only when FileExtensions is set and its first entry is not blank.
-            If myFileExtensions IsNot Nothing AndAlso myFileExtensions(0) <> "" Then
+            ' Filtering runs only when FileExtensions is set and is empty or its first entry is not
+            ' blank.
+            If myFileExtensions IsNot Nothing AndAlso (myFileExtensions.Length = 0 OrElse myFileExtensions(0) <> "") Then
                 Dim FilesDropped As String() = e.Data.GetData(DataFormats.FileDrop)
                 ' A named slot takes exactly one file per drop.
                 If Not myNameList Is Nothing And FilesDropped.Count <> 1 Then

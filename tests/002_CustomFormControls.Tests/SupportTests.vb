@@ -85,5 +85,7 @@ Public Class SupportTests
     Public Sub DragEnterTakesAnyFileWithNoExtensionListAndNoneWithAnEmptyOne()
         Assert.Equal(DragDropEffects.Copy, DragEnterEffect(New FLV_FixedDetailsList(Nothing)))
         Assert.Equal(DragDropEffects.None, DragEnterEffect(New FLV_FixedDetailsList(New String() {})))
+        Assert.Equal(DragDropEffects.None, DragEnterEffect(New FLV_VariableIconList(New String() {})))
+        Assert.Equal(DragDropEffects.None, DragEnterEffect(New FileHorizontalListView() With {.FileExtensions = New String() {}}))
     End Sub
 End Class
