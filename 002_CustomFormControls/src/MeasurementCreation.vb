@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Collects the file names, conditions and documentation text of one corrected measurement, then
-''' writes them out as an XML description. Only Documentation is escaped. File names, condition
-''' names and fill values go into the XML exactly as given.
+''' writes them out as an XML description. Documentation is escaped by its setter; file names,
+''' condition names, fill values and mechanism names are escaped as they are written.
 ''' </summary>
 Public Class MeasurementCreation
     ''' <summary>
@@ -107,7 +107,7 @@ Public Class MeasurementCreation
         Dim mytext As String = "<?xml version=""1.0""?>" & vbCrLf
         ' CreationTime and CreatedByDate each read the clock separately, so they can differ
         ' slightly. Both use the current culture's date format.
-        mytext &= "<CorrectedMeasurement FileName=""" & FileName & """" &
+        mytext &= "<CorrectedMeasurement FileName=""" & System.Security.SecurityElement.Escape(FileName) & """" &
             " CreationTime=""" & System.DateTime.Now.ToString &
             """ AssemblyVersion=""" &
             My.Application.Info.Version.ToString &
@@ -119,18 +119,18 @@ Public Class MeasurementCreation
         mytext &= "    <CreatedByProgram Enabled = ""True"" Text=""" & myProgramType & """ />" & vbCrLf
         mytext &= "    <CreatedByVersion Enabled = ""True"" Text=""" & myVersion & """ />" & vbCrLf
         mytext &= "    <CreatedByDate Enabled = ""True"" Text=""" & System.DateTime.Now.ToString & """ />" & vbCrLf
-        mytext &= "    <CreatedByFirstFileName Enabled = ""True"" Text=""" & myCreatedByFileName & """ />" & vbCrLf
+        mytext &= "    <CreatedByFirstFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedByFileName) & """ />" & vbCrLf
         ' The First and Updated entries both receive the same value here. The same is true of the
         ' two CreatedFrom entries below.
-        mytext &= "    <CreatedByUpdatedFileName Enabled = ""True"" Text=""" & myCreatedByFileName & """ />" & vbCrLf
-        mytext &= "    <CreatedFromFirstFileName Enabled = ""True"" Text=""" & myCreatedFromFileName & """ />" & vbCrLf
-        mytext &= "    <CreatedFromUpdatedFileName Enabled = ""True"" Text=""" & myCreatedFromFileName & """ />" & vbCrLf
+        mytext &= "    <CreatedByUpdatedFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedByFileName) & """ />" & vbCrLf
+        mytext &= "    <CreatedFromFirstFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedFromFileName) & """ />" & vbCrLf
+        mytext &= "    <CreatedFromUpdatedFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedFromFileName) & """ />" & vbCrLf
         mytext &= "    <MyVersion Enabled = ""True"" Text=""" & My.Application.Info.Version.ToString & """ />" & vbCrLf
         mytext &= "  </MenuStripTextBoxes>" & vbCrLf
         mytext &= "  <Controls>" & vbCrLf
         '
         'Measurement Name
-        mytext &= "    <MeasurementName ControlType = ""System.Windows.Forms.TextBox"" ControlText=""" + System.IO.Path.GetFileNameWithoutExtension(FileName) & """ FullName=""Me_SplitContainer2__MeasurementName"" Enabled=""True"" Visible=""True"" />" & vbCrLf
+        mytext &= "    <MeasurementName ControlType = ""System.Windows.Forms.TextBox"" ControlText=""" + System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(FileName)) & """ FullName=""Me_SplitContainer2__MeasurementName"" Enabled=""True"" Visible=""True"" />" & vbCrLf
         '
         'Measurement Documentation
         If MeasurementDocumentation <> "" Then
@@ -146,11 +146,11 @@ Public Class MeasurementCreation
                 For i As Integer = 1 To myNameList.Count
                     ' The loop runs from 1 and writes Index i - 1. For three conditions, Count="3"
                     ' is followed by Index 0, 1 and 2.
-                    mytext &= "      <Item Index=""" & (i - 1).ToString & """ Text=""" & myNameList(i - 1) & """ Count=""2"">" & vbCrLf
-                    mytext &= "        <SubItem Index=""0"" Text=""" & myNameList(i - 1) & """ />" & vbCrLf
+                    mytext &= "      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.Security.SecurityElement.Escape(myNameList(i - 1)) & """ Count=""2"">" & vbCrLf
+                    mytext &= "        <SubItem Index=""0"" Text=""" & System.Security.SecurityElement.Escape(myNameList(i - 1)) & """ />" & vbCrLf
                     ' myFillList must have at least as many entries as myNameList. Otherwise this
                     ' index throws.
-                    mytext &= "        <SubItem Index=""1"" Text=""" & myFillList(i - 1) & """ />" & vbCrLf
+                    mytext &= "        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myFillList(i - 1)) & """ />" & vbCrLf
                     mytext &= "      </Item>" & vbCrLf
                 Next
                 mytext &= "    </MeasurementConditionsList>" & vbCrLf
@@ -172,9 +172,9 @@ Public Class MeasurementCreation
             For i As Integer = 1 To myMCCount
                 ' The item text is the file name without folder or extension. For example,
                 ' C:\data\run1.s2p becomes run1, while SubItem 1 keeps the full path.
-                mytext &= "      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.IO.Path.GetFileNameWithoutExtension(myMCFileNames(i - 1)) & """ Count=""2"">" & vbCrLf
-                mytext &= "        <SubItem Index=""0"" Text=""" & System.IO.Path.GetFileNameWithoutExtension(myMCFileNames(i - 1)) & """ />" & vbCrLf
-                mytext &= "        <SubItem Index=""1"" Text=""" & myMCFileNames(i - 1) & """ />" & vbCrLf
+                mytext &= "      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(myMCFileNames(i - 1))) & """ Count=""2"">" & vbCrLf
+                mytext &= "        <SubItem Index=""0"" Text=""" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(myMCFileNames(i - 1))) & """ />" & vbCrLf
+                mytext &= "        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myMCFileNames(i - 1)) & """ />" & vbCrLf
                 mytext &= "      </Item>" & vbCrLf
             Next
             mytext &= "    </MonteCarloPerturbedSParams>" & vbCrLf
@@ -187,7 +187,7 @@ Public Class MeasurementCreation
         mytext &= "    <MeasSParams ControlType=""CustomFormControls.FLV_FixedDetailsList""  FullName=""Me_SplitContainer2__GroupBox2_Panel3_MeasSParams""  Count=""1"">" & vbCrLf
         mytext &= "      <Item Index=""0"" Text=""Unperturbed"" Count=""2"">" & vbCrLf
         mytext &= "        <SubItem Index=""0"" Text=""Unperturbed"" />" & vbCrLf
-        mytext &= "        <SubItem Index=""1"" Text=""" & myMainFileName & """ />" & vbCrLf
+        mytext &= "        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myMainFileName) & """ />" & vbCrLf
         mytext &= "      </Item>" & vbCrLf
         mytext &= "    </MeasSParams>" & vbCrLf
         'Perturbed S-parameters
@@ -196,12 +196,12 @@ Public Class MeasurementCreation
             ' number of SubItem elements it contains.
             mytext &= "    <PerturbedSParams ControlType=""CustomFormControls.FLV_VariableDetailsListMeas"" FullName=""Me_SplitContainer2__GroupBox1_Panel1_PerturbedSParams"" Count=""" & myCVCount.ToString & """" & " > " & vbCrLf
             For i = 1 To myCVCount
-                mytext &= "      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1)) & """ Count=""4"">" & vbCrLf
-                mytext &= "        <SubItem Index=""0"" Text=""" & System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1)) & """ />" & vbCrLf
-                mytext &= "        <SubItem Index=""1"" Text=""" & myCVFileNames(i - 1) & """ />" & vbCrLf
+                mytext &= "      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1))) & """ Count=""4"">" & vbCrLf
+                mytext &= "        <SubItem Index=""0"" Text=""" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1))) & """ />" & vbCrLf
+                mytext &= "        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myCVFileNames(i - 1)) & """ />" & vbCrLf
                 ' Indexes into the parallel lists filled by StuffCVFile. All three have myCVCount
                 ' entries.
-                mytext &= "        <SubItem Index=""2"" Text=""" & myMechanismNames(i - 1) & """ /> " & vbCrLf
+                mytext &= "        <SubItem Index=""2"" Text=""" & System.Security.SecurityElement.Escape(myMechanismNames(i - 1)) & """ /> " & vbCrLf
                 mytext &= "        <SubItem Index=""3"" Text=""" & myMechanismdofs(i - 1) & """ /> " & vbCrLf
                 mytext &= "      </Item>" & vbCrLf
             Next
@@ -225,7 +225,7 @@ Public Class MeasurementCreation
         Dim mytext As New System.Text.StringBuilder
         '
         mytext.Append("<?xml version=""1.0""?>" & vbCrLf)
-        mytext.Append("<CorrectedMeasurement FileName=""" & FileName & """" &
+        mytext.Append("<CorrectedMeasurement FileName=""" & System.Security.SecurityElement.Escape(FileName) & """" &
             " CreationTime=""" & System.DateTime.Now.ToString &
             """ AssemblyVersion=""" &
             My.Application.Info.Version.ToString &
@@ -237,16 +237,16 @@ Public Class MeasurementCreation
         mytext.Append("    <CreatedByProgram Enabled = ""True"" Text=""" & myProgramType & """ />" & vbCrLf)
         mytext.Append("    <CreatedByVersion Enabled = ""True"" Text=""" & myVersion & """ />" & vbCrLf)
         mytext.Append("    <CreatedByDate Enabled = ""True"" Text=""" & System.DateTime.Now.ToString & """ />" & vbCrLf)
-        mytext.Append("    <CreatedByFirstFileName Enabled = ""True"" Text=""" & myCreatedByFileName & """ />" & vbCrLf)
-        mytext.Append("    <CreatedByUpdatedFileName Enabled = ""True"" Text=""" & myCreatedByFileName & """ />" & vbCrLf)
-        mytext.Append("    <CreatedFromFirstFileName Enabled = ""True"" Text=""" & myCreatedFromFileName & """ />" & vbCrLf)
-        mytext.Append("    <CreatedFromUpdatedFileName Enabled = ""True"" Text=""" & myCreatedFromFileName & """ />" & vbCrLf)
+        mytext.Append("    <CreatedByFirstFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedByFileName) & """ />" & vbCrLf)
+        mytext.Append("    <CreatedByUpdatedFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedByFileName) & """ />" & vbCrLf)
+        mytext.Append("    <CreatedFromFirstFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedFromFileName) & """ />" & vbCrLf)
+        mytext.Append("    <CreatedFromUpdatedFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedFromFileName) & """ />" & vbCrLf)
         mytext.Append("    <MyVersion Enabled = ""True"" Text=""" & My.Application.Info.Version.ToString & """ />" & vbCrLf)
         mytext.Append("  </MenuStripTextBoxes>" & vbCrLf)
         mytext.Append("  <Controls>" & vbCrLf)
         '
         'Measurement Name
-        mytext.Append("    <MeasurementName ControlType = ""System.Windows.Forms.TextBox"" ControlText=""" + System.IO.Path.GetFileNameWithoutExtension(FileName) & """ FullName=""Me_SplitContainer2__MeasurementName"" Enabled=""True"" Visible=""True"" />" & vbCrLf)
+        mytext.Append("    <MeasurementName ControlType = ""System.Windows.Forms.TextBox"" ControlText=""" + System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(FileName)) & """ FullName=""Me_SplitContainer2__MeasurementName"" Enabled=""True"" Visible=""True"" />" & vbCrLf)
         '
         'Measurement Documentation
         If MeasurementDocumentation <> "" Then
@@ -258,9 +258,9 @@ Public Class MeasurementCreation
             If myNameList.Count > 0 Then
                 mytext.Append("<MeasurementConditionsList ControlType=""CustomFormControls.FLV_FixedDetailsList"" FullName=""Me_SplitContainer2__GroupBox4_Panel4_MeasurementConditionsList""  Count=""" & myNameList.Count.ToString & """" & ">" & vbCrLf)
                 For i As Integer = 1 To myNameList.Count
-                    mytext.Append("      <Item Index=""" & (i - 1).ToString & """ Text=""" & myNameList(i - 1) & """ Count=""2"">" & vbCrLf)
-                    mytext.Append("        <SubItem Index=""0"" Text=""" & myNameList(i - 1) & """ />" & vbCrLf)
-                    mytext.Append("        <SubItem Index=""1"" Text=""" & myFillList(i - 1) & """ />" & vbCrLf)
+                    mytext.Append("      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.Security.SecurityElement.Escape(myNameList(i - 1)) & """ Count=""2"">" & vbCrLf)
+                    mytext.Append("        <SubItem Index=""0"" Text=""" & System.Security.SecurityElement.Escape(myNameList(i - 1)) & """ />" & vbCrLf)
+                    mytext.Append("        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myFillList(i - 1)) & """ />" & vbCrLf)
                     mytext.Append("      </Item>" & vbCrLf)
                 Next
                 mytext.Append("    </MeasurementConditionsList>" & vbCrLf)
@@ -280,9 +280,9 @@ Public Class MeasurementCreation
         If myMCCount > 0 Then
             mytext.Append("    <MonteCarloPerturbedSParams ControlType=""CustomFormControls.FLV_VariableDetailsList"" FullName=""Me_SplitContainer2__GroupBox3_Panel2_MonteCarloPerturbedSParams"" Count=""" & myMCCount.ToString & """" & ">" & vbCrLf)
             For i As Integer = 1 To myMCCount
-                mytext.Append("      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.IO.Path.GetFileNameWithoutExtension(myMCFileNames(i - 1)) & """ Count=""2"">" & vbCrLf)
-                mytext.Append("        <SubItem Index=""0"" Text=""" & System.IO.Path.GetFileNameWithoutExtension(myMCFileNames(i - 1)) & """ />" & vbCrLf)
-                mytext.Append("        <SubItem Index=""1"" Text=""" & myMCFileNames(i - 1) & """ />" & vbCrLf)
+                mytext.Append("      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(myMCFileNames(i - 1))) & """ Count=""2"">" & vbCrLf)
+                mytext.Append("        <SubItem Index=""0"" Text=""" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(myMCFileNames(i - 1))) & """ />" & vbCrLf)
+                mytext.Append("        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myMCFileNames(i - 1)) & """ />" & vbCrLf)
                 mytext.Append("      </Item>" & vbCrLf)
             Next
             mytext.Append("    </MonteCarloPerturbedSParams>" & vbCrLf)
@@ -295,17 +295,17 @@ Public Class MeasurementCreation
         mytext.Append("    <MeasSParams ControlType=""CustomFormControls.FLV_FixedDetailsList""  FullName=""Me_SplitContainer2__GroupBox2_Panel3_MeasSParams""  Count=""1"">" & vbCrLf)
         mytext.Append("      <Item Index=""0"" Text=""Unperturbed"" Count=""2"">" & vbCrLf)
         mytext.Append("        <SubItem Index=""0"" Text=""Unperturbed"" />" & vbCrLf)
-        mytext.Append("        <SubItem Index=""1"" Text=""" & myMainFileName & """ />" & vbCrLf)
+        mytext.Append("        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myMainFileName) & """ />" & vbCrLf)
         mytext.Append("      </Item>" & vbCrLf)
         mytext.Append("    </MeasSParams>" & vbCrLf)
         'Perturbed S-parameters
         If myCVCount > 0 Then
             mytext.Append("    <PerturbedSParams ControlType=""CustomFormControls.FLV_VariableDetailsListMeas"" FullName=""Me_SplitContainer2__GroupBox1_Panel1_PerturbedSParams"" Count=""" & myCVCount.ToString & """" & " > " & vbCrLf)
             For i = 1 To myCVCount
-                mytext.Append("      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1)) & """ Count=""4"">" & vbCrLf)
-                mytext.Append("        <SubItem Index=""0"" Text=""" & System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1)) & """ />" & vbCrLf)
-                mytext.Append("        <SubItem Index=""1"" Text=""" & myCVFileNames(i - 1) & """ />" & vbCrLf)
-                mytext.Append("        <SubItem Index=""2"" Text=""" & myMechanismNames(i - 1) & """ /> " & vbCrLf)
+                mytext.Append("      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1))) & """ Count=""4"">" & vbCrLf)
+                mytext.Append("        <SubItem Index=""0"" Text=""" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1))) & """ />" & vbCrLf)
+                mytext.Append("        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myCVFileNames(i - 1)) & """ />" & vbCrLf)
+                mytext.Append("        <SubItem Index=""2"" Text=""" & System.Security.SecurityElement.Escape(myMechanismNames(i - 1)) & """ /> " & vbCrLf)
                 mytext.Append("        <SubItem Index=""3"" Text=""" & myMechanismdofs(i - 1) & """ /> " & vbCrLf)
                 mytext.Append("      </Item>" & vbCrLf)
             Next
@@ -329,7 +329,7 @@ Public Class MeasurementCreation
         Dim mywriter As New System.IO.StreamWriter(FileName, False, System.Text.Encoding.UTF8, 10485760) '10 MB write buffer
         '
         mywriter.WriteLine("<?xml version=""1.0""?>")
-        mywriter.WriteLine("<CorrectedMeasurement FileName=""" & FileName & """" &
+        mywriter.WriteLine("<CorrectedMeasurement FileName=""" & System.Security.SecurityElement.Escape(FileName) & """" &
             " CreationTime=""" & System.DateTime.Now.ToString &
             """ AssemblyVersion=""" &
             My.Application.Info.Version.ToString &
@@ -341,16 +341,16 @@ Public Class MeasurementCreation
         mywriter.WriteLine("    <CreatedByProgram Enabled = ""True"" Text=""" & myProgramType & """ />")
         mywriter.WriteLine("    <CreatedByVersion Enabled = ""True"" Text=""" & myVersion & """ />")
         mywriter.WriteLine("    <CreatedByDate Enabled = ""True"" Text=""" & System.DateTime.Now.ToString & """ />")
-        mywriter.WriteLine("    <CreatedByFirstFileName Enabled = ""True"" Text=""" & myCreatedByFileName & """ />")
-        mywriter.WriteLine("    <CreatedByUpdatedFileName Enabled = ""True"" Text=""" & myCreatedByFileName & """ />")
-        mywriter.WriteLine("    <CreatedFromFirstFileName Enabled = ""True"" Text=""" & myCreatedFromFileName & """ />")
-        mywriter.WriteLine("    <CreatedFromUpdatedFileName Enabled = ""True"" Text=""" & myCreatedFromFileName & """ />")
+        mywriter.WriteLine("    <CreatedByFirstFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedByFileName) & """ />")
+        mywriter.WriteLine("    <CreatedByUpdatedFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedByFileName) & """ />")
+        mywriter.WriteLine("    <CreatedFromFirstFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedFromFileName) & """ />")
+        mywriter.WriteLine("    <CreatedFromUpdatedFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedFromFileName) & """ />")
         mywriter.WriteLine("    <MyVersion Enabled = ""True"" Text=""" & My.Application.Info.Version.ToString & """ />")
         mywriter.WriteLine("  </MenuStripTextBoxes>")
         mywriter.WriteLine("  <Controls>")
         '
         'Measurement Name
-        mywriter.WriteLine("    <MeasurementName ControlType = ""System.Windows.Forms.TextBox"" ControlText=""" + System.IO.Path.GetFileNameWithoutExtension(FileName) & """ FullName=""Me_SplitContainer2__MeasurementName"" Enabled=""True"" Visible=""True"" />")
+        mywriter.WriteLine("    <MeasurementName ControlType = ""System.Windows.Forms.TextBox"" ControlText=""" + System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(FileName)) & """ FullName=""Me_SplitContainer2__MeasurementName"" Enabled=""True"" Visible=""True"" />")
         '
         'Measurement Documentation
         If MeasurementDocumentation <> "" Then
@@ -362,9 +362,9 @@ Public Class MeasurementCreation
             If myNameList.Count > 0 Then
                 mywriter.WriteLine("<MeasurementConditionsList ControlType=""CustomFormControls.FLV_FixedDetailsList"" FullName=""Me_SplitContainer2__GroupBox4_Panel4_MeasurementConditionsList""  Count=""" & myNameList.Count.ToString & """" & ">")
                 For i As Integer = 1 To myNameList.Count
-                    mywriter.WriteLine("      <Item Index=""" & (i - 1).ToString & """ Text=""" & myNameList(i - 1) & """ Count=""2"">")
-                    mywriter.WriteLine("        <SubItem Index=""0"" Text=""" & myNameList(i - 1) & """ />")
-                    mywriter.WriteLine("        <SubItem Index=""1"" Text=""" & myFillList(i - 1) & """ />")
+                    mywriter.WriteLine("      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.Security.SecurityElement.Escape(myNameList(i - 1)) & """ Count=""2"">")
+                    mywriter.WriteLine("        <SubItem Index=""0"" Text=""" & System.Security.SecurityElement.Escape(myNameList(i - 1)) & """ />")
+                    mywriter.WriteLine("        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myFillList(i - 1)) & """ />")
                     mywriter.WriteLine("      </Item>")
                 Next
                 mywriter.WriteLine("    </MeasurementConditionsList>")
@@ -388,10 +388,10 @@ Public Class MeasurementCreation
             ' Loops over the list itself, while the Count attribute above uses myMCCount. The two
             ' agree because StuffMCFile updates both together.
             For Each i As String In myMCFileNames
-                myItemName = System.IO.Path.GetFileNameWithoutExtension(i)
+                myItemName = System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(i))
                 mywriter.WriteLine("      <Item Index=""" & myindex.ToString & """ Text=""" & myItemName & """ Count=""2"">")
                 mywriter.WriteLine("        <SubItem Index=""0"" Text=""" & myItemName & """ />")
-                mywriter.WriteLine("        <SubItem Index=""1"" Text=""" & i & """ />")
+                mywriter.WriteLine("        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(i) & """ />")
                 mywriter.WriteLine("      </Item>")
                 myindex += 1
             Next
@@ -405,17 +405,17 @@ Public Class MeasurementCreation
         mywriter.WriteLine("    <MeasSParams ControlType=""CustomFormControls.FLV_FixedDetailsList""  FullName=""Me_SplitContainer2__GroupBox2_Panel3_MeasSParams""  Count=""1"">")
         mywriter.WriteLine("      <Item Index=""0"" Text=""Unperturbed"" Count=""2"">")
         mywriter.WriteLine("        <SubItem Index=""0"" Text=""Unperturbed"" />")
-        mywriter.WriteLine("        <SubItem Index=""1"" Text=""" & myMainFileName & """ />")
+        mywriter.WriteLine("        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myMainFileName) & """ />")
         mywriter.WriteLine("      </Item>")
         mywriter.WriteLine("    </MeasSParams>")
         'Perturbed S-parameters
         If myCVCount > 0 Then
             mywriter.WriteLine("    <PerturbedSParams ControlType=""CustomFormControls.FLV_VariableDetailsListMeas"" FullName=""Me_SplitContainer2__GroupBox1_Panel1_PerturbedSParams"" Count=""" & myCVCount.ToString & """" & " > ")
             For i = 1 To myCVCount
-                mywriter.WriteLine("      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1)) & """ Count=""4"">")
-                mywriter.WriteLine("        <SubItem Index=""0"" Text=""" & System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1)) & """ />")
-                mywriter.WriteLine("        <SubItem Index=""1"" Text=""" & myCVFileNames(i - 1) & """ />")
-                mywriter.WriteLine("        <SubItem Index=""2"" Text=""" & myMechanismNames(i - 1) & """ /> ")
+                mywriter.WriteLine("      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1))) & """ Count=""4"">")
+                mywriter.WriteLine("        <SubItem Index=""0"" Text=""" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1))) & """ />")
+                mywriter.WriteLine("        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myCVFileNames(i - 1)) & """ />")
+                mywriter.WriteLine("        <SubItem Index=""2"" Text=""" & System.Security.SecurityElement.Escape(myMechanismNames(i - 1)) & """ /> ")
                 mywriter.WriteLine("        <SubItem Index=""3"" Text=""" & myMechanismdofs(i - 1) & """ /> ")
                 mywriter.WriteLine("      </Item>")
             Next
@@ -440,7 +440,7 @@ Public Class MeasurementCreation
         '
         My.Computer.FileSystem.WriteAllText(FileName, "<?xml version=""1.0""?>" & vbCrLf, False)
         '
-        My.Computer.FileSystem.WriteAllText(FileName, "<CorrectedMeasurement FileName=""" & FileName & """" &
+        My.Computer.FileSystem.WriteAllText(FileName, "<CorrectedMeasurement FileName=""" & System.Security.SecurityElement.Escape(FileName) & """" &
             " CreationTime=""" & System.DateTime.Now.ToString &
             """ AssemblyVersion=""" &
             My.Application.Info.Version.ToString &
@@ -452,16 +452,16 @@ Public Class MeasurementCreation
         My.Computer.FileSystem.WriteAllText(FileName, "    <CreatedByProgram Enabled = ""True"" Text=""" & myProgramType & """ />" & vbCrLf, True)
         My.Computer.FileSystem.WriteAllText(FileName, "    <CreatedByVersion Enabled = ""True"" Text=""" & myVersion & """ />" & vbCrLf, True)
         My.Computer.FileSystem.WriteAllText(FileName, "    <CreatedByDate Enabled = ""True"" Text=""" & System.DateTime.Now.ToString & """ />" & vbCrLf, True)
-        My.Computer.FileSystem.WriteAllText(FileName, "    <CreatedByFirstFileName Enabled = ""True"" Text=""" & myCreatedByFileName & """ />" & vbCrLf, True)
-        My.Computer.FileSystem.WriteAllText(FileName, "    <CreatedByUpdatedFileName Enabled = ""True"" Text=""" & myCreatedByFileName & """ />" & vbCrLf, True)
-        My.Computer.FileSystem.WriteAllText(FileName, "    <CreatedFromFirstFileName Enabled = ""True"" Text=""" & myCreatedFromFileName & """ />" & vbCrLf, True)
-        My.Computer.FileSystem.WriteAllText(FileName, "    <CreatedFromUpdatedFileName Enabled = ""True"" Text=""" & myCreatedFromFileName & """ />" & vbCrLf, True)
+        My.Computer.FileSystem.WriteAllText(FileName, "    <CreatedByFirstFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedByFileName) & """ />" & vbCrLf, True)
+        My.Computer.FileSystem.WriteAllText(FileName, "    <CreatedByUpdatedFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedByFileName) & """ />" & vbCrLf, True)
+        My.Computer.FileSystem.WriteAllText(FileName, "    <CreatedFromFirstFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedFromFileName) & """ />" & vbCrLf, True)
+        My.Computer.FileSystem.WriteAllText(FileName, "    <CreatedFromUpdatedFileName Enabled = ""True"" Text=""" & System.Security.SecurityElement.Escape(myCreatedFromFileName) & """ />" & vbCrLf, True)
         My.Computer.FileSystem.WriteAllText(FileName, "    <MyVersion Enabled = ""True"" Text=""" & My.Application.Info.Version.ToString & """ />" & vbCrLf, True)
         My.Computer.FileSystem.WriteAllText(FileName, "  </MenuStripTextBoxes>" & vbCrLf, True)
         My.Computer.FileSystem.WriteAllText(FileName, "  <Controls>" & vbCrLf, True)
         '
         'Measurement Name
-        My.Computer.FileSystem.WriteAllText(FileName, "    <MeasurementName ControlType = ""System.Windows.Forms.TextBox"" ControlText=""" + System.IO.Path.GetFileNameWithoutExtension(FileName) & """ FullName=""Me_SplitContainer2__MeasurementName"" Enabled=""True"" Visible=""True"" />" & vbCrLf, True)
+        My.Computer.FileSystem.WriteAllText(FileName, "    <MeasurementName ControlType = ""System.Windows.Forms.TextBox"" ControlText=""" + System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(FileName)) & """ FullName=""Me_SplitContainer2__MeasurementName"" Enabled=""True"" Visible=""True"" />" & vbCrLf, True)
         '
         'Measurement Documentation
         If MeasurementDocumentation <> "" Then
@@ -473,9 +473,9 @@ Public Class MeasurementCreation
             If myNameList.Count > 0 Then
                 My.Computer.FileSystem.WriteAllText(FileName, "<MeasurementConditionsList ControlType=""CustomFormControls.FLV_FixedDetailsList"" FullName=""Me_SplitContainer2__GroupBox4_Panel4_MeasurementConditionsList""  Count=""" & myNameList.Count.ToString & """" & ">" & vbCrLf, True)
                 For i As Integer = 1 To myNameList.Count
-                    My.Computer.FileSystem.WriteAllText(FileName, "      <Item Index=""" & (i - 1).ToString & """ Text=""" & myNameList(i - 1) & """ Count=""2"">" & vbCrLf, True)
-                    My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""0"" Text=""" & myNameList(i - 1) & """ />" & vbCrLf, True)
-                    My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""1"" Text=""" & myFillList(i - 1) & """ />" & vbCrLf, True)
+                    My.Computer.FileSystem.WriteAllText(FileName, "      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.Security.SecurityElement.Escape(myNameList(i - 1)) & """ Count=""2"">" & vbCrLf, True)
+                    My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""0"" Text=""" & System.Security.SecurityElement.Escape(myNameList(i - 1)) & """ />" & vbCrLf, True)
+                    My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myFillList(i - 1)) & """ />" & vbCrLf, True)
                     My.Computer.FileSystem.WriteAllText(FileName, "      </Item>" & vbCrLf, True)
                 Next
                 My.Computer.FileSystem.WriteAllText(FileName, "    </MeasurementConditionsList>" & vbCrLf, True)
@@ -495,9 +495,9 @@ Public Class MeasurementCreation
         If myMCCount > 0 Then
             My.Computer.FileSystem.WriteAllText(FileName, "    <MonteCarloPerturbedSParams ControlType=""CustomFormControls.FLV_VariableDetailsList"" FullName=""Me_SplitContainer2__GroupBox3_Panel2_MonteCarloPerturbedSParams"" Count=""" & myMCCount.ToString & """" & ">" & vbCrLf, True)
             For i As Integer = 1 To myMCCount
-                My.Computer.FileSystem.WriteAllText(FileName, "      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.IO.Path.GetFileNameWithoutExtension(myMCFileNames(i - 1)) & """ Count=""2"">" & vbCrLf, True)
-                My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""0"" Text=""" & System.IO.Path.GetFileNameWithoutExtension(myMCFileNames(i - 1)) & """ />" & vbCrLf, True)
-                My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""1"" Text=""" & myMCFileNames(i - 1) & """ />" & vbCrLf, True)
+                My.Computer.FileSystem.WriteAllText(FileName, "      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(myMCFileNames(i - 1))) & """ Count=""2"">" & vbCrLf, True)
+                My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""0"" Text=""" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(myMCFileNames(i - 1))) & """ />" & vbCrLf, True)
+                My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myMCFileNames(i - 1)) & """ />" & vbCrLf, True)
                 My.Computer.FileSystem.WriteAllText(FileName, "      </Item>" & vbCrLf, True)
             Next
             My.Computer.FileSystem.WriteAllText(FileName, "    </MonteCarloPerturbedSParams>" & vbCrLf, True)
@@ -510,17 +510,17 @@ Public Class MeasurementCreation
         My.Computer.FileSystem.WriteAllText(FileName, "    <MeasSParams ControlType=""CustomFormControls.FLV_FixedDetailsList""  FullName=""Me_SplitContainer2__GroupBox2_Panel3_MeasSParams""  Count=""1"">" & vbCrLf, True)
         My.Computer.FileSystem.WriteAllText(FileName, "      <Item Index=""0"" Text=""Unperturbed"" Count=""2"">" & vbCrLf, True)
         My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""0"" Text=""Unperturbed"" />" & vbCrLf, True)
-        My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""1"" Text=""" & myMainFileName & """ />" & vbCrLf, True)
+        My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myMainFileName) & """ />" & vbCrLf, True)
         My.Computer.FileSystem.WriteAllText(FileName, "      </Item>" & vbCrLf, True)
         My.Computer.FileSystem.WriteAllText(FileName, "    </MeasSParams>" & vbCrLf, True)
         'Perturbed S-parameters
         If myCVCount > 0 Then
             My.Computer.FileSystem.WriteAllText(FileName, "    <PerturbedSParams ControlType=""CustomFormControls.FLV_VariableDetailsListMeas"" FullName=""Me_SplitContainer2__GroupBox1_Panel1_PerturbedSParams"" Count=""" & myCVCount.ToString & """" & " > " & vbCrLf, True)
             For i = 1 To myCVCount
-                My.Computer.FileSystem.WriteAllText(FileName, "      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1)) & """ Count=""4"">" & vbCrLf, True)
-                My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""0"" Text=""" & System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1)) & """ />" & vbCrLf, True)
-                My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""1"" Text=""" & myCVFileNames(i - 1) & """ />" & vbCrLf, True)
-                My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""2"" Text=""" & myMechanismNames(i - 1) & """ /> " & vbCrLf, True)
+                My.Computer.FileSystem.WriteAllText(FileName, "      <Item Index=""" & (i - 1).ToString & """ Text=""" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1))) & """ Count=""4"">" & vbCrLf, True)
+                My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""0"" Text=""" & System.Security.SecurityElement.Escape(System.IO.Path.GetFileNameWithoutExtension(myCVFileNames(i - 1))) & """ />" & vbCrLf, True)
+                My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""1"" Text=""" & System.Security.SecurityElement.Escape(myCVFileNames(i - 1)) & """ />" & vbCrLf, True)
+                My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""2"" Text=""" & System.Security.SecurityElement.Escape(myMechanismNames(i - 1)) & """ /> " & vbCrLf, True)
                 My.Computer.FileSystem.WriteAllText(FileName, "        <SubItem Index=""3"" Text=""" & myMechanismdofs(i - 1) & """ /> " & vbCrLf, True)
                 My.Computer.FileSystem.WriteAllText(FileName, "      </Item>" & vbCrLf, True)
             Next
@@ -533,7 +533,7 @@ Public Class MeasurementCreation
     End Sub
 
     ''' <summary>
-    ''' The path is written as given into the single unperturbed entry. The last call before saving
+    ''' The path is written into the single unperturbed entry. The last call before saving
     ''' wins.
     ''' </summary>
     Public Sub StuffMainFile(ByVal MainFileName As String)

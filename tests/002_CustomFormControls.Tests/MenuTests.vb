@@ -174,4 +174,28 @@ Public Class MenuTests
             Assert.Equal(0, F.Files.Items.Count)
         End Using
     End Sub
+
+    <Theory>
+    <InlineData("SaveMenuHere")>
+    <InlineData("SaveMenuHere_old")>
+    <InlineData("SaveMenuHere_stringBuilder")>
+    <InlineData("SaveMenuHere_older")>
+    Public Sub SavedMeasurementReadsBackNamesAndPathsWithXmlCharacters(Save As String)
+        Dim M As New MeasurementCreation
+        M.StartNewMenu("Tests", "1.0", "R&D <1>.post")
+        M.AddMeasurementConditions({"Bias & ""temp"""}, {"<5 V>"})
+        M.StuffMainFile("R&D's\dut.s2p")
+        M.StuffCVFile("R&D's\cv.s2p", "Length & width", 1)
+        M.StuffMCFile("R&D\m&c.s2p")
+        Dim MeasFile As String = Path.Combine(Folder, "a&b.meas")
+        CallByName(M, Save, CallType.Method, MeasFile)
+        Dim Doc = Load(File.ReadAllText(MeasFile))
+        Assert.Equal(MeasFile, Doc.DocumentElement.GetAttribute("FileName"))
+        Assert.Equal("R&D <1>.post", Doc.SelectSingleNode("//CreatedByFirstFileName/@Text").Value)
+        Assert.Equal("Bias & ""temp""", Doc.SelectSingleNode("//MeasurementConditionsList/Item/SubItem[@Index='0']/@Text").Value)
+        Assert.Equal("<5 V>", Doc.SelectSingleNode("//MeasurementConditionsList/Item/SubItem[@Index='1']/@Text").Value)
+        Assert.Equal("R&D's\dut.s2p", Doc.SelectSingleNode("//MeasSParams/Item/SubItem[@Index='1']/@Text").Value)
+        Assert.Equal("Length & width", Doc.SelectSingleNode("//PerturbedSParams/Item/SubItem[@Index='2']/@Text").Value)
+        Assert.Equal("m&c", Doc.SelectSingleNode("//MonteCarloPerturbedSParams/Item/@Text").Value)
+    End Sub
 End Class
