@@ -81,6 +81,18 @@ Public Class PostATests
         Next
     End Sub
 
+    ''' <summary>
+    ''' The waveform the FFT frequency-to-time post-processor makes of Spectrum over an 8-point record
+    ''' of 0.125 ns steps, with the second pull-down at Placement and Time as the second input.
+    ''' </summary>
+    Private Shared Function EightPointWaveform(ByVal Spectrum As RealMatrix, ByVal Placement As Integer, ByVal Time As Double) As RealMatrix
+        Dim ML As New MechanismList(Spectrum.Vector(1), 6.95, -0.01)
+        ML.TimeList = Grid(8, 0.125)
+        Dim ToTime As New PostProcessorModule.Post_FrequencyToTime_FFT
+        ToTime.setPullDownSelections = {0, Placement, 0}
+        Return CType(ToTime.getRealMatrix({Nothing, New Input(Time)}, ML, {New Input(Spectrum)})(0), RealMatrix)
+    End Function
+
     <Fact>
     Public Sub CentroidPlacementOnlyShiftsAFiniteEnergyPulse()
         ' Bins 0 to 3 of an 8-point record: a shift turns the phases only, so the energy stays.
@@ -89,13 +101,9 @@ Public Class PostATests
             Spectrum(i, 1) = i - 1
             Spectrum(i, 2) = 1 / i
         Next
-        Dim ML As New MechanismList(Spectrum.Vector(1), 6.95, -0.01)
-        ML.TimeList = Grid(8, 0.125)
         Dim Energy(2) As Double
         For Each Placement As Integer In {0, 2}
-            Dim ToTime As New PostProcessorModule.Post_FrequencyToTime_FFT
-            ToTime.setPullDownSelections = {0, Placement, 0}
-            Dim W As RealMatrix = CType(ToTime.getRealMatrix({Nothing, New Input(0.3)}, ML, {New Input(Spectrum)})(0), RealMatrix)
+            Dim W As RealMatrix = EightPointWaveform(Spectrum, Placement, 0.3)
             For k As Integer = 1 To W.NRows
                 Energy(Placement) += W(k, 2) ^ 2
             Next
@@ -111,13 +119,9 @@ Public Class PostATests
             Spectrum(i, 1) = i
             Spectrum(i, 2) = 1 / i
         Next
-        Dim ML As New MechanismList(Spectrum.Vector(1), 6.95, -0.01)
-        ML.TimeList = Grid(8, 0.125)
         Dim W(1) As RealMatrix
         For Each Move As Integer In {0, 1}
-            Dim ToTime As New PostProcessorModule.Post_FrequencyToTime_FFT
-            ToTime.setPullDownSelections = {0, Move, 0}
-            W(Move) = CType(ToTime.getRealMatrix({Nothing, New Input(0.25)}, ML, {New Input(Spectrum)})(0), RealMatrix)
+            W(Move) = EightPointWaveform(Spectrum, Move, 0.25)
         Next
         For k As Integer = 1 To 8
             Near(W(0)((k + 5) Mod 8 + 1, 2), W(1)(k, 2))
