@@ -186,7 +186,7 @@ Partial Public Module PostProcessorModule
 
                     If MechanismList1.InitializeFlag Then
                         If k = 0 Then
-                            ReDim myWeights(MaxStandards)
+                            If iRow = 1 Then ReDim myWeights(MaxStandards)
                             Call function2_fvec(Betas, DeltaS, Nothing)
                             For j = 0 To numBetas - 1
                                 NominalBetas.Element(iRow, j + 2) = Betas(j)

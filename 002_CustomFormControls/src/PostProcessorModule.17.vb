@@ -453,9 +453,10 @@ Partial Public Module PostProcessorModule
             Dim sigmaZT As New ComplexMatrix(2, 2)
             sigmaZT.Element(1, 1) = toComplex(1, 0)
             sigmaZT.Element(2, 2) = toComplex(1, 0)
-            ' The frequency column comes from the first input only; the second is assumed to share
-            ' its rows.
+            ' The frequency column comes from the first input only; the second must share its rows,
+            ' and after any of the errors above only this column is returned.
             ResultMatrix.Vector(1) = sigmaz1.Vector(1)
+            If MechanismList1.FatalError Then Return ToArray(ResultMatrix)
             For I = 1 To sigmaz1.NRows
                 SM1 = sigmaz1.SMatrix(I)
                 SM2 = sigmaZ2.SMatrix(I)

@@ -141,12 +141,18 @@ Partial Public Module PostProcessorModule
             Shell(path & "RunADS.cmd", AppWinStyle.MinimizedNoFocus, True, 10000)
 
 
-            ' This loop has no time limit. It ends only when dummy.txt exists, and DoEvents keeps
-            ' the form responsive while it waits.
-            Do While Not CleanADS
+            ' This loop ends when dummy.txt exists, and DoEvents keeps the form responsive while it
+            ' waits. Without the file after 1000 s the run stops with an error.
+            Dim ADSWaitEnd As Date = Now.AddMilliseconds(1000000)
+            Do While Not CleanADS And Now < ADSWaitEnd
                 CleanADS = Exists(path & "data\" & "dummy.txt")
                 Windows.Forms.Application.DoEvents()
             Loop
+            If Not CleanADS Then
+                MechanismList1.ErrorReport = "ADS wrote no dummy.txt within 1000 s"
+                MechanismList1.FatalError = True
+                Return ToArray(New RealMatrix(1, 2))
+            End If
             Shell(path & "CloseADS.cmd", AppWinStyle.MinimizedNoFocus, True, 10000)
             ' dummy.txt is removed after closing, so the next run waits for a fresh signal file.
             Delete(path & "data\" & "dummy.txt")
@@ -435,11 +441,17 @@ Partial Public Module PostProcessorModule
 
             CleanADS = False
             Shell(path & "RunADS.cmd", AppWinStyle.MinimizedNoFocus, True, 10000)
-            ' This loop spins without DoEvents and with no time limit. The calling thread stays
-            ' busy until dummy.txt appears.
-            Do While Not CleanADS
+            ' This loop spins without DoEvents. The calling thread stays busy until dummy.txt
+            ' appears, or for 1000 s, after which the run stops with an error.
+            Dim ADSWaitEnd As Date = Now.AddMilliseconds(1000000)
+            Do While Not CleanADS And Now < ADSWaitEnd
                 CleanADS = Exists(path & "data\" & "dummy.txt")
             Loop
+            If Not CleanADS Then
+                MechanismList1.ErrorReport = "ADS wrote no dummy.txt within 1000 s"
+                MechanismList1.FatalError = True
+                Return ToArray(New RealMatrix(1, 2))
+            End If
             ' dummy.txt is removed after closing, so the next call waits for a new one.
             Shell(path & "CloseADS.cmd", AppWinStyle.MinimizedNoFocus, True, 10000)
             Delete(path & "data\" & "dummy.txt")

@@ -198,10 +198,17 @@ Partial Public Module PostProcessorModule
             Shell(myTextBoxContents, AppWinStyle.MinimizedNoFocus, True, 10000)
             ' Shell waits at most 10 s for the script to exit. After that, the dummy.txt marker,
             ' checked every 100 ms, is what shows that the simulator's output is ready to read.
-            Do While IsQuerying = False
+            ' Without the marker after 1000 s the run stops with an error.
+            Dim ADSWaitEnd As Date = Now.AddMilliseconds(1000000)
+            Do While IsQuerying = False And Now < ADSWaitEnd
                 IsQuerying = System.IO.File.Exists(myADSPath & "\dummy.txt")
                 Thread.Sleep(100)
             Loop 'Now we have run ADS, and it wrote a dummy file to the FileExchange directory
+            If IsQuerying = False Then
+                MechanismList1.ErrorReport = "ADS wrote no dummy.txt within 1000 s"
+                MechanismList1.FatalError = True
+                Return ToArray(m1Matrix)
+            End If
 
             ' Selection 0 or below runs CloseADS.cmd, taken from the same folder as the command
             ' script.

@@ -210,19 +210,26 @@ Partial Public Module PostProcessorModule
 
             Dim ICCAP_Done As Boolean = False
 
-            ' Neither wait loop has a time limit; each ends only when its file appears. The output
-            ' file is awaited first, then the done marker, then a further 500 ms.
-            While ICCAP_Done = False
+            ' Each wait loop ends when its file appears; without both files after 1000 s the run
+            ' stops with an error. The output file is awaited first, then the done marker, then a
+            ' further 500 ms.
+            Dim ICCAPWaitEnd As Date = Now.AddMilliseconds(1000000)
+            While ICCAP_Done = False And Now < ICCAPWaitEnd
                 ICCAP_Done = System.IO.File.Exists(myICCAPPath & "\iccap_out.variables")
                 System.Threading.Thread.Sleep(100)
             End While
 
             ICCAP_Done = False
 
-            While ICCAP_Done = False
+            While ICCAP_Done = False And Now < ICCAPWaitEnd
                 ICCAP_Done = System.IO.File.Exists(myICCAPPath & "\iccap_done.txt")
                 System.Threading.Thread.Sleep(100)
             End While
+            If ICCAP_Done = False Then
+                MechanismList1.ErrorReport = "IC-CAP wrote no iccap_done.txt within 1000 s"
+                MechanismList1.FatalError = True
+                Return ToArray(MyMatrix)
+            End If
 
             System.Threading.Thread.Sleep(500)
 
@@ -424,15 +431,21 @@ Partial Public Module PostProcessorModule
                 'Execute ADS
                 Dim ADS_Done As Boolean = False
 
-                ' Shell waits at most 10000 ms. The loop below then waits for dummy.txt with no
-                ' time limit.
+                ' Shell waits at most 10000 ms. The loop below then waits for dummy.txt for at most
+                ' 1000 s, after which the run stops with an error.
                 Shell(myADSFileName, AppWinStyle.MinimizedNoFocus, True, 10000)
 
                 'Delay further operations until the ADS job is done writing the files back to the EM directory
-                While ADS_Done = False
+                Dim ADSWaitEnd As Date = Now.AddMilliseconds(1000000)
+                While ADS_Done = False And Now < ADSWaitEnd
                     ADS_Done = System.IO.File.Exists(myADSPath & "\" & "dummy.txt")
                     System.Threading.Thread.Sleep(100)
                 End While
+                If ADS_Done = False Then
+                    MechanismList1.ErrorReport = "ADS wrote no dummy.txt within 1000 s"
+                    MechanismList1.FatalError = True
+                    Return ToArray(MyMatrix)
+                End If
 
                 ' With selection 0 or less, ADS is closed through CloseADS.cmd in the ADS script
                 ' folder; with selection 1 it is left running.

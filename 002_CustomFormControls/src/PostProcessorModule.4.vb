@@ -291,8 +291,10 @@ Partial Public Module PostProcessorModule
       ByVal MultipleModelInput() As Object) As Object()
 
          Dim myMDIF0 As New Complex_Number_Class.MDIF
-         myMDIF0.Read("C:\Data\UncertDemo\XNP Test\XPs.xnp")
-         myMDIF0.Write("C:\Data\UncertDemo\XNP Test\xnp_out.xnp", Nothing)
+         If My.Computer.FileSystem.FileExists("C:\Data\UncertDemo\XNP Test\XPs.xnp") Then
+            myMDIF0.Read("C:\Data\UncertDemo\XNP Test\XPs.xnp")
+            myMDIF0.Write("C:\Data\UncertDemo\XNP Test\xnp_out.xnp", Nothing)
+         End If
 
          Dim myMDIF As Complex_Number_Class.MDIF = MechValues(0).getMDIF
          Dim myHPs_as_strings(2) As String

@@ -287,7 +287,7 @@ Public Class U2722A
                 cmd = "FMT2;TV1,0"
                 hp4142Driver.Send(cmd)
                 ' Reads do not check the enable flag.
-                Voltage = hp4142Driver.Scan()
+                Voltage = Double.Parse(hp4142Driver.Scan(), System.Globalization.CultureInfo.InvariantCulture)
 
             ElseIf port = "Output2" Then
 
@@ -295,7 +295,7 @@ Public Class U2722A
                 hp4142Driver.Send(cmd)
                 cmd = "FMT2;TV2,0"
                 hp4142Driver.Send(cmd)
-                Voltage = hp4142Driver.Scan()
+                Voltage = Double.Parse(hp4142Driver.Scan(), System.Globalization.CultureInfo.InvariantCulture)
             Else
 
                 MsgBox("In U2722A lib: could not parse port")
@@ -323,14 +323,14 @@ Public Class U2722A
                 hp4142Driver.Send(cmd)
                 cmd = "FMT2;TI1,0"
                 hp4142Driver.Send(cmd)
-                Current = hp4142Driver.Scan() * 1000
+                Current = Double.Parse(hp4142Driver.Scan(), System.Globalization.CultureInfo.InvariantCulture) * 1000
             ElseIf port = "Output2" Then
 
                 cmd = "AV" & smu2NPLC
                 hp4142Driver.Send(cmd)
                 cmd = "FMT2;TI2,0"
                 hp4142Driver.Send(cmd)
-                Current = hp4142Driver.Scan() * 1000
+                Current = Double.Parse(hp4142Driver.Scan(), System.Globalization.CultureInfo.InvariantCulture) * 1000
             Else
 
                 MsgBox("In U2722A lib: could not parse port")
@@ -361,19 +361,19 @@ Public Class U2722A
             hp4142Driver.Send(cmd)
             cmd = "FMT2;TV1,0"
             hp4142Driver.Send(cmd)
-            Voltage1 = hp4142Driver.Scan()
+            Voltage1 = Double.Parse(hp4142Driver.Scan(), System.Globalization.CultureInfo.InvariantCulture)
             cmd = "FMT2;TI1,0"
             hp4142Driver.Send(cmd)
-            Current1 = hp4142Driver.Scan() * 1000
+            Current1 = Double.Parse(hp4142Driver.Scan(), System.Globalization.CultureInfo.InvariantCulture) * 1000
 
             cmd = "AV" & Convert.ToString(smu2NPLC, 10)
             hp4142Driver.Send(cmd)
             cmd = "FMT2;TV2,0"
             hp4142Driver.Send(cmd)
-            Voltage2 = hp4142Driver.Scan()
+            Voltage2 = Double.Parse(hp4142Driver.Scan(), System.Globalization.CultureInfo.InvariantCulture)
             cmd = "FMT2;TI2,0"
             hp4142Driver.Send(cmd)
-            Current2 = hp4142Driver.Scan() * 1000
+            Current2 = Double.Parse(hp4142Driver.Scan(), System.Globalization.CultureInfo.InvariantCulture) * 1000
         End If
 
         U27_busy = False

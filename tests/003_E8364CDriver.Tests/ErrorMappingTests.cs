@@ -25,6 +25,22 @@ public class ErrorMappingTests
     }
 
     [Fact]
+    public void NumericRepliesParseOnAMachineWithACommaDecimalMark()
+    {
+        System.Globalization.CultureInfo Before = System.Threading.Thread.CurrentThread.CurrentCulture;
+        System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+        try
+        {
+            // The analyser replies 1.000000E+007 for its 10 MHz start frequency.
+            Assert.Equal(10e6, new E8364X("GPIB0::16::INSTR", "").NumericQuery("SENS1:FREQ:STAR?"));
+        }
+        finally
+        {
+            System.Threading.Thread.CurrentThread.CurrentCulture = Before;
+        }
+    }
+
+    [Fact]
     public void FormattedValueIsConvertedToTheAskedUnit()
     {
         Assert.Equal("100.00 MHz", new FrequencyValue(100e6).ToStringFormatted("F2", "MHz"));

@@ -17,4 +17,26 @@ public class BiasSupplyTests
         Supply.Get_Configure("Output2", ref VNPLC, ref CNPLC, ref VRange, ref CRange, ref VLimit, ref CLimit);
         Assert.Equal(30, CLimit, 9);
     }
+
+    [Fact]
+    public void TheHP4142BReadingsParseOnAMachineWithACommaDecimalMark()
+    {
+        // The instrument replies 1.500000E+000 whatever the machine's culture.
+        System.Globalization.CultureInfo Before = System.Threading.Thread.CurrentThread.CurrentCulture;
+        System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+        try
+        {
+            U2722Alib.U2722A Supply = new U2722Alib.U2722A("HP4142B", true);
+            Supply.SetPortConfig("Output1", 1, 1, 0, 0, 5, 20);
+            Supply.Enable_port("Output1", true);
+            Supply.Set_voltage("Output1", 1.5);
+            double Voltage = 0;
+            Supply.ReadVoltage("Output1", ref Voltage);
+            Assert.Equal(1.5, Voltage, 9);
+        }
+        finally
+        {
+            System.Threading.Thread.CurrentThread.CurrentCulture = Before;
+        }
+    }
 }

@@ -148,6 +148,7 @@ namespace gpib_Driver
             if (Session != 0) Close();
             Open();
             Error = Visa32.viWrite(Session, buffer, count, out returnCount);
+            CheckForErrors();
             //send buffer
             Error = count - returnCount;
             CheckForErrors();
@@ -245,9 +246,9 @@ namespace gpib_Driver
         /// </summary>
         public double NumericQuery(string Command)
         {
-            // The reply text is parsed with the current culture. A non-numeric reply throws
-            // FormatException.
-            return System.Convert.ToDouble(Query(Command));
+            // The instrument replies with a dot as the decimal mark whatever the machine's culture.
+            // A non-numeric reply throws FormatException.
+            return System.Convert.ToDouble(Query(Command), System.Globalization.CultureInfo.InvariantCulture);
         }
         /// <summary>
         /// Clears the instrument event registers and error queue.
